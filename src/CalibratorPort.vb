@@ -1,0 +1,171 @@
+Imports System
+Imports System.Threading
+Imports System.IO.Ports
+Imports System.Windows.Forms
+
+''' <summary>
+''' Serial communication with the calibrator
+''' </summary>
+
+Public Class CalibratorPort
+    ''' <summary>
+    ''' Whoever owns this object owns the SerialPort. The DataReceived handler reads from it on the
+    ''' port's event thread, while the send methods write to it from the caller's thread.
+    ''' </summary>
+    Public port As SerialPort
+    Dim serial_reply As String
+    Dim prev_command As String
+
+    Private serialHandler As SerialInput
+    Private read_lock As Boolean
+    Private showmsg As Boolean
+    Private readingbuffer As String = ""
+    Public Sub New(ByVal handler As SerialInput, ByVal portname As String, ByVal User_BaudRate As Integer, ByVal User_Timeout As Integer, Optional ByVal term_char As String = vbCr, Optional ByVal showMsg1 As Boolean = False)
+        port = New SerialPort
+
+        port.PortName = portname
+        port.BaudRate = User_BaudRate
+        port.DataBits = 8
+        port.Handshake = Handshake.None
+        port.Parity = Parity.None
+        port.StopBits = StopBits.[One]
+        port.ReadTimeout = User_Timeout
+        port.WriteTimeout = User_Timeout
+        port.NewLine = term_char
+        port.ReadBufferSize = 400000
+        ' With showMsg1 set, the timeouts and terminator given as arguments are replaced by a 1 ms
+        ' read timeout, a 500 ms write timeout and CR LF. If setting them fails, the earlier
+        ' values stay.
+        If showMsg1 Then
+            Try
+                ' Set the read/write timeouts
+                port.DtrEnable = True
+                port.ReadTimeout = 1
+                port.WriteTimeout = 500
+                port.NewLine = vbCrLf
+
+
+            Catch d As Exception
+            End Try
+        End If
+
+        AddHandler port.DataReceived, New SerialDataReceivedEventHandler(AddressOf port_DataReceived)
+        ' The handler is stored before Open, so an event raised as soon as the port opens already
+        ' has somewhere to deliver data.
+        serialHandler = handler
+
+        port.Open()
+        read_lock = False
+        showmsg = showMsg1
+    End Sub
+
+    Private Sub port_DataReceived(ByVal sender As Object, ByVal e As SerialDataReceivedEventArgs)
+        ' While send_string_and_readline holds read_lock, incoming data is left in the buffer so
+        ' that call's own ReadLine receives the reply.
+        If read_lock = True Then
+            Return
+        Else
+            Try
+                ' Chunks build up until one ends in CR or LF. Then every CR and LF is stripped and
+                ' the joined text goes out as a single command.
+                If (showmsg) Then
+                    Dim count As Int32 = port.BytesToRead
+                    Dim buff((count) - 1) As Char
+                    Dim c As Int32 = port.Read(buff, 0, count)
+                    readingbuffer = readingbuffer & New [String](buff)
+
+                    Dim q As Char = readingbuffer.Chars(readingbuffer.Length - 1)
+                    If q = vbCr Or q = vbLf Then
+                        readingbuffer = readingbuffer.Replace(vbCr, "")
+                        readingbuffer = readingbuffer.Replace(vbLf, "")
+                        If Not readingbuffer = "" Then
+                            serialHandler.SerialCommand(readingbuffer)
+                            readingbuffer = ""
+                        End If
+                    End If
+                    Return
+                End If
+                ' A timeout or closed port here is swallowed by the catches below, and the event
+                ' simply ends.
+                serial_reply = port.ReadLine()
+                Dim thrd As New Thread(AddressOf processincoming)
+                thrd.Start()
+                ' Join blocks the event thread until the handler returns, so replies are handled
+                ' one at a time and serial_reply is not overwritten mid-use.
+                thrd.Join()
+            Catch s As InvalidOperationException
+            Catch l As TimeoutException
+            Catch f As Exception
+            End Try
+        End If
+    End Sub
+
+    Sub processincoming()
+        serialHandler.SerialCommand(serial_reply)
+    End Sub
+
+    Function send_string_and_readline(ByVal s As String) As String
+        read_lock = True     ' Don't allow asynchronous reads
+        ' Because the reply is cleared first, any failure below returns an empty string.
+        serial_reply = ""   ' Clear first
+        Try
+            If Not port.IsOpen Then
+                port.Open()
+            End If
+
+            port.DiscardOutBuffer()
+            port.DiscardInBuffer()
+
+            prev_command = s
+            port.WriteLine(s)
+            Thread.Sleep(50)
+            serial_reply = port.ReadLine()
+            GC.Collect()
+            Application.DoEvents()
+        Catch e As Exception
+            If show_exceptions Then
+                FormMessage.ShowMessage(e.ToString(), 80)
+            End If
+        End Try
+        ' This runs on both the success and the failure path, because every exception is caught
+        ' above.
+        read_lock = False
+        Return serial_reply
+    End Function ' Send string to instrument
+
+    Sub send_string(ByVal s As String, Optional ByVal getstatus As Boolean = True)
+        Try
+            If Not port.IsOpen Then
+                port.Open()
+            End If
+
+            serial_reply = ""   ' Clear first
+            prev_command = s
+            port.WriteLine(s)
+            GC.Collect()
+            Application.DoEvents()
+            ' The status command is not sent twice when the command itself is "U".
+            If getstatus AndAlso s <> "U" Then
+                port.WriteLine("U")    ' Always send 'Report status' command to get status echo without reading the serial port
+            End If
+        Catch e As Exception
+            If show_exceptions Then
+                MessageBox.Show(e.ToString())
+            End If
+        End Try
+    End Sub
+
+    Sub close_port()
+        port.DiscardOutBuffer()
+        port.DiscardInBuffer()
+        port.Close()
+    End Sub
+
+    Sub open_port()
+        port.Open()
+        port.DiscardOutBuffer()
+        port.DiscardInBuffer()
+
+    End Sub
+
+End Class
