@@ -53,6 +53,21 @@ Public Class Calibrator
     Cmd_8508
     Cmd_1281
   End Enum
+  Public Const RCMODE_8100 As Integer = RemoteCommandModes.Cmd_8100
+  Public Const RCMODE_3458A As Integer = RemoteCommandModes.Cmd_3458
+  Public Const RCMODE_8508A As Integer = RemoteCommandModes.Cmd_8508
+  Public Const RCMODE_1281 As Integer = RemoteCommandModes.Cmd_1281
+
+  ''' <summary>
+  ''' Filter n takes a sample every 125 ms x 2^n: filt_high 4 s up to filt_slow 64 s.
+  ''' </summary>
+  Public Enum filtermodes
+    filt_high = 5
+    filt_med = 6
+    filt_low = 7
+    filt_vlow = 8
+    filt_slow = 9
+  End Enum
 
   Public Enum DMM_Status
     FREQ

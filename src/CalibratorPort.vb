@@ -57,6 +57,20 @@ Public Class CalibratorPort
         port.Open()
         read_lock = False
         showmsg = showMsg1
+        ' Mono never raises DataReceived, so a background loop hands waiting bytes to the handler.
+        Dim poll As New Thread(AddressOf PollPort)
+        poll.IsBackground = True
+        poll.Start()
+    End Sub
+
+    Private Sub PollPort()
+        Do While port.IsOpen
+            If Not read_lock AndAlso port.BytesToRead > 0 Then
+                port_DataReceived(port, Nothing)
+            Else
+                Thread.Sleep(10)
+            End If
+        Loop
     End Sub
 
     Private Sub port_DataReceived(ByVal sender As Object, ByVal e As SerialDataReceivedEventArgs)

@@ -256,14 +256,14 @@ Partial Public Class FormMenu
             its90_coeff_list(4) = "COEFFICENT b>0°C [" & Temperature.Probe_Lin_Data(4, Temperature.active_prt_probe) & "]"
             its90_coeff_list(5) = "COEFFICENT c>0°C [" & Temperature.Probe_Lin_Data(5, Temperature.active_prt_probe) & "]"
 
-            If Terminal_Mode = TerminalMode.Terminal_F Then
+            If calibrator.Terminal_Mode = TerminalMode.Terminal_F Then
                 terminal_mode_desc = " [" & File_io.translate("FRONT") & "]"
             Else
                 terminal_mode_desc = " [" & File_io.translate("REAR") & "]"
             End If
 
             ratio_mode_text = ""
-            Select Case Ratio_Mode
+            Select Case calibrator.Ratio_Mode
                 Case RatioMode.Ratio_OFF
                     ratio_mode_text = File_io.translate("OFF")
                 Case RatioMode.Ratio_Value
@@ -276,7 +276,7 @@ Partial Public Class FormMenu
             ratio_mode_text = " [" & ratio_mode_text & "]"
 
             cal_mode_text = File_io.translate("CALIBRATION MODE") & " ["
-            If Calibration_Mode Then
+            If calibrator.Calibration_Mode Then
                 cal_mode_text = cal_mode_text & File_io.translate("ON") & "]"
             Else
                 cal_mode_text = cal_mode_text & "OFF]"
@@ -332,7 +332,7 @@ Partial Public Class FormMenu
             DMM_Function_Label = ""
             ' These pages mark the current choice with ">> " rather than "» ". False marks AC and
             ' True marks DC, and DMM_Function_Label carries the DC entry here.
-            Select Case acdc_coupling
+            Select Case calibrator.acdc_coupling
                 Case False
                     AC_tmp = ">> " & File_io.translate("AC COUPLED")
                     DMM_Function_Label = File_io.translate("DC COUPLED")
@@ -345,7 +345,7 @@ Partial Public Class FormMenu
             DMM_Resolution_Label = ""
             ' When isHighCurrentOhms is True for the current DMM_Range, HIGH is marked; when it is
             ' False, LOW is marked. The two labels hold those entries.
-            Select Case CalibratorLimits.isHighCurrentOhms(DMM_Range)
+            Select Case CalibratorLimits.isHighCurrentOhms(calibrator.DMM_Range)
                 Case False
                     DMM_Filter_Label = File_io.translate("HIGH")
                     DMM_Resolution_Label = ">> " & File_io.translate("LOW")

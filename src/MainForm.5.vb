@@ -675,12 +675,12 @@ Partial Public Class MainForm
         Dim oldLeft As Integer = panelFunctions.Left + 25
 
         Dim n As Integer
-        Dim indexHandler
+        Dim indexHandler As ButtonIndex
 
         For n = 0 To menuButtons.Length - 1
             ' Each button gets its own ButtonIndex holding its slot number, so a click reports
-            ' which key was pressed. indexHandler is untyped under Option Strict Off, so its
-            ' member calls are late bound and a misspelled member only fails at run time.
+            ' which key was pressed. indexHandler is typed, so each handler is bound to its own
+            ' ButtonIndex when it is added.
             indexHandler = New ButtonIndex()
             indexHandler.root = Me
             Dim Button As SolidFillButton = New SolidFillButton()

@@ -548,8 +548,7 @@ Partial Public Class MainForm
         GC.WaitForPendingFinalizers()
         GC.Collect()
 
-        ' Bytes are divided by 1000, so 1,600,000 bytes shows as 1600 kb and trips the 1500 limit
-        ' below.
+        ' Bytes are divided by 1000, so 1,600,000 bytes shows as 1600 kb.
         CurrrentMemorySize = GC.GetTotalMemory(True) / 1000.0#
 
         ' A value of 0 marks the first call, so the baseline is the first measured figure.
@@ -561,9 +560,9 @@ Partial Public Class MainForm
         LabelMemInfo1.Text &= " PK=" & Format(PeakMemorySize, "####0.000") & "kb" & Chr(13)
         LabelMemInfo1.Text &= " INC=" & Format(CurrrentMemorySize - InitialMemorySize, "####0") & "kb"
 
-        ' The form is closed whenever usage passes 1500 kb, whether or not the debug panel is
-        ' visible.
-        If CurrrentMemorySize > 1500.0# Then
+        ' The form is closed whenever usage has grown by more than 1500 kb since the first figure
+        ' (the INC above), whether or not the debug panel is visible.
+        If CurrrentMemorySize - InitialMemorySize > 1500.0# Then
             FormMessage.ShowAutoCloseMessage("Starting Screen Saver...", 2.0#, True, 600, 80)
             Me.Close()
         End If

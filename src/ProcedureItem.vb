@@ -83,7 +83,7 @@ Class ProcedureItem
     Public testIPType As Integer
     Public testTitle As String
     Public testNominal As Decimal
-    Public testUnit As Calibrator.CalibratorLimits.unit
+    Public testUnit As CalibratorLimits.unit
     Public testFrequency As Decimal
     Public testTolerance As Decimal
     Public testResult As Decimal

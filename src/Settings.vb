@@ -66,7 +66,7 @@ Friend Class Settings
         front_terminals = 0
         rear_terminals
     End Enum
-    Public Shared Presets As New List(Of Calibrator.CalibratorState)
+    Public Shared Presets As New List(Of CalibratorState)
     Public Shared selectedProcedure As Procedure
     Public Shared signalGeneratorIPAddress As Net.IPAddress = System.Net.IPAddress.Parse("192.168.1.171")
     Public Shared CalibratorSerialportName As String = "COM2"
