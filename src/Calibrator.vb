@@ -218,6 +218,7 @@ Public Class Calibrator
   Public DMM_Internal_Temp As Double
   Public DMM_CJ_Temp As Double
   Public DMM_Reading As Double
+  Public DMM_Reading_Nulled As Boolean = False
   Public DMM_Front_Reading As Double
   Public DMM_Rear_Reading As Double
   Public calculated_reading As Double
@@ -1127,7 +1128,7 @@ Public Class Calibrator
 
   ''' <summary>
   ''' Picks the unit and digits from the size of f_reading in Hz: under 100 and under 1000 in Hz,
-  ''' under 10000 and under 100000 in kHz, and MHz above that. Readings of 999999 Hz or more use
+  ''' under 10000, 100000 and 999999 in kHz, and MHz above that. Readings of 999999 Hz or more use
   ''' one integer digit. Period mode gives fixed decimals. Counter mode adds one decimal when the
   ''' reading is not a whole number, e.g. 50.5 Hz formats with "00.0" and gives "50.5Hz".
   ''' </summary>
@@ -1170,9 +1171,9 @@ Public Class Calibrator
             Factor = 1000
           Case Is < 999999
             sigFigs = 3
-            resolutionDP = 6
-            displayUnits = "MHz"
-            Factor = 1000000
+            resolutionDP = 3
+            displayUnits = "kHz"
+            Factor = 1000
           Case Else
             sigFigs = 1
             resolutionDP = 6
@@ -1203,9 +1204,9 @@ Public Class Calibrator
             Factor = 1000
           Case Is < 999999
             sigFigs = 3
-            resolutionDP = 6
-            displayUnits = "MHz"
-            Factor = 1000000
+            resolutionDP = 3
+            displayUnits = "kHz"
+            Factor = 1000
           Case Else
             sigFigs = 1
             resolutionDP = 6
@@ -2158,6 +2159,7 @@ Public Class Calibrator
             End If
           End If
           get_next_reading = False
+          DMM_Reading_Nulled = False
           DMM_Sample_Count += 1
         End If
         Return 1
@@ -2204,6 +2206,7 @@ Public Class Calibrator
               DMM_Reading = CDbl(newdataSet(9))
             End If
             get_next_reading = False
+            DMM_Reading_Nulled = False
           End If
         Catch
 

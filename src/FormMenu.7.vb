@@ -516,8 +516,8 @@ Partial Public Class FormMenu
                     SetMenuPage(menuPages.SettingsMenu)
                 Case menuPages.SettingsMenu_Resolution
                     Select Case Selected_Menu_Index
-                        ' Choices 1 to 3 always send 4, 5 or 6 digits. There is no choice 5 to 7
-                        ' on this page.
+                        ' Choices 1 to 3 always send 4, 5 or 6 digits, and choice 5 is 8 digits.
+                        ' There is no choice 6 or 7 on this page.
                         Case 1
                             calibrator.send_command("DISPLAY:DIGITS 4", True)
                         Case 2
@@ -537,7 +537,7 @@ Partial Public Class FormMenu
                             Else
                                 calibrator.send_command("DISPLAY:DIGITS 7", True)
                             End If
-                        Case 8
+                        Case 5
                             ' 8 digits are sent only for DCV, RES4 and RES4_HI. Models containing
                             ' "71" or "09" ignore the choice with no message.
                             If Settings.ModelNumber.Contains("71") Or Settings.ModelNumber.Contains("09") Then

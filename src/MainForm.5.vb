@@ -395,6 +395,8 @@ Partial Public Class MainForm
                 If panelFunctions.BackColor <> DarkRedColour Then
                     SetBarColours(DarkRedColour)
                 End If
+            ElseIf ScreenSave_Active Then
+                ' The screen saver keeps the light colours SetScreenSave gave the bars.
             ElseIf IsElectrometerRange(calibrator.DMM_Range) Then
                 If panelFunctions.BackColor <> Color.Green Then
                     SetBarColours(Color.Green)

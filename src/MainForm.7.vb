@@ -125,10 +125,12 @@ Partial Public Class MainForm
         ' Readings of 1E+15 or more skip null, shunt, PRT, maths and averaging. They are shown raw
         ' without units and leave the warning icons as they were.
         If (calibrator.DMM_Reading < 1.0E+15) Then
-            ' The null offset is subtracted from DMM_Reading itself, so the shunt volts label, the
-            ' ohms test power and the warning icons below all see the nulled value.
+            ' The null offset is subtracted from DMM_Reading itself, once for each new reading, so
+            ' the shunt volts label, the ohms test power and the warning icons below all see the
+            ' nulled value.
             If null_settings(calibrator.DMM_Range, 0, calibrator.DMM_Terminals) <> 0.0 Then
-                calibrator.DMM_Reading -= null_settings(calibrator.DMM_Range, 0, calibrator.DMM_Terminals)
+                If Not calibrator.DMM_Reading_Nulled Then calibrator.DMM_Reading -= null_settings(calibrator.DMM_Range, 0, calibrator.DMM_Terminals)
+                calibrator.DMM_Reading_Nulled = True
                 If LabelNull.Visible = False Then LabelNull.Visible = True
             Else
                 If LabelNull.Visible = True Then
@@ -229,7 +231,7 @@ Partial Public Class MainForm
                             ' lie within the maxNumAverages + 1 readings the list can hold, or the
                             ' terminals never change. The front list is kept so that its average
                             ' can be paired with the rear one.
-                            If calibrator.DMM_Reading_List.Count = Ratio_Front_Samples Then
+                            If calibrator.DMM_Reading_List.Count = Settings.Ratio_Front_Samples Then
                                 'calibrator needs to switch to rear terminals
                                 calibrator.DMM_Reading_List_Ratio.Clear()
                                 calibrator.DMM_Reading_List_Ratio.TrimExcess()
@@ -253,7 +255,7 @@ Partial Public Class MainForm
                             End If
                             ' The same equality rule applies here. The front list is emptied so
                             ' the next front average starts fresh after settling.
-                            If calibrator.DMM_Reading_List_Ratio.Count = Ratio_Rear_Samples Then
+                            If calibrator.DMM_Reading_List_Ratio.Count = Settings.Ratio_Rear_Samples Then
                                 'calibrator needs to switch to front terminals
                                 calibrator.DMM_Reading_List.Clear()
                                 calibrator.DMM_Reading_List.TrimExcess()

@@ -138,7 +138,7 @@ Partial Public Class MainForm
                     ' For resistance ranges the mode text is replaced entirely by the test
                     ' current. For example, 0.0001 A shows as 100µA and 0.002 A as 2mA. A current
                     ' of 0 keeps the mode text.
-                    If CalibratorLimits.ohmsTestCurrent(calibrator.DMM_Range) < 0.001 Then
+                    If CalibratorLimits.ohmsTestCurrent(calibrator.DMM_Range) < 0.001 And CalibratorLimits.ohmsTestCurrent(calibrator.DMM_Range) <> 0 Then
                         LabelMode.Text = File_io.translate("Test Current ") & CType(CalibratorLimits.ohmsTestCurrent(calibrator.DMM_Range) * 1000000, String) & "µA"
                     Else
                         If CalibratorLimits.ohmsTestCurrent(calibrator.DMM_Range) <> 0 Then

@@ -10,6 +10,7 @@ Imports System.Threading
 Module Instrument
 
     Private link As FileStream
+    Private output As FileStream
     Private ReadOnly gate As New Object
     Private model As String = "8104"
     Private value As Double = 0
@@ -29,7 +30,10 @@ Module Instrument
 
     Sub Main(ByVal args() As String)
         If args.Length > 1 Then model = args(1)
-        link = New FileStream(args(0), FileMode.Open, FileAccess.ReadWrite, FileShare.ReadWrite, 1)
+        ' Reading and writing go through their own streams: a write on the reading stream drops
+        ' the bytes it has read ahead, such as the start of the command after a "U".
+        link = New FileStream(args(0), FileMode.Open, FileAccess.Read, FileShare.ReadWrite, 1)
+        output = New FileStream(args(0), FileMode.Open, FileAccess.Write, FileShare.ReadWrite, 1)
         Dim reader As New Thread(AddressOf ReadLink)
         reader.IsBackground = True
         reader.Start()
@@ -77,8 +81,8 @@ Module Instrument
     Private Sub Send(ByVal message As String)
         Dim bytes() As Byte = Text.Encoding.UTF8.GetBytes(message & vbCr)
         SyncLock gate
-            link.Write(bytes, 0, bytes.Length)
-            link.Flush()
+            output.Write(bytes, 0, bytes.Length)
+            output.Flush()
         End SyncLock
     End Sub
 
