@@ -61,15 +61,18 @@ Public Class FunctionTests
     Public Sub EightDigitsEntryOfTheResolutionMenuSendsEightDigits()
         Harness.Instrument("key 12")
         Harness.WaitFor(Function() Application.OpenForms.OfType(Of FormMenu)().Any(), 10, "the menu")
-        OnMenu("SetMenuPage", FormMenu.menuPages.SettingsMenu_Resolution)
-        OnMenu("SetMenuSelection", 5)
-        OnMenu("panelFunctions_Click", Nothing, EventArgs.Empty)
-        Harness.WaitFor(Function() CType(Harness.Field(Harness.Main, "calibrator"), Calibrator.Calibrator).DMM_Digits = 8, 10, "8 digits")
-        OnMenu("SetMenuPage", FormMenu.menuPages.SettingsMenu_Resolution)
-        OnMenu("SetMenuSelection", 3)
-        OnMenu("panelFunctions_Click", Nothing, EventArgs.Empty)
-        OnMenu("exit_to_main_screen")
-        Harness.WaitFor(Function() Harness.Text("LabelInfoDigit") = "6 DIGITS" And Not Application.OpenForms.OfType(Of FormMenu)().Any(), 10, "6 digits on the main screen")
+        Try
+            OnMenu("SetMenuPage", FormMenu.menuPages.SettingsMenu_Resolution)
+            OnMenu("SetMenuSelection", 5)
+            OnMenu("panelFunctions_Click", Nothing, EventArgs.Empty)
+            Harness.WaitFor(Function() CType(Harness.Field(Harness.Main, "calibrator"), Calibrator.Calibrator).DMM_Digits = 8, 10, "8 digits")
+        Finally
+            OnMenu("SetMenuPage", FormMenu.menuPages.SettingsMenu_Resolution)
+            OnMenu("SetMenuSelection", 3)
+            OnMenu("panelFunctions_Click", Nothing, EventArgs.Empty)
+            OnMenu("exit_to_main_screen")
+            Harness.WaitFor(Function() Harness.Text("LabelInfoDigit") = "6 DIGITS" And Not Application.OpenForms.OfType(Of FormMenu)().Any(), 10, "6 digits on the main screen")
+        End Try
     End Sub
 
     <Test>
