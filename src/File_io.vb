@@ -1,4 +1,4 @@
-Imports System.IO
+﻿Imports System.IO
 
 ''' <summary>
 ''' Shared helpers that keep the meter's settings as small text files under
@@ -493,9 +493,15 @@ Public Class File_io
     End Sub
 
     ''' <summary>
-    ''' Returns the text unchanged. Every message passed through it is shown as written.
+    ''' Returns the text after ";" of the loaded translation line whose text before ";" is tword,
+    ''' or tword itself when no language is loaded or no line matches.
     ''' </summary>
     Public Shared Function translate(ByVal tword As String) As String
+        If Settings.TranslationData IsNot Nothing Then
+            For Each line As String In Settings.TranslationData
+                If line IsNot Nothing AndAlso Split(line, ";")(0) = tword Then Return Split(line, ";")(1)
+            Next
+        End If
         Return tword
     End Function
 
@@ -550,6 +556,16 @@ Public Class File_io
     End Sub
 
     Public Shared Sub loadlanguages()
+        ' ENGLISH first, then each .dmmlang file in LangPath in upper case without its extension,
+        ' as showFiles lists languages; the language page has room for seven.
+        Dim index As Integer = 0
+        ReDim Settings.language_list(6)
+        Settings.language_list(0) = "ENGLISH"
+        For Each path As String In IO.Directory.GetFiles(Settings.LangPath, "*.dmmlang")
+            index = index + 1
+            If index > 6 Then Exit For
+            Settings.language_list(index) = UCase(IO.Path.GetFileNameWithoutExtension(path))
+        Next
     End Sub
 
     Public Shared Sub load_activation_data()
@@ -575,7 +591,10 @@ Public Class File_io
                 End If
                 objReader.Close()
             Else
+                ' The evaluation starts today and its lock date is stored, so later starts count
+                ' from it.
                 Settings.activation_set_default_data()
+                save_activation_data()
             End If
 
         Catch ex As Exception

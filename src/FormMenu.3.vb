@@ -42,11 +42,11 @@ Partial Public Class FormMenu
                             get_password()
                         End If
                     Case 3
-                        ' The action depends on the button's current caption. Any caption other
-                        ' than exactly "SERVICE" or "UNLOCK" does nothing.
-                        If menuButtons(3).Text = "SERVICE" Then
+                        ' The action depends on the button's current caption, "SERVICE" or
+                        ' "UNLOCK" in the chosen language. Any other caption does nothing.
+                        If menuButtons(3).Text = translate("SERVICE") Then
                             SetMenuPage(menuPages.ServiceMenu)
-                        ElseIf menuButtons(3).Text = "UNLOCK" Then
+                        ElseIf menuButtons(3).Text = translate("UNLOCK") Then
                             perform_unlock()
                         End If
                     Case 4
