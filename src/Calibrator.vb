@@ -2660,7 +2660,7 @@ Public Class Calibrator
       If System.IO.File.Exists(SettingsFlashPath + "\10MRDividerValue.dat") Then
         ' The 10 MΩ divider value is saved beside the factors under the same name with
         ' "100MRCal" added.
-        IO.File.Copy(SettingsFlashPath + "\10MRDividerValue.dat", calBackupPath + "\" + file_name + "100MRCal" + calBackupExtension)
+        IO.File.Copy(SettingsFlashPath + "\10MRDividerValue.dat", calBackupPath + "\" + file_name + "100MRCal" + calBackupExtension, True)
       End If
 
       FormMessage.ShowAutoCloseMessage("Backup complete successfully", 2.0, True, 600, 80)

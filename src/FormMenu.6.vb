@@ -246,10 +246,12 @@ Partial Public Class FormMenu
             If Not IO.Directory.Exists(Settings.LangPath) Then
                 IO.Directory.CreateDirectory(Settings.LangPath)
             End If
-            files = IO.Directory.GetFiles(Settings.LangPath, "*.dmmlang")
-            For Each fileName In files
-                If File.Exists(fileName) Then File.Delete(fileName)
-            Next
+            If DeleteFiles Then
+                files = IO.Directory.GetFiles(Settings.LangPath, "*.dmmlang")
+                For Each fileName In files
+                    If File.Exists(fileName) Then File.Delete(fileName)
+                Next
+            End If
             files = IO.Directory.GetFiles(sourceDIR, "*.dmmlang")
             For Each fileName In files
                 fileinfo = New FileInfo(fileName)
@@ -289,10 +291,12 @@ Partial Public Class FormMenu
                 If File.Exists(fileName) Then File.Copy(fileName, Settings.SpecUncertPath + "\" + fileinfo.Name, True)
                 newfiles = True
             Next
-            files = IO.Directory.GetFiles(Settings.SpecUncertPath, "*.uncert") 'Delete existing *.uncert files
-            For Each fileName In files
-                If File.Exists(fileName) Then File.Delete(fileName)
-            Next
+            If DeleteFiles Then
+                files = IO.Directory.GetFiles(Settings.SpecUncertPath, "*.uncert") 'Delete existing *.uncert files
+                For Each fileName In files
+                    If File.Exists(fileName) Then File.Delete(fileName)
+                Next
+            End If
             files = IO.Directory.GetFiles(sourceDIR, "*.uncert")
             For Each fileName In files
                 fileinfo = New FileInfo(fileName)
