@@ -15,6 +15,7 @@ Partial Public Class FormMenu
 
     Sub exit_to_main_screen()
         Settings.Stored_Passcode = ""
+        Settings.NumberEntryMode = False
         Me.Close()
     End Sub
 

@@ -253,6 +253,7 @@ Partial Public Class FormMenu
                             ' Chr(13) separates the lines of the information panel. The panel
                             ' stays open until OK is pressed, because of the inst_info button set.
                             LabelUpdate.Text = "Model : " & Settings.ModelNumber & Chr(13)
+                            LabelUpdate.Text &= "Serial Number : " & Settings.SerialNumber & " | Options : " & calibrator.getOptions() & Chr(13)
                             LabelUpdate.Text &= "UI Version : " & Settings.versionNumber & " | Firmware Version : " & Settings.PIC_VersionMajor.ToString & "." & Settings.PIC_VersionMinor.ToString & Chr(13)
                             LabelUpdate.Text &= "System Time : " & Program.GetTime() & " | System Date [dd/mm/yy] : " & Program.GetDatestring_dd_mm_yy() & Chr(13)
                             If Settings.DMM_locked = False Then
