@@ -1,4 +1,4 @@
-﻿Imports System.IO
+Imports System.IO
 
 ''' <summary>
 ''' Shared helpers that keep the meter's settings as small text files under
