@@ -1578,6 +1578,7 @@ Public Class Calibrator
         End If
       Else
         set_frequency_mode(False)
+        Me.Frequency_Mode = False
       End If
     Catch ex As Exception
       FormMessage.ShowAutoCloseMessage("Range setting error", 1.0, True, 600, 80)

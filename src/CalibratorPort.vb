@@ -80,23 +80,21 @@ Public Class CalibratorPort
             Return
         Else
             Try
-                ' Chunks build up until one ends in CR or LF. Then every CR and LF is stripped and
-                ' the joined text goes out as a single command.
+                ' Chunks build up in readingbuffer. Each complete line, ended by CR or LF, goes out
+                ' as its own command; an unfinished tail stays for the next chunk.
                 If (showmsg) Then
                     Dim count As Int32 = port.BytesToRead
                     Dim buff((count) - 1) As Char
                     Dim c As Int32 = port.Read(buff, 0, count)
-                    readingbuffer = readingbuffer & New [String](buff)
+                    readingbuffer = readingbuffer & New [String](buff, 0, c)
 
-                    Dim q As Char = readingbuffer.Chars(readingbuffer.Length - 1)
-                    If q = vbCr Or q = vbLf Then
-                        readingbuffer = readingbuffer.Replace(vbCr, "")
-                        readingbuffer = readingbuffer.Replace(vbLf, "")
-                        If Not readingbuffer = "" Then
-                            serialHandler.SerialCommand(readingbuffer)
-                            readingbuffer = ""
+                    Dim lines() As String = readingbuffer.Split(New Char() {vbCr, vbLf})
+                    readingbuffer = lines(lines.Length - 1)
+                    For i As Integer = 0 To lines.Length - 2
+                        If Not lines(i) = "" Then
+                            serialHandler.SerialCommand(lines(i))
                         End If
-                    End If
+                    Next
                     Return
                 End If
                 ' A timeout or closed port here is swallowed by the catches below, and the event

@@ -19,10 +19,10 @@ Partial Public Class MainForm
                 If UCase(rx_data).Contains("SYSTEM:EMULATION") Then
                     If UCase(rx_data).Contains("?") Then
                         Select Case Calibrator.RemoteCommandMode
-                            Case RCMODE_8100 : calibrator_remote.send_command("81XX" & vbCrLf, True)
-                            Case RCMODE_3458A : calibrator_remote.send_command("3458A" & vbCrLf, True)
-                            Case RCMODE_8508A : calibrator_remote.send_command("8508A" & vbCrLf, True)
-                            Case RCMODE_1281 : calibrator_remote.send_command("1281" & vbCrLf, True)
+                            Case RCMODE_8100 : calibrator_remote.send_command("81XX" & vbCrLf, False)
+                            Case RCMODE_3458A : calibrator_remote.send_command("3458A" & vbCrLf, False)
+                            Case RCMODE_8508A : calibrator_remote.send_command("8508A" & vbCrLf, False)
+                            Case RCMODE_1281 : calibrator_remote.send_command("1281" & vbCrLf, False)
                         End Select
                     Else
                         Select Case True
@@ -43,7 +43,7 @@ Partial Public Class MainForm
                 End If
 
                 Select Case Calibrator.RemoteCommandMode
-                    Case RCMODE_8100 'Modes other than 3458A
+                    Case RCMODE_8100, RCMODE_8508A, RCMODE_1281 'Modes other than 3458A
                         If UCase(rx_data) = "READ?" Then 'The rest of the code after the ? is irrelevant, even in original 8100 code
                             trigger_remote_reading = True
                         ElseIf rx_data.IndexOf("a") = 0 Then 'answer the controller Query
@@ -87,10 +87,10 @@ Partial Public Class MainForm
                         ElseIf (rx_data = "n") Then ' transmit the reading type ID
                             If (calibrator.Calibration_Mode = True) Then
                                 calibrator.send_command("n", True)
-                                calibrator_remote.send_command("*0", True)
+                                calibrator_remote.send_command("*0", False)
                             Else ' set the uart to clear or null
                                 set_clear_null(False)
-                                calibrator_remote.send_command("*0", True)
+                                calibrator_remote.send_command("*0", False)
                             End If
                         ElseIf (rx_data = "N") Then
                             set_clear_null(True)
@@ -266,7 +266,7 @@ Partial Public Class MainForm
                             Else ' handle this as a set range command
                                 If UCase(rx_data).Contains("RANG") Then
                                     Select Case (True) ' different format of range
-                                        Case (UCase(rx_data).Contains("XCURRRENT:AC")) Or (UCase(rx_data).Contains("XCURR:AC"))
+                                        Case (UCase(rx_data).Contains("XCURRENT:AC")) Or (UCase(rx_data).Contains("XCURR:AC"))
                                             calibrator.DMM_Range = 19
                                         Case (UCase(rx_data).Contains("XCURR")) Or (UCase(rx_data).Contains("XCURRENT")) Or (UCase(rx_data).Contains("XCURR:DC")) Or (UCase(rx_data).Contains("XCURRENT:DC"))
                                             calibrator.DMM_Range = 2
@@ -534,7 +534,7 @@ Partial Public Class MainForm
                         ElseIf UCase(rx_data).Contains("FUNC:") Or UCase(rx_data).Contains("FUNCTION:") Then ' set the output function type
                             If UCase(rx_data).Contains("FUNC") Then ' search for the function command
                                 Select Case True
-                                    Case (UCase(rx_data).Contains("XCURRRENT:AC")) Or (UCase(rx_data).Contains("XCURR:AC")) ' Commands to turn the calibrator into shunt mode
+                                    Case (UCase(rx_data).Contains("XCURRENT:AC")) Or (UCase(rx_data).Contains("XCURR:AC")) ' Commands to turn the calibrator into shunt mode
                                         calibrator.set_range(19)
                                         selected_function = RemoteFunctions.Shunt_Mode_AC
                                         Shunt_Mode = True
@@ -645,7 +645,7 @@ Partial Public Class MainForm
                                     calibrator_remote.send_command(active_prt_probe, False)
                                 Else
                                     Dim myPROBE As String = rx_data.Substring(rx_data.LastIndexOf(" "))
-                                    If (CInt(myPROBE) >= 0 And CInt(myPROBE) < 11) Then active_prt_probe = myPROBE
+                                    If (CInt(myPROBE) >= 0 And CInt(myPROBE) < 7) Then active_prt_probe = myPROBE
                                 End If
                             ElseIf UCase(rx_data).Contains("UNIT") Then 'Get or Set unit
                                 Dim myUnit As String = Trim(UCase(rx_data).Substring(rx_data.LastIndexOf(" ")))
@@ -707,7 +707,7 @@ Partial Public Class MainForm
                                 calibrator.send_command(e.value, True)
                                 calibrator_remote.send_command("*0", False)
                             Else
-                                FormMessage.ShowAutoCloseMessage("Unrecognised Command - " + rx_data, 1, False, 600, 80)
+                                calibrator_remote.send_command("*0", False)
                             End If
 
                         End If ' end of if
@@ -769,7 +769,7 @@ Partial Public Class MainForm
                                     calibrator.set_range(71)
                                 Case UCase(rx_data).Contains("FREQ") ' FRequency 
                                     If Not isACRange(calibrator.DMM_Range) Then calibrator.set_range(20)
-                                    If calibrator.Frequency_Mode = False Then calibrator.set_frequency_mode(1)
+                                    If calibrator.Frequency_Mode = False Then calibrator.set_frequency_remote(True)
                             End Select
                         End If
                         ' Do nothing in 3458A mode as the rest of the commands have to be ignored

@@ -59,8 +59,8 @@ Module Instrument
         Return value
     End Function
 
+    ' dP only changes how the frequency is measured (the panel shows it in Hz in either mode).
     Private Function ShownFrequency() As Double
-        If period And frequency > 0 Then Return 1 / frequency
         Return frequency
     End Function
 
@@ -91,8 +91,11 @@ Module Instrument
 
     Private Sub ReadLink()
         Dim line As New Text.StringBuilder
+        ' A stream of its own: Mono's FileStream buffers 8 bytes even at buffer size 1, and a
+        ' write on the same stream throws away what it had read ahead.
+        Dim input As New FileStream(link.Name, FileMode.Open, FileAccess.Read, FileShare.ReadWrite, 1)
         Do
-            Dim b As Integer = link.ReadByte()
+            Dim b As Integer = input.ReadByte()
             If b < 0 Then Thread.Sleep(10) : Continue Do
             If b = 13 Or b = 10 Then
                 If line.Length > 0 Then Answer(line.ToString().Trim())
