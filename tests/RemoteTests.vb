@@ -1,0 +1,87 @@
+''' <summary>J15 remote control with the 81XX set, as a controlling PC drives it through the remote link.</summary>
+<TestFixture>
+Public Class RemoteTests
+
+    ''' <summary>Writes a command and gives the first line answered, or Nothing.</summary>
+    Friend Shared Function Ask(ByVal command As String, Optional ByVal seconds As Double = 5) As String
+        Harness.RemoteClear()
+        Harness.RemoteWrite(command)
+        Return Harness.RemoteReadLine(seconds)
+    End Function
+
+    Friend Shared Function Meter() As Calibrator.Calibrator
+        Return DirectCast(Harness.Field(Harness.Main, "calibrator"), Calibrator.Calibrator)
+    End Function
+
+    ''' <summary>LOCAL on the remote page, then the DCV key and the 10 V range, as a user takes the panel back.</summary>
+    Friend Shared Sub BackToLocal()
+        ' A command whose answer is already out may still be running (sending pumps the screen's
+        ' messages) and sets remote mode again as it ends, so LOCAL is pressed until it holds.
+        Harness.WaitFor(Function()
+                            If Meter().remoteMode Then Harness.ClickSoftKey(6)
+                            Threading.Thread.Sleep(500)
+                            Return Not Meter().remoteMode And Not Harness.OnUi(Function() DirectCast(Harness.Field(Harness.Main, "LabelRemoteStatus"), Control).Visible)
+                        End Function, 10, "local mode")
+        Harness.Instrument("key 25")
+        Harness.WaitFor(Function() Harness.Field(Harness.Main, "menuPage").ToString() = "DCV", 10, "the DCV page")
+        Harness.ClickSoftKey(3)
+        Harness.WaitFor(Function() Harness.Text("labelRange").Contains("10V DC"), 10, "the 10 V range")
+        Harness.RemoteClear()
+    End Sub
+
+    <Test>
+    Public Sub AnswersQueriesAndSendsSettingsToTheInstrument()
+        Harness.Instrument("value 1.5")
+        Harness.WaitFor(Function() Harness.Text("LabelReading").Contains("1.500,00"), 10, "the reading")
+        Assert.That(Ask("*IDN?"), Does.StartWith("CYVONIA,8104,SN00001,"))
+        Harness.WaitFor(Function() Harness.OnUi(Function() DirectCast(Harness.Field(Harness.Main, "LabelRemoteStatus"), Control).Visible), 10, "REMOTE on the panel")
+        Assert.AreEqual("1.5E0", Ask("READ?"))
+        Harness.RemoteWrite("FUNC:ACV")
+        Harness.WaitFor(Function() Meter().DMM_Range = 22, 10, "the instrument on range 22")
+        Assert.AreEqual("ACV 1.0E+3", Ask("RANG?"))
+        BackToLocal()
+    End Sub
+
+    <Test>
+    Public Sub CommandsWrittenTogetherAreEachCarriedOut()
+        Harness.RemoteClear()
+        Harness.RemoteWrite("ROUT:TERM?" & vbCrLf & "*IDN?")
+        Assert.AreEqual("FRONT", Harness.RemoteReadLine())
+        Assert.That(Harness.RemoteReadLine(), Does.StartWith("CYVONIA,"))
+        BackToLocal()
+    End Sub
+
+    <Test>
+    Public Sub CommandsThePanelCarriesOutAreAnsweredWithStarZero()
+        Harness.Instrument("value 1.5")
+        Harness.WaitFor(Function() Harness.Text("LabelReading").Contains("1.500,00"), 10, "the reading")
+        Assert.AreEqual("*0", Ask("CALC:NULL"))
+        Assert.AreNotEqual(0.0, Settings.null_settings(3, 0, 0))
+        Assert.AreEqual("*0", Ask("CALC:NULL CLEAR"))
+        Assert.AreEqual(0.0, Settings.null_settings(3, 0, 0))
+        BackToLocal()
+    End Sub
+
+    <Test>
+    Public Sub XcurrentAcSelectsTheAcShunt()
+        Harness.RemoteWrite("FUNC:XCURRENT:AC")
+        Harness.WaitFor(Function() Meter().DMM_Range = 19, 10, "the instrument on range 19")
+        Assert.AreEqual("XCURR AC 1.0E+0", Ask("RANG?"))
+        Harness.RemoteWrite("FUNC:DCV")
+        Harness.WaitFor(Function() Meter().DMM_Range = 5 And Not Settings.Shunt_Mode, 10, "DCV again")
+        BackToLocal()
+    End Sub
+
+    <Test>
+    Public Sub RtdProbeTakesOnlyTheProbesThereAre()
+        Assert.AreEqual("0", Ask("RTD:PROB?"))
+        Harness.RemoteWrite("RTD:PROB 7")
+        Assert.AreEqual("0", Ask("RTD:PROB?"))
+        Harness.RemoteWrite("RTD:PROB 6")
+        Assert.AreEqual("6", Ask("RTD:PROB?"))
+        Harness.RemoteWrite("RTD:PROB 0")
+        Assert.AreEqual("0", Ask("RTD:PROB?"))
+        BackToLocal()
+    End Sub
+
+End Class
