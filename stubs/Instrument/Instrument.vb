@@ -95,11 +95,8 @@ Module Instrument
 
     Private Sub ReadLink()
         Dim line As New Text.StringBuilder
-        ' A stream of its own: Mono's FileStream buffers 8 bytes even at buffer size 1, and a
-        ' write on the same stream throws away what it had read ahead.
-        Dim input As New FileStream(link.Name, FileMode.Open, FileAccess.Read, FileShare.ReadWrite, 1)
         Do
-            Dim b As Integer = input.ReadByte()
+            Dim b As Integer = link.ReadByte()
             If b < 0 Then Thread.Sleep(10) : Continue Do
             If b = 13 Or b = 10 Then
                 If line.Length > 0 Then Answer(line.ToString().Trim())
