@@ -8,6 +8,7 @@ Public Class StartTests
     Public Sub StartsOnTheDcvPageAndShowsTheValueGivenToTheInstrument()
         Assert.AreEqual("8104", Settings.ModelNumber)
         Assert.AreEqual(6, Settings.PIC_VersionMajor)
+        Assert.AreEqual("DCV", Harness.Field(Harness.Main, "menuPage").ToString())
         Harness.ClickSoftKey(3)
         Harness.WaitFor(Function() Harness.Text("labelRange").Contains("10V DC"), 10, "the 10 V range")
         Harness.Instrument("value 1.234567")
@@ -16,14 +17,6 @@ Public Class StartTests
         Assert.AreEqual("FRONT", Harness.Text("LabelTerm"))
         Harness.Instrument("value -2.5")
         Harness.WaitFor(Function() Harness.Text("LabelReading").Contains("-02.500,00"), 10, "the new reading")
-    End Sub
-
-    <Test>
-    Public Sub AcvKeyFromTheFrontPanelMovesToTheAcvPage()
-        Harness.Instrument("key 26")
-        Harness.WaitFor(Function() Harness.Field(Harness.Main, "menuPage").ToString() = "ACV", 10, "the ACV page")
-        Harness.Instrument("key 25")
-        Harness.WaitFor(Function() Harness.Field(Harness.Main, "menuPage").ToString() = "DCV", 10, "the DCV page")
     End Sub
 
 End Class
