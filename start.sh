@@ -13,6 +13,7 @@ if [ ! -f $app/Calibrator.exe ] || [ ! -f $inst ] || [ -n "$(find src stubs -new
   dotnet build src/Calibrator.vbproj -nologo -v q -clp:ErrorsOnly && dotnet build stubs/Instrument/Instrument.vbproj -nologo -v q -clp:ErrorsOnly || exit 1
 fi
 mkdir -p /NANDFlash/Settings /NANDFlash/Languages /NANDFlash/SpecUncert /NANDFlash/CalBackup /NANDFlash/CalHistory /NANDFlash/Data /USBDisk run
+cp -n src/SpecUncert/8104_Specifications.spec /NANDFlash/SpecUncert/
 cd run
 rm -f COM6 COM6.dev COM2 REMOTE instrument
 pids=()

@@ -91,6 +91,7 @@ Partial Public Class FormMenu
     Private Sub FormSettings_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed
         RemoveHandler serialInput.UpdateEvent, AddressOf HandleSerialInputEvent
         TimerExit.Dispose()
+        TimerRemote.Dispose()
 
         ' Yes means the user chose to quit. Any other result, including the default No, counts as
         ' a plain close.

@@ -148,7 +148,7 @@ Partial Public Class FormMenu
             If newMenuPage = menuPages.SettingsMenu_Maths Then
                 For n = 0 To 4
                     If Settings.Maths_Settings(n, 0) <> "" Then
-                        If (n > 4) Then
+                        If (n > 2) Then
                             math_settings_list(n) = math_settings_list(n) & " [" & Settings.Maths_Settings(n, 0) & " Samples]"
                         Else
                             math_settings_list(n) = math_settings_list(n) & " [VALUE = " & Settings.Maths_Settings(n, 0) & "]"
@@ -205,9 +205,9 @@ Partial Public Class FormMenu
             prt_termianl_list = New List(Of String)(New String() {"", "", ""})
             prt_termianl_list(0) = "FRONT TERMINALS"
             prt_termianl_list(1) = "REAR TERMINALS"
-            prt_termianl_list(2) = ""
+            prt_termianl_list(2) = "SCANNER "
             ' A channel "1" to "10" marks the third entry and shows the channel, so "5" gives "»
-            ' [5]". Any other value not listed marks the front terminals.
+            ' SCANNER [5]". Any other value not listed marks the front terminals.
             Select Case Temperature.Probe_Config_Data(4, Temperature.active_prt_probe)
                 Case "F"
                     prt_termianl_list(0) = "» " & prt_termianl_list(0)
@@ -224,12 +224,12 @@ Partial Public Class FormMenu
             prt_enable_setup_list(0) = "2-WIRE"
             prt_enable_setup_list(1) = "3-WIRE"
             prt_enable_setup_list(2) = "4-WIRE"
-            ' Only "2", "3" and "4" mark a wiring entry.
+            ' Any value but "2" and "3" marks 4-WIRE, as the probe list reads it.
             Select Case Temperature.Probe_Config_Data(3, Temperature.active_prt_probe)
                 Case "2" : prt_enable_setup_list(0) = "» " & prt_enable_setup_list(0)
                 Case "3" : prt_enable_setup_list(1) = "» " & prt_enable_setup_list(1)
                 Case "4" : prt_enable_setup_list(2) = "» " & prt_enable_setup_list(2)
-                Case Else : prt_termianl_list(2) = "» " & prt_termianl_list(2)
+                Case Else : prt_enable_setup_list(2) = "» " & prt_enable_setup_list(2)
             End Select
 
             prt_ac_dc_setup_list = New List(Of String)(New String() {"", "", ""})

@@ -688,10 +688,12 @@ Partial Public Class MainForm
                 If previousMenuPage = menuPages.TC_CJ Then
                     Select Case button
                         Case 5
-                            ' Only Fahrenheit input is converted, through FtoC, before it is
+                            ' Fahrenheit and kelvin input are converted to °C before it is
                             ' stored.
                             If calibrator.TempUnits_Type = TempUnits.DEG_F Then
                                 calibrator.thermocouple_cj_temp = NumConv.FtoC(CDbl(value_String))
+                            ElseIf calibrator.TempUnits_Type = TempUnits.Kelvin Then
+                                calibrator.thermocouple_cj_temp = CDbl(value_String) - 273.15
                             Else
                                 calibrator.thermocouple_cj_temp = CDbl(value_String)
                             End If

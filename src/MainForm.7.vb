@@ -189,6 +189,12 @@ Partial Public Class MainForm
                 calculated_units = calibrator.getTempUnits()
 
             End If
+            ' The thermocouple temperature comes from the instrument in °C, as the cold junction
+            ' does, and is converted here for °F and K.
+            If CalibratorLimits.isThermocoupleRange(calibrator.DMM_Range) Then
+                If calibrator.TempUnits_Type = TempUnits.DEG_F Then calibrator.calculated_reading = CtoF(calibrator.calculated_reading)
+                If calibrator.TempUnits_Type = TempUnits.Kelvin Then calibrator.calculated_reading = CtoK(calibrator.calculated_reading)
+            End If
             ' Maths is applied before averaging, so every averaging list holds maths-applied
             ' values.
             If Maths_active() Then _
@@ -277,11 +283,11 @@ Partial Public Class MainForm
                     ' The AvB countdown at the top of the next call uses this value if Becker mode
                     ' has just been switched on.
                     average_max_count = CInt(Maths_Settings(3, 0))
-                    ' Only one entry is removed per sample. Example: with a count of 10, after the
-                    ' 11th sample from empty the list holds the last 10 readings.
+                    ' The oldest entries past the count are dropped. Example: with a count of 10,
+                    ' the list holds the last 10 readings, however long it was before.
                     If average_max_count > 0 Then
                         'average max count active...forget returned samples if average length > max count
-                        If calibrator.DMM_Reading_List.Count > average_max_count Then calibrator.DMM_Reading_List.RemoveAt(0)
+                        If calibrator.DMM_Reading_List.Count > average_max_count Then calibrator.DMM_Reading_List.RemoveRange(0, calibrator.DMM_Reading_List.Count - average_max_count)
                     End If
 
                 End If

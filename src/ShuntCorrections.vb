@@ -14,22 +14,22 @@ Friend Class ShuntCorrections
 
 
         Select Case frequency
-            Case 10 To 1000
+            Case Is <= 1000
                 ndx_low = 10
                 ndx_high = 1000
                 low_correction = Convert.ToDouble(Settings.Shunt_Data(selectedShunt, 5))
                 high_correction = Convert.ToDouble(Settings.Shunt_Data(selectedShunt, 6))
-            Case 1001 To 10000
+            Case Is <= 10000
                 ndx_low = 1001
                 ndx_high = 10000
                 low_correction = Convert.ToDouble(Settings.Shunt_Data(selectedShunt, 6))
                 high_correction = Convert.ToDouble(Settings.Shunt_Data(selectedShunt, 7))
-            Case 10001 To 30000
+            Case Is <= 30000
                 ndx_low = 10001
                 ndx_high = 30000
                 low_correction = Convert.ToDouble(Settings.Shunt_Data(selectedShunt, 7))
                 high_correction = Convert.ToDouble(Settings.Shunt_Data(selectedShunt, 8))
-            Case 30001 To 50000
+            Case Is <= 50000
                 ndx_low = 30001
                 ndx_high = 50000
                 low_correction = Convert.ToDouble(Settings.Shunt_Data(selectedShunt, 8))

@@ -214,8 +214,9 @@ Friend Class Specifications
                                 spec_value = Convert.ToDecimal(specificationarray(range, 10))
                         End Select
 
+                        ' A tolerance is a difference, so °F scales it by 1.8 without the 32 offset.
                         If tcUnits = TempUnits.DEG_F Then
-                            spec_value = Thermocouple.CtoF(Convert.ToDouble(spec_value))
+                            spec_value = spec_value * 9 / 5
                         End If
                         this_spec = this_spec & Math.Round(spec_value, 2)
                         If tcUnits = TempUnits.DEG_F Then
@@ -251,8 +252,9 @@ Friend Class Specifications
                         spec_value = spec_value * 1000
                         prefix_index = prefix_index - 1
                     ElseIf spec_value >= 1000000 Then
+                        ' A million or more moves two prefix steps up, so 25000000 becomes 25.
                         spec_value = spec_value / 1000000
-                        prefix_index = prefix_index + 1
+                        prefix_index = prefix_index + 2
                     ElseIf spec_value >= 1000 Then
                         ' Values from 1000 upward are scaled down and the prefix moves one step
                         ' up, so 2500 becomes 2.5.

@@ -23,6 +23,7 @@ Public Class Harness
         For Each d As String In {"/NANDFlash/Settings", "/NANDFlash/Languages", "/NANDFlash/SpecUncert", "/NANDFlash/CalBackup", "/NANDFlash/CalHistory", "/USBDisk", RunDir}
             Directory.CreateDirectory(d)
         Next
+        File.Copy(Path.Combine(Top, "src", "SpecUncert", "8104_Specifications.spec"), "/NANDFlash/SpecUncert/8104_Specifications.spec", True)
         For Each f As String In Directory.GetFiles("/NANDFlash/Settings")
             File.Delete(f)
         Next

@@ -1,0 +1,41 @@
+''' <summary>J7 maths, set on the MATHS page of the menu as a user does.</summary>
+<TestFixture>
+Public Class MathsTests
+
+    Private Shared Sub OpenMaths()
+        Key(11, Function() MainPage() = "config_general", "the config page")
+        Harness.ClickSoftKey(3)
+        Harness.WaitFor(Function() MenuPage() = "SettingsMenu_Maths", 10, "the maths page")
+    End Sub
+
+    ''' <summary>SET VALUE, the number, ENTER and SELECT for the highlighted entry.</summary>
+    Private Shared Sub SetAndSelect(ByVal entry As Integer, ByVal number As String, ByVal shown As String)
+        Choose(entry)
+        Key(2, Function() Menu().menuPageButton.ToString() = "data_entry", "the number entry")
+        Type(Menu(), number)
+        Key(3, Function() TextOf(Menu(), "Label" & entry).EndsWith(shown), shown)
+        Key(3, Function() TextOf(Menu(), "Label" & entry).StartsWith("» "), "entry " & entry & " on")
+    End Sub
+
+    <Test>
+    Public Sub MultiplyAndRollingAverageApplyToTheReadingAndAreSaved()
+        Harness.Instrument("value 1.5")
+        OpenMaths()
+        SetAndSelect(1, "2", "[VALUE = 2]")
+        SetAndSelect(4, "4", "[4 Samples]")
+        Key(4, Function() Menu() Is Nothing, "the menu closed")
+        Assert.AreEqual("2¦1", File_io.read_file("maths_settings"))
+        ' Four samples of 2.5 V come within about a second; the average must not hold older ones.
+        Harness.Instrument("value 2.5")
+        Harness.WaitFor(Function() Harness.Text("LabelReading").Contains("05.000,00"), 5, "2 × 2.5 V averaged")
+        OpenMaths()
+        Choose(1)
+        Key(3, Function() Settings.Maths_Settings(0, 1) = "0", "multiply off")
+        Choose(4)
+        Key(3, Function() Settings.Maths_Settings(3, 1) = "0", "average off")
+        Key(4, Function() Menu() Is Nothing, "the menu closed")
+        Harness.ClickSoftKey(6)
+        Harness.WaitFor(Function() MainPage() = "DCV", 10, "the DCV page")
+    End Sub
+
+End Class
