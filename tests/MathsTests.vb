@@ -20,6 +20,8 @@ Public Class MathsTests
     <Test>
     Public Sub MultiplyAndRollingAverageApplyToTheReadingAndAreSaved()
         Harness.Instrument("value 1.5")
+        Dim meter As Object = Harness.Field(Harness.Main, "calibrator")
+        Harness.WaitFor(Function() meter.DMM_Reading_List.Count > 20, 20, "readings gathered")
         OpenMaths()
         SetAndSelect(1, "2", "[VALUE = 2]")
         SetAndSelect(4, "4", "[4 Samples]")
