@@ -245,13 +245,6 @@ Public Class File_io
         Dim temp(1) As String
         Try
             If File.Exists(Settings.SettingsFlashPath & "\maths_settings.dat") Then
-                File.Delete(Settings.SettingsFlashPath & "\maths_settings.dat")
-            End If
-        Catch ex As Exception
-            FormMessage.ShowAutoCloseMessage("Error deleting Maths configuration", 1, True, 600, 80)
-        End Try
-        Try
-            If File.Exists(Settings.SettingsFlashPath & "\maths_settings.dat") Then
                 Dim objReader As System.IO.StreamReader = System.IO.File.OpenText(Settings.SettingsFlashPath & "\maths_settings.dat")
                 Dim counter As Integer = 0
                 ' Reads exactly seven lines, rows 0 to 6. A row whose line has no "¦" keeps its

@@ -40,4 +40,19 @@ Public Class MathsTests
         Harness.WaitFor(Function() MainPage() = "DCV", 10, "the DCV page")
     End Sub
 
+    <Test>
+    Public Sub SavedMathsAreLoadedAgainAtStart()
+        Dim row5 As String() = {Settings.Maths_Settings(5, 0), Settings.Maths_Settings(5, 1)}
+        Try
+            Settings.Maths_Settings(5, 0) = "3" : Settings.Maths_Settings(5, 1) = "1"
+            File_io.saveMathsSettings()
+            Settings.Maths_Settings(5, 0) = "" : Settings.Maths_Settings(5, 1) = "0"
+            File_io.loadMathsSettings()
+            Assert.AreEqual({"3", "1"}, {Settings.Maths_Settings(5, 0), Settings.Maths_Settings(5, 1)})
+        Finally
+            Settings.Maths_Settings(5, 0) = row5(0) : Settings.Maths_Settings(5, 1) = row5(1)
+            File_io.saveMathsSettings()
+        End Try
+    End Sub
+
 End Class
