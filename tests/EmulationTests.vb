@@ -2,6 +2,14 @@
 <TestFixture>
 Public Class EmulationTests
 
+    <TearDown>
+    Public Sub Restore()
+        Harness.Instrument("freq 0")
+        Harness.RemoteWrite("SYSTEM:EMULATION 81XX")
+        Harness.WaitFor(Function() Calibrator.Calibrator.RemoteCommandMode = 0, 10, "the 81XX mode")
+        RemoteTests.BackToLocal()
+    End Sub
+
     <Test>
     Public Sub SwitchesTo3458AAndAnswersItsCommands()
         Harness.RemoteWrite("SYSTEM:EMULATION 3458A")
@@ -9,7 +17,6 @@ Public Class EmulationTests
         Assert.AreEqual("AGILENT 3458A", RemoteTests.Ask("ID?"))
         Harness.RemoteWrite("SYSTEM:EMULATION 81XX")
         Assert.AreEqual("81XX", RemoteTests.Ask("SYSTEM:EMULATION?"))
-        RemoteTests.BackToLocal()
     End Sub
 
     <Test>
@@ -18,9 +25,6 @@ Public Class EmulationTests
             Harness.RemoteWrite("SYSTEM:EMULATION " & mode)
             Assert.That(RemoteTests.Ask("*IDN?"), Does.StartWith("CYVONIA,"), mode)
         Next
-        Harness.RemoteWrite("SYSTEM:EMULATION 81XX")
-        Assert.AreEqual("81XX", RemoteTests.Ask("SYSTEM:EMULATION?"))
-        RemoteTests.BackToLocal()
     End Sub
 
     <Test>
@@ -31,14 +35,11 @@ Public Class EmulationTests
         Harness.RemoteWrite("FUNC ACV")
         Harness.WaitFor(Function() RemoteTests.Meter().DMM_Range = 22, 10, "the instrument on range 22")
         Harness.RemoteWrite("FUNC FREQ")
+        Harness.WaitFor(Function() RemoteTests.Meter().Frequency_Mode, 10, "frequency mode")
         Assert.AreEqual("1.0E3", RemoteTests.Ask("TRIG SGL"))
         Harness.RemoteWrite("FUNC DCV")
         Harness.WaitFor(Function() RemoteTests.Meter().DMM_Range = 5, 10, "the instrument on range 5")
         Assert.AreEqual("1.5E0", RemoteTests.Ask("TRIG SGL"))
-        Harness.Instrument("freq 0")
-        Harness.RemoteWrite("SYSTEM:EMULATION 81XX")
-        Assert.AreEqual("81XX", RemoteTests.Ask("SYSTEM:EMULATION?"))
-        RemoteTests.BackToLocal()
     End Sub
 
 End Class

@@ -29,6 +29,11 @@ Public Class RemoteTests
         Harness.RemoteClear()
     End Sub
 
+    <TearDown>
+    Public Sub Restore()
+        BackToLocal()
+    End Sub
+
     <Test>
     Public Sub AnswersQueriesAndSendsSettingsToTheInstrument()
         Harness.Instrument("value 1.5")
@@ -39,7 +44,6 @@ Public Class RemoteTests
         Harness.RemoteWrite("FUNC:ACV")
         Harness.WaitFor(Function() Meter().DMM_Range = 22, 10, "the instrument on range 22")
         Assert.AreEqual("ACV 1.0E+3", Ask("RANG?"))
-        BackToLocal()
     End Sub
 
     <Test>
@@ -48,7 +52,6 @@ Public Class RemoteTests
         Harness.RemoteWrite("ROUT:TERM?" & vbCrLf & "*IDN?")
         Assert.AreEqual("FRONT", Harness.RemoteReadLine())
         Assert.That(Harness.RemoteReadLine(), Does.StartWith("CYVONIA,"))
-        BackToLocal()
     End Sub
 
     <Test>
@@ -59,17 +62,15 @@ Public Class RemoteTests
         Assert.AreNotEqual(0.0, Settings.null_settings(3, 0, 0))
         Assert.AreEqual("*0", Ask("CALC:NULL CLEAR"))
         Assert.AreEqual(0.0, Settings.null_settings(3, 0, 0))
-        BackToLocal()
     End Sub
 
     <Test>
     Public Sub XcurrentAcSelectsTheAcShunt()
         Harness.RemoteWrite("FUNC:XCURRENT:AC")
-        Harness.WaitFor(Function() Meter().DMM_Range = 19, 10, "the instrument on range 19")
+        Harness.WaitFor(Function() Meter().DMM_Range = 19 And Settings.Shunt_Mode, 10, "the AC shunt on range 19")
         Assert.AreEqual("XCURR AC 1.0E+0", Ask("RANG?"))
         Harness.RemoteWrite("FUNC:DCV")
         Harness.WaitFor(Function() Meter().DMM_Range = 5 And Not Settings.Shunt_Mode, 10, "DCV again")
-        BackToLocal()
     End Sub
 
     <Test>
@@ -81,7 +82,6 @@ Public Class RemoteTests
         Assert.AreEqual("6", Ask("RTD:PROB?"))
         Harness.RemoteWrite("RTD:PROB 0")
         Assert.AreEqual("0", Ask("RTD:PROB?"))
-        BackToLocal()
     End Sub
 
 End Class
