@@ -25,10 +25,7 @@ Public Class FunctionTests
         Harness.WaitFor(Function() Harness.Text("labelRange").Contains("4-WIRE"), 10, "4-wire ohms")
         Harness.Instrument("key 20")
         Harness.WaitFor(Function() Page().StartsWith("DCI"), 10, "a DCI page")
-        Harness.Instrument("key 25")
-        Harness.WaitFor(Function() Page() = "DCV", 10, "the DCV page")
-        Harness.ClickSoftKey(3)
-        Harness.WaitFor(Function() Harness.Text("labelRange").Contains("10V DC"), 10, "the 10 V range")
+        Harness.BackToDcv10V()
     End Sub
 
     <Test>

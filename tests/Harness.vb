@@ -112,6 +112,14 @@ Public Class Harness
         OnUi(Function() GetType(Control).GetMethod("OnClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(DirectCast(Field(Main, "menuButtons"), Control())(n), {EventArgs.Empty}))
     End Sub
 
+    ''' <summary>The DCV key and the 10 V soft key, as each test leaves the panel.</summary>
+    Public Shared Sub BackToDcv10V()
+        Instrument("key 25")
+        WaitFor(Function() Field(Main, "menuPage").ToString() = "DCV", 10, "the DCV page")
+        ClickSoftKey(3)
+        WaitFor(Function() Text("labelRange").Contains("10V DC"), 10, "the 10 V range")
+    End Sub
+
     ''' <summary>The text of a private control of the main screen, read on its thread.</summary>
     Public Shared Function Text(ByVal control As String) As String
         Return OnUi(Function() DirectCast(Field(Main, control), Control).Text)

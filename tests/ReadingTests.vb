@@ -20,10 +20,7 @@ Public Class ReadingTests
         Finally
             Harness.Instrument("freq 0")
             Harness.Instrument("value 0")
-            Harness.Instrument("key 25")
-            Harness.WaitFor(Function() Harness.Field(Harness.Main, "menuPage").ToString() = "DCV", 10, "the DCV page")
-            Harness.ClickSoftKey(3)
-            Harness.WaitFor(Function() Harness.Text("labelRange").Contains("10V DC"), 10, "the 10 V range")
+            Harness.BackToDcv10V()
         End Try
     End Sub
 

@@ -22,10 +22,7 @@ Public Class RemoteTests
                             Threading.Thread.Sleep(500)
                             Return Not Meter().remoteMode And Not Harness.OnUi(Function() DirectCast(Harness.Field(Harness.Main, "LabelRemoteStatus"), Control).Visible)
                         End Function, 10, "local mode")
-        Harness.Instrument("key 25")
-        Harness.WaitFor(Function() Harness.Field(Harness.Main, "menuPage").ToString() = "DCV", 10, "the DCV page")
-        Harness.ClickSoftKey(3)
-        Harness.WaitFor(Function() Harness.Text("labelRange").Contains("10V DC"), 10, "the 10 V range")
+        Harness.BackToDcv10V()
         Harness.RemoteClear()
     End Sub
 

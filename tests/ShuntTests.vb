@@ -34,9 +34,7 @@ Public Class ShuntTests
         Settings.Shunt_Data(0, 6) = "0"
         File_io.saveShuntData()
         Harness.Instrument("freq 0")
-        Key(25, Function() MainPage() = "DCV", "the DCV page")
-        Harness.ClickSoftKey(3)
-        Harness.WaitFor(Function() Harness.Text("labelRange").Contains("10V DC"), 10, "the 10 V range")
+        Harness.BackToDcv10V()
     End Sub
 
     <Test>

@@ -30,9 +30,7 @@ Public Class TemperatureTests
         Harness.WaitFor(Function() Unit().ToString() = "DEG_C", 10, "°C again")
         meter.thermocouple_auto_cj = auto
         meter.thermocouple_cj_temp = cj
-        Key(25, Function() MainPage() = "DCV", "the DCV page")
-        Harness.ClickSoftKey(3)
-        Harness.WaitFor(Function() Harness.Text("labelRange").Contains("10V DC"), 10, "the 10 V range")
+        Harness.BackToDcv10V()
     End Sub
 
     <Test>
@@ -60,9 +58,7 @@ Public Class TemperatureTests
         Key(19, Function() MainPage() = "config_terminals", "the terminals page")
         Harness.ClickSoftKey(0)
         Harness.WaitFor(Function() Harness.Text("LabelTerm") = "FRONT", 10, "front terminals")
-        Key(25, Function() MainPage() = "DCV", "the DCV page")
-        Harness.ClickSoftKey(3)
-        Harness.WaitFor(Function() Harness.Text("labelRange").Contains("10V DC"), 10, "the 10 V range")
+        Harness.BackToDcv10V()
     End Sub
 
 End Class
