@@ -149,19 +149,9 @@ Public Class Harness
     Private Shared remoteLines As New Concurrent.BlockingCollection(Of String)
 
     Private Shared Sub ReadRemote()
-        Dim line As New System.Text.StringBuilder
         ' A stream of its own: Mono's FileStream buffers 8 bytes even at buffer size 1, and a
         ' write on the same stream throws away what it had read ahead.
         Dim input As New FileStream(remote.Name, FileMode.Open, FileAccess.Read, FileShare.ReadWrite, 1)
-        Do
-            Dim b As Integer = input.ReadByte()
-            If b < 0 Then Thread.Sleep(10) : Continue Do
-            If b = 13 Or b = 10 Then
-                If line.Length > 0 Then remoteLines.Add(line.ToString())
-                line.Clear()
-            Else
-                line.Append(ChrW(b))
-            End If
-        Loop
+        Global.Instrument.Instrument.ReadLines(input, AddressOf remoteLines.Add)
     End Sub
 End Class

@@ -7,7 +7,7 @@ Imports System.Globalization
 Imports System.IO
 Imports System.Threading
 
-Module Instrument
+Public Module Instrument
 
     Private link As FileStream
     Private output As FileStream
@@ -94,12 +94,17 @@ Module Instrument
     End Sub
 
     Private Sub ReadLink()
+        ReadLines(link, Sub(line) Answer(line.Trim()))
+    End Sub
+
+    ''' <summary>Hands each non-empty line read from the source, ended by CR or LF, to handle.</summary>
+    Public Sub ReadLines(ByVal source As Stream, ByVal handle As Action(Of String))
         Dim line As New Text.StringBuilder
         Do
-            Dim b As Integer = link.ReadByte()
+            Dim b As Integer = source.ReadByte()
             If b < 0 Then Thread.Sleep(10) : Continue Do
             If b = 13 Or b = 10 Then
-                If line.Length > 0 Then Answer(line.ToString().Trim())
+                If line.Length > 0 Then handle(line.ToString())
                 line.Clear()
             Else
                 line.Append(ChrW(b))
