@@ -99,11 +99,15 @@ Public Class CalibratorPort
                 End If
                 ' A timeout or closed port here is swallowed by the catches below, and the event
                 ' simply ends.
-                serial_reply = port.ReadLine()
+                ' The line goes to the handler itself: send_string clears serial_reply meanwhile.
+                Dim line As String = port.ReadLine()
                 Dim thrd As New Thread(AddressOf processincoming)
-                thrd.Start()
+                ' In the background, so that a handler still waiting on the closed main form does
+                ' not keep the program from ending.
+                thrd.IsBackground = True
+                thrd.Start(line)
                 ' Join blocks the event thread until the handler returns, so replies are handled
-                ' one at a time and serial_reply is not overwritten mid-use.
+                ' one at a time.
                 thrd.Join()
             Catch s As InvalidOperationException
             Catch l As TimeoutException
@@ -112,8 +116,8 @@ Public Class CalibratorPort
         End If
     End Sub
 
-    Sub processincoming()
-        serialHandler.SerialCommand(serial_reply)
+    Sub processincoming(ByVal line As Object)
+        serialHandler.SerialCommand(CStr(line))
     End Sub
 
     Function send_string_and_readline(ByVal s As String) As String

@@ -646,7 +646,7 @@ Partial Public Class FormMenu
                                     ' The panel closes only when the address is accepted. The
                                     ' input and keypad buffer are cleared either way, ready for
                                     ' another attempt.
-                                    If calibrator_remote.set_gpib_address(CType(LabelInput.Text, Integer), True) Then
+                                    If calibrator.set_gpib_address(CType(LabelInput.Text, Integer), True) Then
                                         PanelInput.Visible = False
                                     End If
                                     LabelInput.Text = ""

@@ -622,6 +622,7 @@ Partial Public Class FormMenu
                             If calibrator.Calibration_Mode = True Then
                                 calibrator.Calibration_Mode = False
                                 calibrator.send_command("k0", True)
+                                SetMenuPage(menuPages.CalibrationMenu)
                                 FormMessage.ShowAutoCloseMessage("Calibration Mode Disabled", 1, True, 600, 80)
                             Else
                                 ' When SERVICE.TML is on the USB path, the temperature check below

@@ -652,6 +652,7 @@ Partial Class FormMenu
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
         Me.MaximizeBox = False
         Me.Name = "FormMenu"
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.Manual
         Me.Text = "FormMenu"
         Me.panelFunctions.ResumeLayout(False)
         Me.PanelInput.ResumeLayout(False)

@@ -151,6 +151,7 @@ Partial Class FormMessage
         Me.MaximizeBox = False
         Me.MinimizeBox = False
         Me.Name = "FormMessage"
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.Manual
         Me.Text = "FormMessage"
         Me.PanelButton.ResumeLayout(False)
         Me.ResumeLayout(False)

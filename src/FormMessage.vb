@@ -101,6 +101,7 @@ Public Class FormMessage
             ' until it closes it.
             F.Show()
             F.Refresh()
+            System.Windows.Forms.Application.DoEvents()
             If timeout_s > 2 Then
                 If Not ShowSeconds Then
                     ' Setup Wacht-sequence

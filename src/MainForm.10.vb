@@ -72,6 +72,11 @@ Partial Public Class MainForm
                         ElseIf rx_data = "v" Then ' fake output of voltage
                             calibrator.send_command(e.value, True)
                         ElseIf rx_data = "t" Then ' trigger a reading
+                            ' In manual trigger a new reading is taken first, as the TRIGGER soft key takes it.
+                            If calibrator.trigger_Mode = Calibrator.TriggerMode.Trigger_Manual Then
+                                calibrator.send_command("F" & calibrator.DMM_Filter, True)
+                                calibrator.get_next_reading = True
+                            End If
                             trigger_remote_reading = True
                         ElseIf UCase(rx_data) = "10MRCAL" Then ' 10 meg ohm range calibration
                             If (calibrator.Calibration_Mode = True) Then ' only do the calibration if we are in calibration mode 
@@ -140,7 +145,7 @@ Partial Public Class MainForm
                                 End Try
 
                             End If
-                        ElseIf UCase(rx_data).Contains("ROUT:") Or UCase(rx_data).Contains("ROUTE:") Then ' set the terminal mode
+                        ElseIf (UCase(rx_data).Contains("ROUT:") Or UCase(rx_data).Contains("ROUTE:")) And Not UCase(rx_data).Contains(":SIGN") Then ' set the terminal mode; the signal lines go to the FREQ branch
                             If (UCase(rx_data).Contains("TERM") Or UCase(rx_data).Contains("TERMINALS")) Then  ' Check for "Terminals"
                                 If (UCase(rx_data).Contains("?") = False) Then  ' if this is not a query
                                     If UCase(rx_data).Contains("FRON") Then ' Check for Front

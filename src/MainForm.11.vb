@@ -356,8 +356,8 @@ continue_after_prt_mode_quit_test:
 
                 ' One reply is sent per request and the flag is cleared. For example, the format
                 ' gives "1.2345E3" for 1234.5 and "1.2E-4" for 0.00012. The exponent sign appears
-                ' only when negative.
-                If trigger_remote_reading Then
+                ' only when negative. A reading triggered in manual mode is answered once it is taken.
+                If trigger_remote_reading And Not calibrator.get_next_reading Then
                     If calibrator.Frequency_Mode Then
                         calibrator_remote.send_command(Format(calibrator.DMM_Frequency, "0.0##############E-0#"), False)
                         trigger_remote_reading = False
@@ -532,7 +532,7 @@ continue_after_prt_mode_quit_test:
     Public Sub start_function_mode()
         If selected_function = RemoteFunctions.TC Then
             'Change TC Reference.
-            calibrator.set_tc_range("K", calibrator.thermocouple_cj_temp, calibrator.thermocouple_auto_cj)
+            calibrator.set_tc_range(calibrator.thermocouple_type, calibrator.thermocouple_cj_temp, calibrator.thermocouple_auto_cj)
 
         ElseIf selected_function = RemoteFunctions.PRT Then
             start_settings_mode(FormMenu.menuPages.PRT_Main)

@@ -955,6 +955,7 @@ Partial Public Class MainForm
         Me.MaximizeBox = False
         Me.MinimizeBox = False
         Me.Name = "MainForm"
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.Manual
         Me.panelDigits.ResumeLayout(False)
         Me.PanelMem.ResumeLayout(False)
         Me.Panel_Test_Data.ResumeLayout(False)

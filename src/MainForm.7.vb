@@ -191,12 +191,7 @@ Partial Public Class MainForm
                 calculated_units = calibrator.getTempUnits()
 
             End If
-            ' The thermocouple temperature comes from the instrument in °C, as the cold junction
-            ' does, and is converted here for °F and K.
-            If CalibratorLimits.isThermocoupleRange(calibrator.DMM_Range) Then
-                If calibrator.TempUnits_Type = TempUnits.DEG_F Then calibrator.calculated_reading = CtoF(calibrator.calculated_reading)
-                If calibrator.TempUnits_Type = TempUnits.Kelvin Then calibrator.calculated_reading = CtoK(calibrator.calculated_reading)
-            End If
+            calibrator.calculated_reading = ThermocoupleInShownUnits(calibrator.calculated_reading)
             ' Maths is applied before averaging, so every averaging list holds maths-applied
             ' values.
             If Maths_active() Then _
@@ -581,5 +576,16 @@ Partial Public Class MainForm
 
         End If
     End Sub
+
+    ''' <summary>
+    ''' The thermocouple temperature comes from the instrument in °C, as the cold junction does;
+    ''' this gives it in the units shown, °F or K.
+    ''' </summary>
+    Private Function ThermocoupleInShownUnits(ByVal value As Double) As Double
+        If Not CalibratorLimits.isThermocoupleRange(calibrator.DMM_Range) Then Return value
+        If calibrator.TempUnits_Type = TempUnits.DEG_F Then Return CtoF(value)
+        If calibrator.TempUnits_Type = TempUnits.Kelvin Then Return CtoK(value)
+        Return value
+    End Function
 
 End Class

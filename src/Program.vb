@@ -345,7 +345,17 @@ Structure SYSTEMTIME
             End If
             ' This blocks until MainForm closes, and only then is the backlight requirement
             ' released.
-            Application.Run(New MainForm(calibrator_one, serial, calibrator_two, serial_two))
+            Dim main_context As New ApplicationContext(New MainForm(calibrator_one, serial, calibrator_two, serial_two))
+            ' Mono ends Application.Run on a quit message posted to the main form's window, which a
+            ' DoEvents after its Close can take, and which is lost once the window is gone; so when
+            ' the loop is next idle with the form closed, the context lets go of it and ends the loop.
+            AddHandler Application.Idle, Sub()
+                                             If main_context.MainForm IsNot Nothing AndAlso main_context.MainForm.IsDisposed Then
+                                                 main_context.MainForm = Nothing
+                                                 main_context.ExitThread()
+                                             End If
+                                         End Sub
+            Application.Run(main_context)
             ReleasePowerRequirement(handle)
         Catch ex As Exception
             FormMessage.ShowAutoCloseMessage("StartupForm Error", 1, True, 600, 80)

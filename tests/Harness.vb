@@ -34,6 +34,8 @@ Public Class Harness
         links.Add(Launch("socat", "pty,link=COM2,raw,echo=0 pty,link=REMOTE,raw,echo=0", False))
         WaitFor(Function() File.Exists(Path.Combine(RunDir, "COM6.dev")) And File.Exists(Path.Combine(RunDir, "REMOTE")), 10)
         stand_in = Launch("mono", Path.Combine(TestContext.CurrentContext.TestDirectory, "Instrument.exe") & " COM6.dev", True)
+        AddHandler stand_in.ErrorDataReceived, Sub(sender, e) If e.Data IsNot Nothing Then received.Enqueue(e.Data)
+        stand_in.BeginErrorReadLine()
         remote = New FileStream(Path.Combine(RunDir, "REMOTE"), FileMode.Open, FileAccess.ReadWrite, FileShare.ReadWrite, 1)
         Dim reader As New Thread(AddressOf ReadRemote) With {.IsBackground = True}
         reader.Start()
@@ -55,7 +57,7 @@ Public Class Harness
     End Sub
 
     Private Shared Function Launch(ByVal file As String, ByVal args As String, ByVal input As Boolean) As Process
-        Dim info As New ProcessStartInfo(file, args) With {.UseShellExecute = False, .WorkingDirectory = RunDir, .RedirectStandardInput = input}
+        Dim info As New ProcessStartInfo(file, args) With {.UseShellExecute = False, .WorkingDirectory = RunDir, .RedirectStandardInput = input, .RedirectStandardError = input}
         Return Process.Start(info)
     End Function
 
@@ -71,6 +73,13 @@ Public Class Harness
         stand_in.StandardInput.WriteLine(line)
         stand_in.StandardInput.Flush()
     End Sub
+
+    Private Shared received As New Concurrent.ConcurrentQueue(Of String)
+
+    ''' <summary>The commands the instrument stand-in was sent, all but the status request U.</summary>
+    Public Shared Function InstrumentGot() As String()
+        Return received.ToArray()
+    End Function
 
     ''' <summary>Waits until the condition holds, or fails the test after the given seconds.</summary>
     Public Shared Sub WaitFor(ByVal condition As Func(Of Boolean), ByVal seconds As Double, Optional ByVal what As String = "condition")
@@ -148,10 +157,13 @@ Public Class Harness
 
     Private Shared remoteLines As New Concurrent.BlockingCollection(Of String)
 
+    ''' <summary>How many empty lines the program wrote on the remote link.</summary>
+    Public Shared EmptyRemoteLines As Integer
+
     Private Shared Sub ReadRemote()
         ' A stream of its own: Mono's FileStream buffers 8 bytes even at buffer size 1, and a
         ' write on the same stream throws away what it had read ahead.
         Dim input As New FileStream(remote.Name, FileMode.Open, FileAccess.Read, FileShare.ReadWrite, 1)
-        Global.Instrument.Instrument.ReadLines(input, AddressOf remoteLines.Add)
+        Global.Instrument.Instrument.ReadLines(input, Sub(line) If line = "" Then Interlocked.Increment(EmptyRemoteLines) Else remoteLines.Add(line))
     End Sub
 End Class

@@ -8,6 +8,13 @@ Public Class MathsTests
         Harness.WaitFor(Function() MenuPage() = "SettingsMenu_Maths", 10, "the maths page")
     End Sub
 
+    ''' <summary>BACK on the menu and on the main screen, so that the next CONFIG key changes the page.</summary>
+    Private Shared Sub CloseMaths()
+        Key(4, Function() Menu() Is Nothing, "the menu closed")
+        Harness.ClickSoftKey(6)
+        Harness.WaitFor(Function() MainPage() = "DCV", 10, "the DCV page")
+    End Sub
+
     ''' <summary>SET VALUE, the number, ENTER and SELECT for the highlighted entry.</summary>
     Private Shared Sub SetAndSelect(ByVal entry As Integer, ByVal number As String, ByVal shown As String)
         Choose(entry)
@@ -25,7 +32,7 @@ Public Class MathsTests
         OpenMaths()
         SetAndSelect(1, "2", "[VALUE = 2]")
         SetAndSelect(4, "4", "[4 Samples]")
-        Key(4, Function() Menu() Is Nothing, "the menu closed")
+        CloseMaths()
         Assert.AreEqual("2¦1", File_io.read_file("maths_settings"))
         ' Four samples of 2.5 V come within about a second; the average must not hold older ones.
         Harness.Instrument("value 2.5")
@@ -35,9 +42,7 @@ Public Class MathsTests
         Key(3, Function() Settings.Maths_Settings(0, 1) = "0", "multiply off")
         Choose(4)
         Key(3, Function() Settings.Maths_Settings(3, 1) = "0", "average off")
-        Key(4, Function() Menu() Is Nothing, "the menu closed")
-        Harness.ClickSoftKey(6)
-        Harness.WaitFor(Function() MainPage() = "DCV", 10, "the DCV page")
+        CloseMaths()
     End Sub
 
     <Test>

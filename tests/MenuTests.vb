@@ -25,6 +25,7 @@ Public Class MenuTests
         Harness.WaitFor(Function() Input() = "15", 10, "the address typed")
         Harness.Instrument("key 5")
         Harness.WaitFor(Function() Settings.gpib_address = "15", 10, "the GPIB address")
+        Harness.WaitFor(Function() Harness.InstrumentGot().Contains("GPIB 15"), 10, "the address sent to the instrument")
         Settled()
         SoftKey(6)
         Harness.WaitFor(Function() Page() = "ConfigMenu_P1", 10, "configuration page 1")

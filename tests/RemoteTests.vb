@@ -81,4 +81,48 @@ Public Class RemoteTests
         Assert.AreEqual("0", Ask("RTD:PROB?"))
     End Sub
 
+    <Test>
+    Public Sub NoEmptyLineComesBackAmongTheAnswers()
+        Harness.EmptyRemoteLines = 0
+        For i As Integer = 1 To 20
+            Harness.RemoteWrite(If(i Mod 2 = 0, "FUNC:DCV", "FUNC:ACV"))
+            Ask("RANG?")
+        Next
+        Threading.Thread.Sleep(500)
+        Assert.AreEqual(0, Harness.EmptyRemoteLines)
+    End Sub
+
+    <Test>
+    Public Sub FuncTcSendsTheStoredThermocoupleType()
+        Harness.RemoteWrite("TC:TYPE J")
+        Harness.WaitFor(Function() Meter().thermocouple_type = "J", 10, "type J")
+        Dim before As Integer = Harness.InstrumentGot().Length
+        Harness.RemoteWrite("FUNC:TC")
+        Harness.WaitFor(Function() Meter().DMM_Range = 64, 10, "the thermocouple range")
+        Dim sent As String() = Harness.InstrumentGot().Skip(before).Where(Function(c) c.StartsWith("RANGE:THERMOCOUPLE:")).ToArray()
+        Assert.IsTrue(sent.Length > 0 And sent.All(Function(c) c.StartsWith("RANGE:THERMOCOUPLE:J ")), String.Join(", ", sent))
+        Assert.AreEqual("J", Ask("TC:TYPE?"))
+    End Sub
+
+    <Test>
+    Public Sub TInManualTriggerAnswersANewReading()
+        Harness.Instrument("value 1.5")
+        Harness.WaitFor(Function() Harness.Text("LabelReading").Contains("1.500,00"), 10, "the reading")
+        Harness.RemoteWrite("TRIG:MANUAL")
+        Harness.WaitFor(Function() Meter().trigger_Mode = Calibrator.Calibrator.TriggerMode.Trigger_Manual, 10, "manual trigger")
+        Harness.Instrument("value 3.3")
+        Threading.Thread.Sleep(1000)
+        Try
+            Assert.AreEqual("3.3E0", Ask("t"))
+        Finally
+            Harness.RemoteWrite("TRIG:AUTO")
+            Harness.WaitFor(Function() Meter().trigger_Mode = Calibrator.Calibrator.TriggerMode.Trigger_Auto, 10, "auto trigger")
+        End Try
+    End Sub
+
+    <Test>
+    Public Sub SignalQueryReachesItsHandler()
+        Assert.AreEqual("ACV", Ask("ROUT:SIGN:FREQ?"))
+    End Sub
+
 End Class

@@ -25,7 +25,8 @@ Public Module Instrument
     Private calibration As Boolean = False
     Private streaming As Boolean = True
     Private Const internalTemp As Double = 23.5
-    Private Const coldJunction As Double = 22.8
+    Private Const internalColdJunction As Double = 22.8
+    Private coldJunction As Double = internalColdJunction
     Private Const divider As Double = 10000000.0
 
     Sub Main(ByVal args() As String)
@@ -94,21 +95,23 @@ Public Module Instrument
     End Sub
 
     Private Sub ReadLink()
-        ReadLines(link, Sub(line) Answer(line.Trim()))
+        ReadLines(link, Sub(line) If line.Trim() <> "" Then Answer(line.Trim()))
     End Sub
 
-    ''' <summary>Hands each non-empty line read from the source, ended by CR or LF, to handle.</summary>
+    ''' <summary>Hands each line read from the source, ended by CR, LF or CR LF, to handle.</summary>
     Public Sub ReadLines(ByVal source As Stream, ByVal handle As Action(Of String))
         Dim line As New Text.StringBuilder
+        Dim last As Integer = 0
         Do
             Dim b As Integer = source.ReadByte()
             If b < 0 Then Thread.Sleep(10) : Continue Do
             If b = 13 Or b = 10 Then
-                If line.Length > 0 Then handle(line.ToString())
+                If Not (b = 10 And last = 13) Then handle(line.ToString())
                 line.Clear()
             Else
                 line.Append(ChrW(b))
             End If
+            last = b
         Loop
     End Sub
 
@@ -147,7 +150,15 @@ Public Module Instrument
         ElseIf cmd = "RA1" Or cmd = "RA0" Then
             autorange = CInt(cmd.Substring(2))
         ElseIf cmd.StartsWith("R") And cmd.Length > 1 AndAlso IsNumeric(cmd.Substring(1)) Then
-            range = CInt(cmd.Substring(1))
+            ' A range given by hand ends autoranging; the panel sends RA1 after it when it wants auto.
+            range = CInt(cmd.Substring(1)) : autorange = 0
+        ElseIf upper.StartsWith("RANGE:THERMOCOUPLE:") Then
+            Dim cj As String = upper.Substring(upper.IndexOf(" ") + 1)
+            coldJunction = If(cj = "AUTO", internalColdJunction, Val(cj))
+        ElseIf cmd = "K1" Then
+            coldJunction = internalColdJunction
+        ElseIf cmd.StartsWith("KT") Then
+            coldJunction = Val(cmd.Substring(2))
         ElseIf cmd.Length = 2 And cmd.StartsWith("F") AndAlso Char.IsDigit(cmd(1)) Then
             filter = CInt(cmd.Substring(1))
         ElseIf cmd.Length = 2 And cmd.StartsWith("D") AndAlso Char.IsDigit(cmd(1)) Then
