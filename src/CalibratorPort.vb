@@ -20,6 +20,8 @@ Public Class CalibratorPort
     Private read_lock As Boolean
     Private showmsg As Boolean
     Private readingbuffer As String = ""
+    Private poll As Thread
+    Private polling As Boolean = True
     Public Sub New(ByVal handler As SerialInput, ByVal portname As String, ByVal User_BaudRate As Integer, ByVal User_Timeout As Integer, Optional ByVal term_char As String = vbCr, Optional ByVal showMsg1 As Boolean = False)
         port = New SerialPort
 
@@ -58,13 +60,13 @@ Public Class CalibratorPort
         read_lock = False
         showmsg = showMsg1
         ' Mono never raises DataReceived, so a background loop hands waiting bytes to the handler.
-        Dim poll As New Thread(AddressOf PollPort)
+        poll = New Thread(AddressOf PollPort)
         poll.IsBackground = True
         poll.Start()
     End Sub
 
     Private Sub PollPort()
-        Do While port.IsOpen
+        Do While polling AndAlso port.IsOpen
             If Not read_lock AndAlso port.BytesToRead > 0 Then
                 port_DataReceived(port, Nothing)
             Else
@@ -172,6 +174,10 @@ Public Class CalibratorPort
     End Sub
 
     Sub close_port()
+        ' The poll loop ends first, so that it reads no more from the port; a handler it still
+        ' waits on is given a second.
+        polling = False
+        poll.Join(1000)
         port.DiscardOutBuffer()
         port.DiscardInBuffer()
         port.Close()

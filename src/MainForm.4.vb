@@ -69,6 +69,11 @@ Partial Public Class MainForm
         Me.serialInput = serialInput
         Me.calibrator = calibrator
 
+        ' The window is made here, on the screen's thread, before the handlers are added: until it
+        ' exists InvokeRequired is False on every thread, so a handler would run on a serial thread
+        ' and make the panels' windows there, where nothing ever paints them.
+        Dim formHandle As IntPtr = Me.Handle
+
         AddHandler serialInput.UpdateEvent, AddressOf Me.HandleSerialInputEvent
 
         Me.serialInput_remote = serialInput_remote

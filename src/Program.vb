@@ -345,17 +345,20 @@ Structure SYSTEMTIME
             End If
             ' This blocks until MainForm closes, and only then is the backlight requirement
             ' released.
-            Dim main_context As New ApplicationContext(New MainForm(calibrator_one, serial, calibrator_two, serial_two))
-            ' Mono ends Application.Run on a quit message posted to the main form's window, which a
-            ' DoEvents after its Close can take, and which is lost once the window is gone; so when
-            ' the loop is next idle with the form closed, the context lets go of it and ends the loop.
-            AddHandler Application.Idle, Sub()
-                                             If main_context.MainForm IsNot Nothing AndAlso main_context.MainForm.IsDisposed Then
+            Dim main_form As New MainForm(calibrator_one, serial, calibrator_two, serial_two)
+            Dim main_context As New ApplicationContext(main_form)
+            ' Mono ends Application.Run on a quit message, which a DoEvents after the main screen's
+            ' Close can take, and which is lost when posted to the screen's closed window; so once the
+            ' screen has closed, a timer posts it to Mono's own window until the loop has ended.
+            AddHandler main_form.FormClosed, Sub()
                                                  main_context.MainForm = Nothing
-                                                 main_context.ExitThread()
-                                             End If
-                                         End Sub
+                                                 Dim quit As New System.Windows.Forms.Timer With {.Interval = 100, .Enabled = True}
+                                                 AddHandler quit.Tick, Sub() main_context.ExitThread()
+                                             End Sub
             Application.Run(main_context)
+            ' Closed before Main returns, so that no poll thread starts a handler while the program ends.
+            port.close_port()
+            port_two.close_port()
             ReleasePowerRequirement(handle)
         Catch ex As Exception
             FormMessage.ShowAutoCloseMessage("StartupForm Error", 1, True, 600, 80)
