@@ -163,7 +163,8 @@ continue_after_error_code:
                     ElseIf e.type = SerialInputEventArgs.EventType.Key_Clear Then
                         LabelInput.Text = ""
 
-                    ElseIf e.type = SerialInputEventArgs.EventType.Key_Enter Then
+                    ElseIf e.type = SerialInputEventArgs.EventType.Key_Enter Or e.type = SerialInputEventArgs.EventType.Value Then
+                        ' In number entry SerialInput gives ENTER as an empty Value event.
                         If shift_active = False Then 'Key_Enter disabled in specific numeric input menu display options (eg Frequency).
                             If NumberEntryMode = True Then
                                 MenuButton(5)

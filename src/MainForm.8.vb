@@ -527,22 +527,20 @@ Partial Public Class MainForm
             ' Readings of 1E+15 or more are left out of min/max tracking. Min and max only advance
             ' while a min, max or max-min element is refreshed.
             If calibrator.DMM_Reading < 1.0E+15 Then
-                ' Min and max are kept in the units of the reading shown.
-                Dim reading As Double = ThermocoupleInShownUnits(calibrator.DMM_Reading)
                 If EType = Display_Elements.Display_Min_Reading Or EType = Display_Elements.Display_MaxMin_Reading Then
                     ' A stored minimum of exactly 0 counts as unset, so the next reading replaces
                     ' it even if it is higher. For example, a minimum of 0 and a reading of 2.5
                     ' give a minimum of 2.5.
-                    If calibrator.DMM_Data_Min_Reading = 0 Or reading < calibrator.DMM_Data_Min_Reading Then
-                        calibrator.DMM_Data_Min_Reading = reading
+                    If calibrator.DMM_Data_Min_Reading = 0 Or calibrator.DMM_Reading < calibrator.DMM_Data_Min_Reading Then
+                        calibrator.DMM_Data_Min_Reading = calibrator.DMM_Reading
                     End If
                 End If
 
                 If EType = Display_Elements.Display_Max_Reading Or EType = Display_Elements.Display_MaxMin_Reading Then
                     ' A stored maximum of exactly 0 counts as unset in the same way, so a negative
                     ' reading can replace it.
-                    If calibrator.DMM_Data_Max_Reading = 0 Or reading > calibrator.DMM_Data_Max_Reading Then
-                        calibrator.DMM_Data_Max_Reading = reading
+                    If calibrator.DMM_Data_Max_Reading = 0 Or calibrator.DMM_Reading > calibrator.DMM_Data_Max_Reading Then
+                        calibrator.DMM_Data_Max_Reading = calibrator.DMM_Reading
                     End If
                 End If
             End If
@@ -550,20 +548,21 @@ Partial Public Class MainForm
             'update peak reading
             If EType = Display_Elements.Display_MaxMin_Reading Then
                 ' The spread is max minus min, e.g. 10.2 - 9.8 = 0.4. It is recomputed only when
-                ' the max-min element is shown.
-                calibrator.DMM_Data_Peak_Reading = calibrator.DMM_Data_Max_Reading - calibrator.DMM_Data_Min_Reading
+                ' the max-min element is shown. Min and max are kept as the instrument reads them, a
+                ' thermocouple in °C, and are shown, spread included, in the units of the reading.
+                calibrator.DMM_Data_Peak_Reading = ThermocoupleInShownUnits(calibrator.DMM_Data_Max_Reading) - ThermocoupleInShownUnits(calibrator.DMM_Data_Min_Reading)
             End If
 
             Select Case EType
                 Case Display_Elements.Display_Min_Reading
                     'update min reading display
                     TmpItemText = calibrator.FormattedReading(calibrator.DMM_Range, _
-                        calibrator.DMM_Data_Min_Reading, calibrator.DMM_Digits, "")
+                        ThermocoupleInShownUnits(calibrator.DMM_Data_Min_Reading), calibrator.DMM_Digits, "")
 
                 Case Display_Elements.Display_Max_Reading
                     'update max reading display
                     TmpItemText = calibrator.FormattedReading(calibrator.DMM_Range, _
-                        calibrator.DMM_Data_Max_Reading, calibrator.DMM_Digits, "")
+                        ThermocoupleInShownUnits(calibrator.DMM_Data_Max_Reading), calibrator.DMM_Digits, "")
 
                 Case Display_Elements.Display_MaxMin_Reading
                     TmpItemText = calibrator.FormattedReading(calibrator.DMM_Range, _

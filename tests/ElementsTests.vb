@@ -33,4 +33,23 @@ Public Class ElementsTests
         End Try
     End Sub
 
+    <Test>
+    Public Sub MinimumOnAThermocouplePageFollowsTheReadingIntoFahrenheit()
+        ToggleElement(1)
+        Try
+            Harness.Instrument("value 100")
+            Key(23, Function() MainPage() = "TC_P1", "the TC page")
+            Harness.WaitFor(Function() Harness.Text("Label_Info_Data_1").Contains("100.00"), 10, "the minimum of 100 °C")
+            Harness.ClickSoftKey(0)
+            Harness.ClickSoftKey(1)
+            Harness.WaitFor(Function() Harness.Text("LabelReading").Contains("212.00"), 10, "100 °C shown in °F")
+            Harness.WaitFor(Function() Harness.Text("Label_Info_Data_1") = Harness.Text("LabelReading"), 10, "the minimum as the reading")
+        Finally
+            Harness.ClickSoftKey(0)
+            Harness.ClickSoftKey(0)
+            Harness.BackToDcv10V()
+            ToggleElement(1)
+        End Try
+    End Sub
+
 End Class

@@ -34,6 +34,22 @@ Public Class TemperatureTests
     End Sub
 
     <Test>
+    Public Sub EnterKeyEndsTheColdJunctionEntryAndSendsTheValue()
+        Dim meter As Object = Harness.Field(Harness.Main, "calibrator")
+        Dim auto As Boolean = meter.thermocouple_auto_cj, cj As Double = meter.thermocouple_cj_temp
+        Key(23, Function() MainPage() = "TC_P1", "the TC page")
+        Harness.ClickSoftKey(2)
+        Harness.ClickSoftKey(0)
+        Harness.WaitFor(Function() MainPage() = "numeric_input", 10, "the cold junction entry")
+        Type(Harness.Main, "23.5")
+        Key(5, Function() MainPage() = "TC_P1", "the entry ended by ENTER")
+        Harness.WaitFor(Function() Harness.InstrumentGot().Any(Function(c) c Like "RANGE:THERMOCOUPLE:? 23.5"), 10, "the cold junction sent")
+        meter.thermocouple_auto_cj = auto
+        meter.thermocouple_cj_temp = cj
+        Harness.BackToDcv10V()
+    End Sub
+
+    <Test>
     Public Sub PrtProbeOnAScannerChannelIsSavedAndShowsTheTemperature()
         Key(29, Function() MenuPage() = "PRT_Main", "the PRT menu")
         Choose(2)
