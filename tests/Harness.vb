@@ -123,8 +123,12 @@ Public Class Harness
 
     ''' <summary>The DCV key and the 10 V soft key, as each test leaves the panel.</summary>
     Public Shared Sub BackToDcv10V()
-        Instrument("key 25")
-        WaitFor(Function() Field(Main, "menuPage").ToString() = "DCV", 10, "the DCV page")
+        ' On the DCV page the key changes nothing to wait for, and when handled late it would end
+        ' the shunt mode the next test has set.
+        If Field(Main, "menuPage").ToString() <> "DCV" Then
+            Instrument("key 25")
+            WaitFor(Function() Field(Main, "menuPage").ToString() = "DCV", 10, "the DCV page")
+        End If
         ClickSoftKey(3)
         WaitFor(Function() Text("labelRange").Contains("10V DC"), 10, "the 10 V range")
     End Sub
