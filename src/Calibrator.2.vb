@@ -282,6 +282,8 @@ Class GPIBControl
             initialise_device()
         Catch ex As Exception
             Try
+                ' The port the failed attempt opened is closed, so that the retry can open it.
+                close()
                 Thread.Sleep(1000)
                 initialise_device()
             Catch innerEx As Exception
@@ -357,7 +359,8 @@ Class GPIBControl
             End Try
 
         Catch ex As Exception
-
+            ' A read that times out or fails is no reading: the caller is told.
+            Throw
         End Try
     End Function
 
@@ -489,10 +492,10 @@ Class MiniCircuitsSSG
     Function locate() As IPAddress
 
         Dim ssgIPAddress As IPAddress = Nothing
+        Dim ssgClient As UdpClient = Nothing
 
         Try
 
-            Dim ssgClient As UdpClient
             Dim ipBroadcast As IPEndPoint
 
             Dim remoteServerPort As Integer
@@ -539,6 +542,7 @@ Class MiniCircuitsSSG
             ssgClient.Close()
 
         Catch ex As Exception
+            If ssgClient IsNot Nothing Then ssgClient.Close()
             FormMessage.ShowMessage("An issue occurred initialising High Bandwidth Module.", 80)
         End Try
 
@@ -550,7 +554,7 @@ Class MiniCircuitsSSG
         Dim responseDescription As String = ""
         Try
             FormMessage.ShowAutoCloseMessage("Sending : " + command, 1, True, 600, 80)
-            Dim HTTPReq As WebRequest = WebRequest.Create("http://192.168.1.171/COMMAND=" & command)
+            Dim HTTPReq As WebRequest = WebRequest.Create("http://" & Settings.signalGeneratorIPAddress.ToString() & "/COMMAND=" & command)
             Thread.Sleep(500)
             FormMessage.ShowAutoCloseMessage("Reading Response", 1, True, 600, 80)
             Dim resp As WebResponse = HTTPReq.GetResponse()

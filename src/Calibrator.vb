@@ -1682,11 +1682,11 @@ Public Class Calibrator
             Else
               Try
                 Dim tval As Double
-                ' The same rule for current, from range 10 for 0.0001 or less up to range 29
+                ' The same rule for current, from range 23 for 0.0001 or less up to range 29
                 ' above 10.
                 tval = Convert.ToDouble(command)
                 If tval <= 0.0001 Then
-                  set_range(10)
+                  set_range(23)
                 ElseIf tval <= 0.001 Then
                   set_range(24)
                 ElseIf tval <= 0.01 Then
@@ -1735,7 +1735,7 @@ Public Class Calibrator
     calibratorPort.send_string("S1")
     ' S1 is always sent. The stored output state changes only when ForceState is True.
     If ForceState = True Then
-      Me.outputOnState = ForceState
+      Me.outputOnState = False
     End If
   End Sub
   Public Sub set_auto_range(Optional ByVal ar_state As Boolean = True)
@@ -1922,7 +1922,7 @@ Public Class Calibrator
       SocketClient.Connect(Me.remoteEndPoint)
       SSG_Socket_Open = True
     Catch ex As Exception
-
+      If SocketClient IsNot Nothing Then SocketClient.Close()
     End Try
   End Sub
 

@@ -903,7 +903,7 @@ Public Class CalibratorLimits
     Public Shared Function is4WireResistanceRange(ByVal range As Integer) As Boolean
 
 
-        If range < R_1R_4W OrElse range > R_100kR_4W Then Return False
+        If range < R_1R_4W OrElse range > R_10MR_4W Then Return False
 
         Return True
     End Function
@@ -911,7 +911,7 @@ Public Class CalibratorLimits
     Public Shared Function is2WireResistanceRange(ByVal range As Integer) As Boolean
 
 
-        If range >= R_10R_2W AndAlso range <= R_10MR_2W Then Return True
+        If range >= R_1R_2W AndAlso range <= R_10MR_2W Then Return True
 
         If range >= R_100MR_2W AndAlso range <= R_1GR_2W Then Return True
         If range = R_10MR_INT_2W Then Return True
@@ -1140,6 +1140,6 @@ Public Class CalibratorLimits
     ''' Uses a case-sensitive substring test against the letter list, so lowercase letters fail.
     ''' </summary>
     Public Shared Function isTypeValid(thermocouple_type As String) As Boolean
-        Return "JKTRSBNELUC".Contains(thermocouple_type)
+        Return thermocouple_type.Length = 1 AndAlso "JKTRSBNELUC".Contains(thermocouple_type)
     End Function
 End Class

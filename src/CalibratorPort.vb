@@ -22,6 +22,8 @@ Public Class CalibratorPort
     Private readingbuffer As String = ""
     Private poll As Thread
     Private polling As Boolean = True
+    ' Held while the handler reads a line and while a caller takes the port for send-and-read.
+    Private port_lock As New Object
     Public Sub New(ByVal handler As SerialInput, ByVal portname As String, ByVal User_BaudRate As Integer, ByVal User_Timeout As Integer, Optional ByVal term_char As String = vbCr, Optional ByVal showMsg1 As Boolean = False)
         port = New SerialPort
 
@@ -52,13 +54,13 @@ Public Class CalibratorPort
         End If
 
         AddHandler port.DataReceived, New SerialDataReceivedEventHandler(AddressOf port_DataReceived)
-        ' The handler is stored before Open, so an event raised as soon as the port opens already
-        ' has somewhere to deliver data.
+        ' The handler and the message mode are stored before Open, so an event raised as soon as
+        ' the port opens already has somewhere to deliver data, read in the right mode.
         serialHandler = handler
+        showmsg = showMsg1
 
         port.Open()
         read_lock = False
-        showmsg = showMsg1
         ' Mono never raises DataReceived, so a background loop hands waiting bytes to the handler.
         poll = New Thread(AddressOf PollPort)
         poll.IsBackground = True
@@ -102,7 +104,12 @@ Public Class CalibratorPort
                 ' A timeout or closed port here is swallowed by the catches below, and the event
                 ' simply ends.
                 ' The line goes to the handler itself: send_string clears serial_reply meanwhile.
-                Dim line As String = port.ReadLine()
+                ' Under the lock, so that no send-and-read starts while this read runs.
+                Dim line As String
+                SyncLock port_lock
+                    If read_lock Then Return
+                    line = port.ReadLine()
+                End SyncLock
                 Dim thrd As New Thread(AddressOf processincoming)
                 ' In the background, so that a handler still waiting on the closed main form does
                 ' not keep the program from ending.
@@ -123,7 +130,9 @@ Public Class CalibratorPort
     End Sub
 
     Function send_string_and_readline(ByVal s As String) As String
-        read_lock = True     ' Don't allow asynchronous reads
+        SyncLock port_lock
+            read_lock = True     ' Don't allow asynchronous reads
+        End SyncLock
         ' Because the reply is cleared first, any failure below returns an empty string.
         serial_reply = ""   ' Clear first
         Try

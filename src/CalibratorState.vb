@@ -37,7 +37,7 @@ Public Class CalibratorState
     End Function
 
     Public Overrides Function Equals(ByVal obj As Object) As Boolean
-        If Not obj.GetType Is Me.GetType Then
+        If obj Is Nothing OrElse Not obj.GetType Is Me.GetType Then
             Return False
         End If
 

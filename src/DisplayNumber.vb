@@ -177,7 +177,7 @@ Public Class DisplayNumber
                         tstr.Insert(scaleindex, "&"c)
                     Else
                         ' An out-of-range cursor is put back on the units digit.
-                        tstr.Insert(MAXDIGITS(range) - 1, "&"c)
+                        tstr.Insert(MAXDIGITS(range) - decimalPlaces(range) - 1, "&"c)
                         highlight_pos = 1
                     End If
                 End If

@@ -29,6 +29,36 @@ Public Class FunctionTests
     End Sub
 
     <Test>
+    Public Sub OneOhmTwoWireAndTheMegohmFourWireRangesAreOhmRanges()
+        For Each r As Integer In {CalibratorLimits.R_1R_2W, CalibratorLimits.R_1MR_4W, CalibratorLimits.R_10MR_4W}
+            Assert.AreEqual("Ω", CalibratorLimits.unitForRange(r), "range " & r)
+        Next
+    End Sub
+
+    <Test>
+    Public Sub FrequencyRangeOnAnAcCurrentRangeKeepsToAcCurrent()
+        Dim cal As Calibrator.Calibrator = CType(Harness.Field(Harness.Main, "calibrator"), Calibrator.Calibrator)
+        Try
+            Harness.OnUi(Function() CObj(cal).set_range(27))
+            Harness.WaitFor(Function() cal.DMM_Range = 27, 10, "range 27")
+            Harness.OnUi(Function() CObj(cal).set_frequency_function("FREQ RANGE:0.0001"))
+            Harness.WaitFor(Function() cal.DMM_Range <> 27, 10, "a new range")
+            Assert.AreEqual(CalibratorLimits.R_100uA_AC, cal.DMM_Range)
+        Finally
+            cal.Frequency_Mode = False
+            Harness.BackToDcv10V()
+        End Try
+    End Sub
+
+    <Test>
+    Public Sub OutputOffIsStoredAndAStateIsNotEqualToNothing()
+        Dim cal As Calibrator.Calibrator = CType(Harness.Field(Harness.Main, "calibrator"), Calibrator.Calibrator)
+        Harness.OnUi(Function() CObj(cal).turn_output_off(True))
+        Assert.IsFalse(cal.stateOutputOn)
+        Assert.IsFalse(New CalibratorState().Equals(Nothing))
+    End Sub
+
+    <Test>
     Public Sub DigitsFilterAndTermKeysChangeTheSettings()
         Harness.Instrument("key 16")
         Harness.WaitFor(Function() Page() = "config_digits", 10, "the digits page")
