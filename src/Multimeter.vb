@@ -111,9 +111,8 @@ Class Multimeter
             NewReading = readValue()
             Retries = Retries + 1
             Try
-                ' A zero reading is returned at once, which also avoids dividing by zero. Because
-                ' readValue turns unparseable replies into 0, a garbled reply ends the loop here,
-                ' and any arithmetic exception just lets the loop go on.
+                ' A zero reading is returned at once, which also avoids dividing by zero. A garbled
+                ' reply makes readValue throw, and any arithmetic exception just lets the loop go on.
                 If NewReading = 0 Then Return NewReading
                 If Math.Abs((OldReading - NewReading) / NewReading) < Tolerance Then Return NewReading
             Catch
@@ -125,9 +124,9 @@ Class Multimeter
     Public Function readValue() As Decimal
         Try
             Dim msg = GetSingleReading()
-            ' Unparseable text becomes 0, and only failures of the socket exchange are rethrown as
-            ' SerialPortException.
-            Try : Return CDec(Double.Parse(msg)) : Catch : Return 0 : End Try
+            ' The meter answers with a decimal point whatever the culture. Unparseable text is a
+            ' failure like one of the socket exchange and is rethrown as SerialPortException.
+            Return CDec(Double.Parse(msg, Globalization.CultureInfo.InvariantCulture))
         Catch e As Exception
             Throw New SerialPortException()
         End Try

@@ -212,7 +212,7 @@ Class ProcedureItem
     Public Overrides Function ToString() As String
         Dim returnString As String
         returnString = (Formatting.FormatNumberWithPrefix(testNominal, 4) & CalibratorLimits.unitString(testUnit) & " " & _
-                    Formatting.FormatNumberWithPrefix(testResult, 4)) & CalibratorLimits.unitString(testUnit) & " (" & Me.Percent_Tolerance().ToString("P2") & ") "
+                    Formatting.FormatNumberWithPrefix(testResult, 4)) & CalibratorLimits.unitString(testUnit) & " (" & (Me.Percent_Tolerance() / 100).ToString("P2") & ") "
         Return returnString
 
     End Function

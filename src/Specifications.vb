@@ -21,7 +21,7 @@ Friend Class Specifications
         Dim counter As Integer
         Dim range_count As Integer = 0
         counter = 0
-        Dim mystream As StreamReader
+        Dim mystream As StreamReader = Nothing
 
         Try
 
@@ -54,6 +54,7 @@ Friend Class Specifications
             End If
 
         Catch ex As Exception
+            If mystream IsNot Nothing Then mystream.Close()
             FormMessage.ShowAutoCloseMessage("Error Loading Specifications", 1, False, 600, 80)
 
         End Try

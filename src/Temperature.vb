@@ -58,12 +58,12 @@ Class Temperature
         Dim z, W_x, t As Double
 
         ' prt_index must be 0 to 6 or the array read throws.
-        r0 = Probe_Lin_Data(ProbeDataType.ITS_R0, prt_index)
-        a_HIGH = Probe_Lin_Data(ProbeDataType.ITS_a_high, prt_index)
-        b_HIGH = Probe_Lin_Data(ProbeDataType.ITS_b_high, prt_index)
-        c_HIGH = Probe_Lin_Data(ProbeDataType.ITS_c_high, prt_index)
-        a_low = Probe_Lin_Data(ProbeDataType.ITS_a_low, prt_index)
-        b_low = Probe_Lin_Data(ProbeDataType.ITS_b_low, prt_index)
+        r0 = Convert.ToDouble(Probe_Lin_Data(ProbeDataType.ITS_R0, prt_index), Globalization.CultureInfo.InvariantCulture)
+        a_HIGH = Convert.ToDouble(Probe_Lin_Data(ProbeDataType.ITS_a_high, prt_index), Globalization.CultureInfo.InvariantCulture)
+        b_HIGH = Convert.ToDouble(Probe_Lin_Data(ProbeDataType.ITS_b_high, prt_index), Globalization.CultureInfo.InvariantCulture)
+        c_HIGH = Convert.ToDouble(Probe_Lin_Data(ProbeDataType.ITS_c_high, prt_index), Globalization.CultureInfo.InvariantCulture)
+        a_low = Convert.ToDouble(Probe_Lin_Data(ProbeDataType.ITS_a_low, prt_index), Globalization.CultureInfo.InvariantCulture)
+        b_low = Convert.ToDouble(Probe_Lin_Data(ProbeDataType.ITS_b_low, prt_index), Globalization.CultureInfo.InvariantCulture)
 
         ' Sixteen entries: index 0 is the constant term and 1 to 15 multiply the powers.
         beta_coeffs.Add(+0.183324722)
@@ -132,10 +132,10 @@ Class Temperature
                                                      ByVal prt_index As Integer) As Double
         Dim r0, a, b, c, v As Double
 
-        r0 = Probe_Lin_Data(ProbeDataType.IEC_R0, prt_index)
-        a = Probe_Lin_Data(ProbeDataType.IEC_a, prt_index)
-        b = Probe_Lin_Data(ProbeDataType.IEC_b, prt_index)
-        c = Probe_Lin_Data(ProbeDataType.IEC_c, prt_index)
+        r0 = Convert.ToDouble(Probe_Lin_Data(ProbeDataType.IEC_R0, prt_index), Globalization.CultureInfo.InvariantCulture)
+        a = Convert.ToDouble(Probe_Lin_Data(ProbeDataType.IEC_a, prt_index), Globalization.CultureInfo.InvariantCulture)
+        b = Convert.ToDouble(Probe_Lin_Data(ProbeDataType.IEC_b, prt_index), Globalization.CultureInfo.InvariantCulture)
+        c = Convert.ToDouble(Probe_Lin_Data(ProbeDataType.IEC_c, prt_index), Globalization.CultureInfo.InvariantCulture)
 
         'Temperature to resistance conversion 
         'R = R0(1 + A * t + B * t ^2) for t >= 0
@@ -161,10 +161,10 @@ Class Temperature
         Dim r0, a, b, c, new_r, old_r As Double
         Dim temp_deg0, temp_deg1 As Double
 
-        r0 = Probe_Lin_Data(ProbeDataType.IEC_R0, prt_index)
-        a = Probe_Lin_Data(ProbeDataType.IEC_a, prt_index)
-        b = Probe_Lin_Data(ProbeDataType.IEC_b, prt_index)
-        c = Probe_Lin_Data(ProbeDataType.IEC_c, prt_index)
+        r0 = Convert.ToDouble(Probe_Lin_Data(ProbeDataType.IEC_R0, prt_index), Globalization.CultureInfo.InvariantCulture)
+        a = Convert.ToDouble(Probe_Lin_Data(ProbeDataType.IEC_a, prt_index), Globalization.CultureInfo.InvariantCulture)
+        b = Convert.ToDouble(Probe_Lin_Data(ProbeDataType.IEC_b, prt_index), Globalization.CultureInfo.InvariantCulture)
+        c = Convert.ToDouble(Probe_Lin_Data(ProbeDataType.IEC_c, prt_index), Globalization.CultureInfo.InvariantCulture)
 
         ' Rearranged as r0*b*t^2 + r0*a*t + (r0 - R) = 0 and solved with the + root, so b must be
         ' non-zero. With the defaults, 138.5055 ohms gives 100 deg C.

@@ -33,9 +33,8 @@ Class Thermocouple
     End Function
 
     Public Shared Function isTypeValid(ByVal thermocouple_type As String) As Boolean
-        ' This is a substring test, so a run of letters such as "JK" also passes.
-        ' MaxTemperatureForType then falls back to its default limits.
-        If "JKTRSBNELUC".Contains(thermocouple_type) Then
+        ' Exactly one of the listed letters passes; an empty type or a run such as "JK" fails.
+        If Len(thermocouple_type) = 1 AndAlso "JKTRSBNELUC".Contains(thermocouple_type) Then
             Return True
         Else
             Return False
@@ -151,11 +150,11 @@ Class Thermocouple
 
         voltage /= 4866
         'Integer division rounds the voltage down to a table step
-        Dim vv As Integer = CInt(voltage) \ NTC_thermistor_table_step * NTC_thermistor_table_step
+        Dim vv As Integer = CInt(Int(voltage)) \ NTC_thermistor_table_step * NTC_thermistor_table_step
         ind = (vv - NTC_thermistor_table_start) \ NTC_thermistor_table_step
-        ' ind < 1 means vv is below 580, so the first step is never interpolated and 30.5 is
-        ' returned. ind >= 23 means vv is 1020 or more, and 10.0 is returned.
-        If ind < 1 Then
+        ' ind < 0 means vv is below 560, and 30.5 is returned. ind >= 23 means vv is 1020 or
+        ' more, and 10.0 is returned.
+        If ind < 0 Then
             'Temperature is below NTC_thermistor_table_start
             'OOR
             temperature = NTC_thermistor_table(0) / 1000.0

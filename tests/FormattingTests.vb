@@ -24,4 +24,11 @@ Public Class FormattingTests
         Assert.AreEqual("±0.9°F", Specifications.CalculateSpecification(64, 100D, 0D, "K", True, 1))
     End Sub
 
+    <Test>
+    Public Sub TestPointShowsItsDeviationAsAPercentOfTolerance()
+        ' 10.6 V against 10 V ± 1 V is 60 % of the tolerance.
+        Dim item As New ProcedureItem With {.testNominal = 10D, .testTolerance = 1D, .testResult = 10.6D, .testCompleted = True}
+        Assert.That(item.ToString(), Does.Contain("(60.00"))
+    End Sub
+
 End Class

@@ -77,4 +77,22 @@ Public Class TemperatureTests
         Harness.BackToDcv10V()
     End Sub
 
+    <Test>
+    Public Sub PrtCoefficientsReadTheSameUnderADecimalCommaCulture()
+        Dim saved(9) As String, culture = Threading.Thread.CurrentThread.CurrentCulture
+        For r As Integer = 0 To 9 : saved(r) = Temperature.Probe_Lin_Data(r, 6) : Next
+        Try
+            Temperature.set_default_IEC_coefficients(6)
+            Temperature.set_default_ITS_coefficients(6)
+            Dim its As Double = Temperature.PRT_to_temperature_ITS(138.5, 6)
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+            ' 138.5055 Ω on an IEC751 Pt100 is 100 °C.
+            Assert.AreEqual(100.0, Temperature.PRT_to_temperature_IEC(138.5055, 6), 0.001)
+            Assert.AreEqual(its, Temperature.PRT_to_temperature_ITS(138.5, 6), 0.000001)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+            For r As Integer = 0 To 9 : Temperature.Probe_Lin_Data(r, 6) = saved(r) : Next
+        End Try
+    End Sub
+
 End Class
