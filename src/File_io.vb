@@ -265,8 +265,8 @@ Public Class File_io
                 Loop Until counter > 6
                 objReader.Close()
             Else
-                Settings.Maths_Settings(3, 0) = temp(0)
-                Settings.Maths_Settings(4, 0) = temp(0)
+                Settings.Maths_Settings(3, 0) = "10"
+                Settings.Maths_Settings(4, 0) = "10"
             End If
 
 

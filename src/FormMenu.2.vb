@@ -61,7 +61,7 @@ Partial Public Class FormMenu
                     Init_Input_Panel("SYSTEM DATE", "ENTER SYSTEM DATE", False, "", False)
                 Case "SET_TIME"
                     SetMenuSelection(1)
-                    Init_Input_Panel("SYSTEM DATE", "ENTER SYSTEM DATE", False, "", False)
+                    Init_Input_Panel("SYSTEM TIME", "ENTER SYSTEM TIME", False, "", False)
                 Case "NET_UPDATE"
                     ' safe to assume can't run NET update if a measurement is in progress....
                     ' simply to select NET update page and simulate 'New software available!'

@@ -467,32 +467,33 @@ Partial Public Class FormMenu
                                     ' accept 2 to 100 inclusive, while item 5 has no range check.
                                     Select Case Selected_Menu_Index
                                         Case 1
-                                            If Convert.ToInt16(LabelInput.Text) >= 2 And Convert.ToInt16(LabelInput.Text) <= 100 Then
-                                                Settings.Ratio_Front_Samples = Convert.ToInt16(LabelInput.Text)
+                                            If Val(LabelInput.Text) >= 2 And Val(LabelInput.Text) <= 100 Then
+                                                Settings.Ratio_Front_Samples = CInt(Val(LabelInput.Text))
                                             Else
                                                 FormMessage.ShowAutoCloseMessage("Please enter a value between 2 and 100", 2, True, 600, 80)
                                             End If
                                         Case 3
-                                            If Convert.ToInt16(LabelInput.Text) >= 2 And Convert.ToInt16(LabelInput.Text) <= 100 Then
-                                                Settings.Ratio_Rear_Samples = Convert.ToInt16(LabelInput.Text)
+                                            If Val(LabelInput.Text) >= 2 And Val(LabelInput.Text) <= 100 Then
+                                                Settings.Ratio_Rear_Samples = CInt(Val(LabelInput.Text))
                                             Else
                                                 FormMessage.ShowAutoCloseMessage("Please enter a value between 2 and 100", 2, True, 600, 80)
                                             End If
                                         Case 2
-                                            If Convert.ToInt16(LabelInput.Text) >= 2 And Convert.ToInt16(LabelInput.Text) <= 100 Then
-                                                Settings.Ratio_Settle_Front = Convert.ToInt16(LabelInput.Text)
+                                            If Val(LabelInput.Text) >= 2 And Val(LabelInput.Text) <= 100 Then
+                                                Settings.Ratio_Settle_Front = CInt(Val(LabelInput.Text))
                                             Else
                                                 FormMessage.ShowAutoCloseMessage("Please enter a value between 2 and 100", 2, True, 600, 80)
                                             End If
                                         Case 4
-                                            If Convert.ToInt16(LabelInput.Text) >= 2 And Convert.ToInt16(LabelInput.Text) <= 100 Then
-                                                Settings.Ratio_Settle_Rear = Convert.ToInt16(LabelInput.Text)
+                                            If Val(LabelInput.Text) >= 2 And Val(LabelInput.Text) <= 100 Then
+                                                Settings.Ratio_Settle_Rear = CInt(Val(LabelInput.Text))
                                             Else
                                                 FormMessage.ShowAutoCloseMessage("Please enter a value between 2 and 100", 2, True, 600, 80)
                                             End If
                                         Case 5
-                                            ' number entry
-                                            Settings.Ratio_Value_Rear = Convert.ToDouble(LabelInput.Text)
+                                            ' number entry; an entry that is not a number keeps the value
+                                            Dim ratio As Double
+                                            If Double.TryParse(LabelInput.Text, ratio) Then Settings.Ratio_Value_Rear = ratio
                                     End Select
                                     SetMenuPage(menuPage)
                                 Case 6
@@ -646,7 +647,7 @@ Partial Public Class FormMenu
                                     ' The panel closes only when the address is accepted. The
                                     ' input and keypad buffer are cleared either way, ready for
                                     ' another attempt.
-                                    If calibrator.set_gpib_address(CType(LabelInput.Text, Integer), True) Then
+                                    If calibrator.set_gpib_address(CType(Val(LabelInput.Text), Integer), True) Then
                                         PanelInput.Visible = False
                                     End If
                                     LabelInput.Text = ""

@@ -262,7 +262,7 @@ Partial Public Class FormMenu
             Next
 
         Catch ex As Exception
-            If Settings.debug_mode Then FormMessage.ShowAutoCloseMessage("A problem occurred while importing languages.", 3, True, 600, 80)
+            FormMessage.ShowAutoCloseMessage("A problem occurred while importing languages.", 3, True, 600, 80)
 
         End Try
         Return newfiles
@@ -305,7 +305,7 @@ Partial Public Class FormMenu
             Next
 
         Catch ex As Exception
-            If Settings.debug_mode Then FormMessage.ShowAutoCloseMessage("A problem occurred while importing specifications & uncertainties.", 3, True, 600, 80)
+            FormMessage.ShowAutoCloseMessage("A problem occurred while importing specifications & uncertainties.", 3, True, 600, 80)
 
         End Try
         Return newfiles
@@ -334,7 +334,7 @@ Partial Public Class FormMenu
             Next
 
         Catch ex As Exception
-
+            FormMessage.ShowAutoCloseMessage("A problem occurred while importing sounds.", 3, True, 600, 80)
         End Try
         Return newfiles
     End Function

@@ -205,6 +205,7 @@ Partial Public Class FormMenu
                 Exit Sub
             Catch ex As Exception
                 FormMessage.ShowAutoCloseMessage(File_io.translate("Error printing") + " " + ex.ToString(), 3, True, 600, 80)
+                Printer.Close()
                 Exit Sub
             End Try
         Catch
@@ -411,6 +412,10 @@ Partial Public Class FormMenu
 
         Catch
             FormMessage.ShowAutoCloseMessage("An error occurred during cal factor backup", 1, True, 600, 80)
+            LabelProgBar.Width = 0
+            LabelProgBG.Visible = False
+            LabelProgBar.Visible = False
+            PanelUpdate.Visible = False
         End Try
 
     End Sub

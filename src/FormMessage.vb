@@ -16,6 +16,8 @@ Public Class FormMessage
         F.PanelButton.Width = F.Width - 7
         F.labelInfo.Visible = True
         F.ShowDialog()
+        F.timer1.Dispose()
+        F.Dispose()
 
     End Sub
     Public Shared Sub ShowDisplayMessage(ByVal message As String)
@@ -25,6 +27,8 @@ Public Class FormMessage
         F.PanelButton.Height = F.Height - 7
         F.PanelButton.Width = F.Width - 7
         F.ShowDialog()
+        F.timer1.Dispose()
+        F.Dispose()
 
     End Sub
 
@@ -44,6 +48,8 @@ Public Class FormMessage
         Else
             ShowYesNo = False
         End If
+        F.timer1.Dispose()
+        F.Dispose()
 
 
     End Function
@@ -60,6 +66,8 @@ Public Class FormMessage
         Else
             ShowSaveCancel = False
         End If
+        F.timer1.Dispose()
+        F.Dispose()
 
 
     End Function

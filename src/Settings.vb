@@ -270,7 +270,7 @@ Friend Class Settings
     ''' <summary>
     ''' The panel is anchored to a bottom edge at y = 384. It shrinks through heights 55, 45 ... 5,
     ''' then 0, recomputing Top each step so the bottom stays put. Refresh is needed because this
-    ''' loop blocks normal repainting. With animation off, the panel is left unchanged.
+    ''' loop blocks normal repainting. With animation off, the panel goes straight to height 0.
     ''' </summary>
     Public Shared Sub panelAnimate_Hide(ByVal fPanel As Control)
         If animateMenus Then
@@ -282,9 +282,9 @@ Friend Class Settings
                 fPanel.Refresh()
                 crinc = crinc - 10
             Loop While crinc >= 0
-            fPanel.Height = 0
-            fPanel.Top = 384 - fPanel.Height
         End If
+        fPanel.Height = 0
+        fPanel.Top = 384 - fPanel.Height
     End Sub
 
     ''' <summary>
@@ -329,9 +329,7 @@ Friend Class Settings
                 fPanel.Top = cinc
                 fPanel.Refresh()
             Next
-            ' Top = 7 is set only inside the animated path, so with animation off the panel is not
-            ' moved.
-            fPanel.Top = 7
         End If
+        fPanel.Top = 7
     End Sub
 End Class

@@ -103,6 +103,24 @@ Public Class FunctionTests
     End Sub
 
     <Test>
+    Public Sub RatioSamplesLeftEmptyAreRefusedAndTheEntryEnds()
+        Harness.Instrument("key 12")
+        Harness.WaitFor(Function() Application.OpenForms.OfType(Of FormMenu)().Any(), 10, "the menu")
+        Try
+            OnMenu("SetMenuPage", FormMenu.menuPages.SettingsMenu_Ratio)
+            OnMenu("SetMenuSelection", 1)
+            OnMenu("panelFunctions_Click", Nothing, EventArgs.Empty)
+            Harness.Instrument("key 28")
+            Harness.Instrument("key 5")
+            Harness.WaitFor(Function() Not Settings.NumberEntryMode, 10, "the empty entry refused")
+            Assert.AreEqual(5, Settings.Ratio_Front_Samples)
+        Finally
+            OnMenu("exit_to_main_screen")
+            Harness.WaitFor(Function() Not Application.OpenForms.OfType(Of FormMenu)().Any() And Page() = "DCV", 10, "the DCV page")
+        End Try
+    End Sub
+
+    <Test>
     Public Sub RatioSwitchesToRearAfterTheFrontSamplesSetInTheMenu()
         Dim cal As Calibrator.Calibrator = CType(Harness.Field(Harness.Main, "calibrator"), Calibrator.Calibrator)
         Settings.Ratio_Front_Samples = 12

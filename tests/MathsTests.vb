@@ -28,7 +28,8 @@ Public Class MathsTests
     Public Sub MultiplyAndRollingAverageApplyToTheReadingAndAreSaved()
         Harness.Instrument("value 1.5")
         Dim meter As Object = Harness.Field(Harness.Main, "calibrator")
-        Harness.WaitFor(Function() meter.DMM_Reading_List.Count > 20, 20, "readings gathered")
+        ' The list keeps the last 10 readings, the averages' default count.
+        Harness.WaitFor(Function() meter.DMM_Reading_List.Count >= 10, 20, "readings gathered")
         OpenMaths()
         SetAndSelect(1, "2", "[VALUE = 2]")
         SetAndSelect(4, "4", "[4 Samples]")
@@ -43,6 +44,17 @@ Public Class MathsTests
         Choose(4)
         Key(3, Function() Settings.Maths_Settings(3, 1) = "0", "average off")
         CloseMaths()
+    End Sub
+
+    <Test>
+    Public Sub AveragesHaveTenSamplesWhenNoMathsAreSaved()
+        File_io.delete_save_file("maths_settings")
+        Try
+            File_io.loadMathsSettings()
+            Assert.AreEqual({"10", "10"}, {Settings.Maths_Settings(3, 0), Settings.Maths_Settings(4, 0)})
+        Finally
+            File_io.saveMathsSettings()
+        End Try
     End Sub
 
     <Test>

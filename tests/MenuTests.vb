@@ -20,7 +20,11 @@ Public Class MenuTests
         Choose(3) : Choose(2) : Choose(2)         ' regional settings, separator 0.000 000 00
         SoftKey(1)
         Harness.WaitFor(Function() Page() = "ConfigMenu_P1", 10, "configuration page 1")
-        Choose(4) : Choose(1)                     ' GPIB address 15
+        Choose(4) : Choose(1)                     ' GPIB address: an empty entry refused, then 15
+        Keys(28, 5)
+        Harness.WaitFor(Function() Not Settings.NumberEntryMode, 10, "the empty address refused")
+        Settled()
+        Choose(1)
         Keys(28, 15, 21)
         Harness.WaitFor(Function() Input() = "15", 10, "the address typed")
         Harness.Instrument("key 5")
