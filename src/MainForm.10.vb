@@ -135,8 +135,8 @@ Partial Public Class MainForm
                                 End If
                             ElseIf UCase(rx_data).Contains("MSG") Then
                                 '7/19/2012
-                                ' DISP:MSG:START TESTING
-                                Dim msg_value As String = rx_data.Substring(rx_data.LastIndexOf(" "))
+                                ' DISP:MSG:START TESTING shows what follows "MSG:", START TESTING
+                                Dim msg_value As String = Mid(rx_data, UCase(rx_data).IndexOf("MSG") + 5)
 
                                 Try
                                     FormMessage.ShowAutoCloseMessage(msg_value, 5, False, 600, 80)
@@ -211,7 +211,7 @@ Partial Public Class MainForm
                             calibrator.set_terminals(calibrator.TerminalMode.Terminal_R)
                         ElseIf rx_data = "f" Then
                             calibrator.set_terminals(calibrator.TerminalMode.Terminal_F)
-                        ElseIf (UCase(rx_data(0)) = "R") And IsNumeric(rx_data(1)) Then ' set the current range
+                        ElseIf rx_data.Length > 1 AndAlso (UCase(rx_data(0)) = "R") AndAlso IsNumeric(rx_data(1)) Then ' set the current range
                             Dim rng_cmd As Integer = rx_data.Substring(1)
                             calibrator.set_range(rng_cmd)
                         ElseIf UCase(rx_data).Contains("RANG") Then ' new command format
@@ -623,7 +623,7 @@ Partial Public Class MainForm
                                     End If
                                 End If
                                 If UCase(rx_data).Contains("SIM") And UCase(rx_data).Contains("RSEL") = False Then 'Set cold junction to a value then
-                                    Dim myvalue As String = rx_data.Substring(rx_data.LastIndexOf(" "))
+                                    Dim myvalue As String = rx_data.Split(" "c)(1)
                                     calibrator.thermocouple_auto_cj = False
                                     calibrator.thermocouple_cj_temp = myvalue
                                 End If

@@ -133,11 +133,10 @@ continue_after_error_code:
                     ElseIf e.type = SerialInputEventArgs.EventType.Remote_Data Then
                         Try
                             r_command = CType(e.value, String)
-                            ' The remote instance normally uses CR; CRLF is used only while
-                            ' relaying this command.
+                            ' The remote link ends its lines in CRLF, the relayed one too.
                             calibrator_remote.set_term_char(vbCrLf)
                             calibrator_remote.send_command(r_command, False)
-                            calibrator_remote.set_term_char(vbCr)
+                            calibrator_remote.set_term_char(vbCrLf)
 
                         Catch ex As Exception
                             If debug_mode Then

@@ -352,7 +352,7 @@ Partial Public Class MainForm
                                 reading_control.Text = "1 : " & ((calibrator.DMM_Reading_List_Ratio.Average / _
                                                                                calibrator.DMM_Reading_List.Average).ToString("N" & calibrator.DMM_Digits.ToString))
 
-                                LabelMode.Text = translate("Ratio Front : Rear")
+                                LabelMode.Text = translate("Ratio Rear : Front")
 
                                 If LabelMode.Visible = False Then LabelMode.Visible = True
                             Else

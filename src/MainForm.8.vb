@@ -28,9 +28,8 @@ Partial Public Class MainForm
 
         End If
 
-        ' This is Double division, so a divisor of 0 gives infinity or NaN instead of an
-        ' exception.
-        If Maths_Settings(1, 1) = "1" And CType(Maths_Settings(1, 1), Double) > 0 Then   'z÷
+        ' Only a positive divisor is applied, so a divisor of 0 gives no infinity or NaN.
+        If Maths_Settings(1, 1) = "1" And CType(Maths_Settings(1, 0), Double) > 0 Then   'z÷
             tmp_value /= CType(Maths_Settings(1, 0), Double)
 
         End If

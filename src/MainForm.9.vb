@@ -213,9 +213,10 @@ Partial Public Class MainForm
             ElseIf screen_id >= 56 AndAlso screen_id <= 59 Then
 
 
-                ' Once RESE_P2 is showing, this path stays on page 2 even when the voltage drops
-                ' below 200. For example, 150 V there falls to Case Else and marks button 5.
-                If calibrator.DMM_Electrometer_V < 200 And menuPage <> menuPages.RESE_P2 Then
+                ' While the menu is locked on RESE_P2, this path stays on page 2 even when the
+                ' voltage is below 200. For example, 150 V there falls to Case Else and marks
+                ' button 5, which page 2 leaves blank. Unlocked, page 1 shows such a voltage.
+                If calibrator.DMM_Electrometer_V < 200 And (menuPage <> menuPages.RESE_P2 Or MenuLock = False) Then
 
                     ' --- Resistance E Page 1
                     If MenuLock = False Or menuPage = menuPages.RESE_P1 Then SetMenuPage(menuPages.RESE_P1)

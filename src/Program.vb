@@ -103,8 +103,8 @@ Structure SYSTEMTIME
             Dim serial As New SerialInput()
             Dim port As CalibratorPort
             Try
-                ' Both port failures are rethrown as plain exceptions. The outer catch turns
-                ' them into "StartupForm Error" and Main returns without running MainForm.
+                ' Both port failures are rethrown as plain exceptions. The outer catch shows
+                ' "StartupForm Error" with their message and Main returns without running MainForm.
                 port = New CalibratorPort(serial, SerialportName_remote, 38400, 1, vbCr, False)
             Catch ex As UnauthorizedAccessException
                 Throw New Exception("Serial Port " + SerialportName_remote.ToString() + " Not Available")
@@ -129,7 +129,7 @@ Structure SYSTEMTIME
             'Load settings for each unit
             Try
                 Settings.gpib_address = CStr(Trim(File_io.read_file("setting_gpib")))
-                If Settings.gpib_address = "" Then
+                If Not Short.TryParse(Settings.gpib_address, Nothing) Then
                     Settings.gpib_address = "22"
                 End If
             Catch ex As Exception
@@ -137,8 +137,7 @@ Structure SYSTEMTIME
                 Settings.gpib_address = "22"
             End Try
             Thread.Sleep(1000)
-            ' A non-numeric stored address throws here. The outer handler then ends startup
-            ' without opening the main screen.
+            ' An empty or non-numeric stored address was replaced by 22 above.
             calibrator_one.set_gpib_address(Convert.ToInt16(Settings.gpib_address), False)
             ''get the meter cfg
             StartupForm.CycleSquare(3)
@@ -361,7 +360,7 @@ Structure SYSTEMTIME
             port_two.close_port()
             ReleasePowerRequirement(handle)
         Catch ex As Exception
-            FormMessage.ShowAutoCloseMessage("StartupForm Error", 1, True, 600, 80)
+            FormMessage.ShowAutoCloseMessage("StartupForm Error" & vbCr & ex.Message, 1, True, 600, 80)
         End Try
     End Sub
 

@@ -149,4 +149,33 @@ Public Class FunctionTests
         End Try
     End Sub
 
+    <Test>
+    Public Sub RearToFrontRatioIsNamedRearToFront()
+        Settings.Ratio_Front_Samples = 3
+        Settings.Ratio_Settle_Front = 2
+        Settings.Ratio_Settle_Rear = 2
+        Try
+            Harness.Instrument("key 19")
+            Harness.WaitFor(Function() Page() = "config_terminals", 10, "the terminals page")
+            Harness.ClickSoftKey(2)
+            Harness.WaitFor(Function() Page() = "config_ratio", 10, "the ratio page")
+            Harness.ClickSoftKey(1)
+            Harness.WaitFor(Function() Harness.Text("LabelMode") = "Ratio Rear : Front", 20, "the rear : front ratio")
+        Finally
+            Settings.Ratio_Front_Samples = 5
+            Settings.Ratio_Settle_Front = 10
+            Settings.Ratio_Settle_Rear = 10
+            Harness.Instrument("key 19")
+            Harness.WaitFor(Function() Page() = "config_terminals", 10, "the terminals page")
+            Harness.ClickSoftKey(2)
+            Harness.WaitFor(Function() Page() = "config_ratio", 10, "the ratio page")
+            Harness.ClickSoftKey(6)
+            Harness.Instrument("key 19")
+            Harness.WaitFor(Function() Page() = "config_terminals", 10, "the terminals page")
+            Harness.ClickSoftKey(0)
+            Harness.ClickSoftKey(6)
+            Harness.WaitFor(Function() Harness.Text("LabelTerm") = "FRONT" And Page() = "DCV", 10, "front terminals on the DCV page")
+        End Try
+    End Sub
+
 End Class

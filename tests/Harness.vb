@@ -27,6 +27,8 @@ Public Class Harness
         For Each f As String In Directory.GetFiles("/NANDFlash/Settings")
             File.Delete(f)
         Next
+        ' A stored GPIB address that is no number, as a corrupted file holds: the start goes on with 22.
+        File.WriteAllText("/NANDFlash/Settings/setting_gpib.dat", "2x")
         For Each f As String In {"COM6", "COM6.dev", "COM2", "REMOTE", "coredll.clock"}
             File.Delete(Path.Combine(RunDir, f))
         Next

@@ -125,4 +125,26 @@ Public Class RemoteTests
         Assert.AreEqual("ACV", Ask("ROUT:SIGN:FREQ?"))
     End Sub
 
+    <Test>
+    Public Sub OneLetterCommandIsPassedOnAndAnswered()
+        Assert.AreEqual("*0", Ask("Q"))
+    End Sub
+
+    <Test>
+    Public Sub DisplayMessageShowsTheWholeMessage()
+        Harness.RemoteWrite("DISP:MSG:START TESTING")
+        Harness.WaitFor(Function() Harness.OnUi(Function() Application.OpenForms.OfType(Of FormMessage)().Any(Function(f) DirectCast(Harness.Field(f, "labelMessage"), Control).Text = "START TESTING")), 10, "the message")
+    End Sub
+
+    <Test>
+    Public Sub SimulatedColdJunctionTakesTheTemperatureBeforeItsUnit()
+        Dim cj As Double = Meter().thermocouple_cj_temp, auto As Boolean = Meter().thermocouple_auto_cj
+        Try
+            Harness.RemoteWrite("TC:RJUN:SIM 24 C")
+            Harness.WaitFor(Function() Meter().thermocouple_cj_temp = 24, 10, "the cold junction at 24")
+        Finally
+            Meter().thermocouple_cj_temp = cj : Meter().thermocouple_auto_cj = auto
+        End Try
+    End Sub
+
 End Class

@@ -8,6 +8,7 @@ Public Class StartTests
     Public Sub StartsOnTheDcvPageAndShowsTheValueGivenToTheInstrument()
         Assert.AreEqual("8104", Settings.ModelNumber)
         Assert.AreEqual(6, Settings.PIC_VersionMajor)
+        Assert.AreEqual("22", Settings.gpib_address)
         Assert.AreEqual("DCV", Harness.Field(Harness.Main, "menuPage").ToString())
         Harness.ClickSoftKey(3)
         Harness.WaitFor(Function() Harness.Text("labelRange").Contains("10V DC"), 10, "the 10 V range")
