@@ -15,6 +15,28 @@ Public Class FunctionTests
             .Invoke(Application.OpenForms.OfType(Of FormMenu)().First(), args))
     End Sub
 
+    ''' <summary>The TERM key, then the ratio soft key.</summary>
+    Private Shared Sub OpenRatioPage()
+        Harness.Instrument("key 19")
+        Harness.WaitFor(Function() Page() = "config_terminals", 10, "the terminals page")
+        Harness.ClickSoftKey(2)
+        Harness.WaitFor(Function() Page() = "config_ratio", 10, "the ratio page")
+    End Sub
+
+    ''' <summary>The ratio counts back to their defaults, ratio off, and the front terminals on the DCV page.</summary>
+    Private Shared Sub RatioOffOnTheFront()
+        Settings.Ratio_Front_Samples = 5
+        Settings.Ratio_Settle_Front = 10
+        Settings.Ratio_Settle_Rear = 10
+        OpenRatioPage()
+        Harness.ClickSoftKey(6)
+        Harness.Instrument("key 19")
+        Harness.WaitFor(Function() Page() = "config_terminals", 10, "the terminals page")
+        Harness.ClickSoftKey(0)
+        Harness.ClickSoftKey(6)
+        Harness.WaitFor(Function() Harness.Text("LabelTerm") = "FRONT" And Page() = "DCV", 10, "front terminals on the DCV page")
+    End Sub
+
     <Test>
     Public Sub SoftKeysAndFrontPanelKeysChooseFunctionAndRange()
         Harness.ClickSoftKey(2)
@@ -126,26 +148,12 @@ Public Class FunctionTests
         Settings.Ratio_Front_Samples = 12
         Settings.Ratio_Settle_Front = 2
         Try
-            Harness.Instrument("key 19")
-            Harness.WaitFor(Function() Page() = "config_terminals", 10, "the terminals page")
-            Harness.ClickSoftKey(2)
-            Harness.WaitFor(Function() Page() = "config_ratio", 10, "the ratio page")
+            OpenRatioPage()
             Harness.ClickSoftKey(0)
             Harness.WaitFor(Function() Harness.Text("LabelTerm") = "REAR", 20, "rear terminals")
             Assert.That(Harness.OnUi(Function() cal.DMM_Reading_List.Count), Iz.GreaterThanOrEqualTo(12))
         Finally
-            Settings.Ratio_Front_Samples = 5
-            Settings.Ratio_Settle_Front = 10
-            Harness.Instrument("key 19")
-            Harness.WaitFor(Function() Page() = "config_terminals", 10, "the terminals page")
-            Harness.ClickSoftKey(2)
-            Harness.WaitFor(Function() Page() = "config_ratio", 10, "the ratio page")
-            Harness.ClickSoftKey(6)
-            Harness.Instrument("key 19")
-            Harness.WaitFor(Function() Page() = "config_terminals", 10, "the terminals page")
-            Harness.ClickSoftKey(0)
-            Harness.ClickSoftKey(6)
-            Harness.WaitFor(Function() Harness.Text("LabelTerm") = "FRONT" And Page() = "DCV", 10, "front terminals on the DCV page")
+            RatioOffOnTheFront()
         End Try
     End Sub
 
@@ -155,26 +163,11 @@ Public Class FunctionTests
         Settings.Ratio_Settle_Front = 2
         Settings.Ratio_Settle_Rear = 2
         Try
-            Harness.Instrument("key 19")
-            Harness.WaitFor(Function() Page() = "config_terminals", 10, "the terminals page")
-            Harness.ClickSoftKey(2)
-            Harness.WaitFor(Function() Page() = "config_ratio", 10, "the ratio page")
+            OpenRatioPage()
             Harness.ClickSoftKey(1)
             Harness.WaitFor(Function() Harness.Text("LabelMode") = "Ratio Rear : Front", 20, "the rear : front ratio")
         Finally
-            Settings.Ratio_Front_Samples = 5
-            Settings.Ratio_Settle_Front = 10
-            Settings.Ratio_Settle_Rear = 10
-            Harness.Instrument("key 19")
-            Harness.WaitFor(Function() Page() = "config_terminals", 10, "the terminals page")
-            Harness.ClickSoftKey(2)
-            Harness.WaitFor(Function() Page() = "config_ratio", 10, "the ratio page")
-            Harness.ClickSoftKey(6)
-            Harness.Instrument("key 19")
-            Harness.WaitFor(Function() Page() = "config_terminals", 10, "the terminals page")
-            Harness.ClickSoftKey(0)
-            Harness.ClickSoftKey(6)
-            Harness.WaitFor(Function() Harness.Text("LabelTerm") = "FRONT" And Page() = "DCV", 10, "front terminals on the DCV page")
+            RatioOffOnTheFront()
         End Try
     End Sub
 
