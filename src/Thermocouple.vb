@@ -27,9 +27,7 @@ Class Thermocouple
 
     Public Shared Function FtoC(ByRef Degrees_F As Double) As Double
         Dim Factor As Double = 5 / 9
-        Dim Centekoon As Double
-        Centekoon = (Degrees_F - 32) * Factor
-        Return Centekoon
+        Return (Degrees_F - 32) * Factor
     End Function
 
     Public Shared Function isTypeValid(ByVal thermocouple_type As String) As Boolean
