@@ -20,9 +20,7 @@ Class Thermocouple
 
     Public Shared Function CtoF(ByRef Degrees_C As Double) As Double
         Dim Factor As Double = 1.8
-        Dim Fahrenheit As Double
-        Fahrenheit = Degrees_C * Factor + 32
-        Return Fahrenheit
+        Return Degrees_C * Factor + 32
     End Function
 
     Public Shared Function FtoC(ByRef Degrees_F As Double) As Double
