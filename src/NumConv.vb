@@ -27,8 +27,7 @@ Public Class NumConv
 
     Public Shared Function Calc_Average(ByVal ListOfValues As List(Of Double)) As Double
         ' Average throws InvalidOperationException on an empty list.
-        Dim avg As Double = ListOfValues.Average()
-        Return avg
+        Return ListOfValues.Average()
     End Function
 
     ''' <summary>
