@@ -6,7 +6,6 @@ Friend Class ShuntCorrections
     ''' </summary>
     Public Shared Function correctedACValue(ByVal frequency As Double, ByVal measurement As Double, ByVal selectedShunt As Integer) As Double
         Dim shuntCorrection As Double = 0.0
-        Dim correctedMeasurement As Double = 0.0
         Dim ndx_low As Integer = 0
         Dim ndx_high As Integer = 0
         Dim low_correction As Double = 0
@@ -44,8 +43,7 @@ Friend Class ShuntCorrections
         ' Example: 10 ppm at 10 Hz and 20 ppm at 1000 Hz give 15 ppm at 505 Hz.
         shuntCorrection = (((low_correction * (ndx_high - frequency)) + (high_correction * (frequency - ndx_low))) / (ndx_high - ndx_low))
         ' A correction of 15 ppm multiplies by 1.000015.
-        correctedMeasurement = ((measurement / Convert.ToDouble(Settings.Shunt_Data(selectedShunt, 4))) * (1.0 + (shuntCorrection / 1000000.0)))
-        Return correctedMeasurement
+        Return ((measurement / Convert.ToDouble(Settings.Shunt_Data(selectedShunt, 4))) * (1.0 + (shuntCorrection / 1000000.0)))
 
     End Function
 End Class
