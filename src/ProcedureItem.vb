@@ -210,10 +210,8 @@ Class ProcedureItem
 
   
     Public Overrides Function ToString() As String
-        Dim returnString As String
-        returnString = (Formatting.FormatNumberWithPrefix(testNominal, 4) & CalibratorLimits.unitString(testUnit) & " " & _
+        Return (Formatting.FormatNumberWithPrefix(testNominal, 4) & CalibratorLimits.unitString(testUnit) & " " & _
                     Formatting.FormatNumberWithPrefix(testResult, 4)) & CalibratorLimits.unitString(testUnit) & " (" & (Me.Percent_Tolerance() / 100).ToString("P2") & ") "
-        Return returnString
 
     End Function
     ''' <summary>
