@@ -55,13 +55,11 @@ Class Multimeter
         End If
 
         If Settings.meterModel = "8081" Then
-            Dim toSendBytes() As Byte = Nothing
-            toSendBytes = System.Text.Encoding.UTF8.GetBytes("*IDN?" & vbCr)
+            Dim toSendBytes() As Byte = System.Text.Encoding.UTF8.GetBytes("*IDN?" & vbCr)
             DMMSocketClient.Send(toSendBytes)
             Threading.Thread.Sleep(500)
             DMMSocketClient.Receive(ID_byte)
             ID = New String(System.Text.Encoding.UTF8.GetChars(ID_byte))
-            toSendBytes = Nothing
             toSendBytes = System.Text.Encoding.UTF8.GetBytes("CONF:VOLT:DC 1000" & vbCr)
             DMMSocketClient.Send(toSendBytes)
             ' write() sends the same configure command a second time and, for this model, waits
