@@ -153,7 +153,7 @@ Public Class NumConv
     Public Shared Function GetZBitCalc(ByVal base_unit As String, ByVal base_range As Double) As Double
         Dim base_range_value As Double
         If base_unit = "V" Then
-            base_range_value = Math.Abs(CDbl(base_range))
+            base_range_value = Math.Abs(base_range)
             If base_range_value < 1.0 Then Return 0.000000001
             If base_range_value < 10 Then Return 0.00000001
             If base_range_value < 100 Then Return 0.0000001
@@ -161,7 +161,7 @@ Public Class NumConv
             Return 0.00001
 
         ElseIf base_unit = "A" Then
-            base_range_value = Math.Abs(CDbl(base_range))
+            base_range_value = Math.Abs(base_range)
             If base_range_value < 0.001 Then Return 2.0E-12
             If base_range_value < 0.01 Then Return 1.0E-11
             If base_range_value < 0.1 Then Return 1.0E-10
@@ -170,7 +170,7 @@ Public Class NumConv
             Return 0.0000002
 
         ElseIf base_unit = "R" Then
-            base_range_value = Math.Abs(CDbl(base_range))
+            base_range_value = Math.Abs(base_range)
             If base_range_value < 25 Then Return 0.000001
             If base_range_value < 250 Then Return 0.00001
             If base_range_value < 2500 Then Return 0.0001
@@ -182,7 +182,7 @@ Public Class NumConv
             Return 100
 
         ElseIf base_unit = "F" Then
-            base_range_value = Math.Abs(CDbl(base_range))
+            base_range_value = Math.Abs(base_range)
             If base_range_value < 25 Then Return 0.000001
             If base_range_value < 250 Then Return 0.00001
             If base_range_value < 2500 Then Return 0.0001
