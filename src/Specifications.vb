@@ -271,8 +271,8 @@ Friend Class Specifications
                                                          "specification (raw/scaled) = " & ppmOfReading + ppmOfRange & " / " & spec_value & vbCr & _
                                                          "reading (raw) = " & reading, 10, False, 600, 250)
                     End If
-                    ' Prefixes below index 5 show whole numbers. The rest show two decimals.
-                    If prefix_index < 5 Then
+                    ' Milli and smaller prefixes show whole numbers. The rest show two decimals.
+                    If prefix_index < Formatting.prefix.None Then
                         spec_value = Math.Round(spec_value, 0)
                     Else
                         spec_value = Math.Round(spec_value, 2)
