@@ -278,8 +278,8 @@ Friend Class Specifications
                         spec_value = Math.Round(spec_value, 2)
                     End If
                     this_spec = "±" & spec_value.ToString & Formatting.prefixString(prefix_index) & CalibratorLimits.unitForRange(range)
-                    ' Format 2 is EUR_dp_no_thou_sep, so the decimal point becomes a comma.
-                    If Settings.display_format = 2 Then
+                    ' The European format shows the decimal point as a comma.
+                    If Settings.display_format = Settings.display_format_types.EUR_dp_no_thou_sep Then
                         this_spec = this_spec.Replace(".", ",")
                     End If
                     Return this_spec
