@@ -91,7 +91,7 @@ Friend Class Specifications
 
                 Select Case range
 
-                    Case 1 To 5
+                    Case R_100mV_DC To R_1000V_DC
                         low_spec_index = 1
                         high_spec_index = 2
                         ' The result starts at the Micro prefix. A reading of 5 with a column 1
@@ -101,14 +101,14 @@ Friend Class Specifications
                         prefix_index = Formatting.prefix.Micro
 
 
-                    Case 6 To 16
+                    Case R_10nA_DC To R_30A_DC
                         low_spec_index = 1
                         high_spec_index = 2
                         spec_pct_reading = Convert.ToDecimal(specificationarray(range, low_spec_index))
                         spec_ppm_range = NumConv.Convert_To_Base(specificationarray(range, high_spec_index))
                         prefix_index = Formatting.prefix.Micro
 
-                    Case 18 To 22 'ac current
+                    Case R_100mV_AC To R_1000V_AC
                         ' Higher frequency bands use later column pairs: below 41 uses columns 1
                         ' and 2, below 1001 uses columns 5 and 6, and so on.
                         Select Case frequency
@@ -138,7 +138,7 @@ Friend Class Specifications
                         spec_pct_reading = Convert.ToDecimal(specificationarray(range, low_spec_index))
                         spec_ppm_range = NumConv.Convert_To_Base(specificationarray(range, high_spec_index))
                         prefix_index = Formatting.prefix.Micro
-                    Case 23 To 29 'ac volts
+                    Case R_100uA_AC To R_30A_AC
                         Select Case frequency
                             Case Is < 41
                                 low_spec_index = 1
@@ -154,13 +154,13 @@ Friend Class Specifications
                         spec_pct_reading = Convert.ToDecimal(specificationarray(range, low_spec_index))
                         spec_ppm_range = NumConv.Convert_To_Base(specificationarray(range, high_spec_index))
                         prefix_index = Formatting.prefix.Micro
-                    Case 33 To 54
+                    Case R_1R_4W To R_10MR_2W
                         low_spec_index = 1
                         high_spec_index = 2
                         spec_pct_reading = Convert.ToDecimal(specificationarray(range, low_spec_index))
                         spec_ppm_range = NumConv.Convert_To_Base(specificationarray(range, high_spec_index))
                         prefix_index = Formatting.prefix.Micro
-                    Case 56 To 59
+                    Case R_10uA_Elec To R_10nA_Elec
                         ' 10 V or less uses column 1. Exactly 50 to 300 in steps of 50 uses
                         ' columns 2 to 7.
                         Select Case elec_volts
@@ -182,9 +182,9 @@ Friend Class Specifications
                         spec_pct_reading = Convert.ToDecimal(specificationarray(range, elec_blank_found))
                         spec_ppm_range = 0
                         prefix_index = Formatting.prefix.Micro
-                    Case 60 To 62
+                    Case R_100R_PRT To R_10kR_PRT
                         'Do nothing yet
-                    Case 64
+                    Case R_Thermocouple
                         this_spec = "±"
                         ' B and R thermocouples switch columns at a reading of 500 and 600. An
                         ' unlisted type leaves spec_value at 0.
@@ -234,7 +234,7 @@ Friend Class Specifications
             Select Case range
                 ' These ranges already produced their text above, so the reading and range
                 ' calculation is skipped.
-                Case 56 To 59, 64
+                Case R_10uA_Elec To R_10nA_Elec, R_Thermocouple
                     Return this_spec
                 Case Else
 
