@@ -67,7 +67,7 @@ Friend Class Specifications
     Public Shared Function CalculateSpecification(ByVal range As Integer, ByVal reading As Decimal, ByVal frequency As Decimal, Optional ByVal thermocouple_type As String = "K", Optional ByVal tcAutoCJ As Boolean = True, Optional ByVal tcUnits As TempUnits = TempUnits.DEG_C, Optional ByVal elec_volts As Decimal = 0, Optional ByVal showcalc As Boolean = False) As String
 
         Dim low_spec_index As Integer
-        Dim spec_pct_reading As Decimal
+        Dim spec_ppm_reading As Decimal
         Dim high_spec_index As Integer
         Dim spec_ppm_range As Decimal
         Dim prefix_index As Formatting.prefix
@@ -96,7 +96,7 @@ Friend Class Specifications
                         high_spec_index = 2
                         ' The result starts at the Micro prefix. A reading of 5 with a column 1
                         ' value of 10 contributes 50 micro-units.
-                        spec_pct_reading = Convert.ToDecimal(specificationarray(range, low_spec_index))
+                        spec_ppm_reading = Convert.ToDecimal(specificationarray(range, low_spec_index))
                         spec_ppm_range = NumConv.Convert_To_Base(specificationarray(range, high_spec_index))
                         prefix_index = Formatting.prefix.Micro
 
@@ -104,7 +104,7 @@ Friend Class Specifications
                     Case R_10nA_DC To R_30A_DC
                         low_spec_index = 1
                         high_spec_index = 2
-                        spec_pct_reading = Convert.ToDecimal(specificationarray(range, low_spec_index))
+                        spec_ppm_reading = Convert.ToDecimal(specificationarray(range, low_spec_index))
                         spec_ppm_range = NumConv.Convert_To_Base(specificationarray(range, high_spec_index))
                         prefix_index = Formatting.prefix.Micro
 
@@ -135,7 +135,7 @@ Friend Class Specifications
                                 high_spec_index = 14
                         End Select
 
-                        spec_pct_reading = Convert.ToDecimal(specificationarray(range, low_spec_index))
+                        spec_ppm_reading = Convert.ToDecimal(specificationarray(range, low_spec_index))
                         spec_ppm_range = NumConv.Convert_To_Base(specificationarray(range, high_spec_index))
                         prefix_index = Formatting.prefix.Micro
                     Case R_100uA_AC To R_30A_AC
@@ -151,13 +151,13 @@ Friend Class Specifications
                                 high_spec_index = 6
                         End Select
 
-                        spec_pct_reading = Convert.ToDecimal(specificationarray(range, low_spec_index))
+                        spec_ppm_reading = Convert.ToDecimal(specificationarray(range, low_spec_index))
                         spec_ppm_range = NumConv.Convert_To_Base(specificationarray(range, high_spec_index))
                         prefix_index = Formatting.prefix.Micro
                     Case R_1R_4W To R_10MR_2W
                         low_spec_index = 1
                         high_spec_index = 2
-                        spec_pct_reading = Convert.ToDecimal(specificationarray(range, low_spec_index))
+                        spec_ppm_reading = Convert.ToDecimal(specificationarray(range, low_spec_index))
                         spec_ppm_range = NumConv.Convert_To_Base(specificationarray(range, high_spec_index))
                         prefix_index = Formatting.prefix.Micro
                     Case R_10uA_Elec To R_10nA_Elec
@@ -179,7 +179,7 @@ Friend Class Specifications
                             Case 300
                                 elec_blank_found = 7
                         End Select
-                        spec_pct_reading = Convert.ToDecimal(specificationarray(range, elec_blank_found))
+                        spec_ppm_reading = Convert.ToDecimal(specificationarray(range, elec_blank_found))
                         spec_ppm_range = 0
                         prefix_index = Formatting.prefix.Micro
                     Case R_100R_PRT To R_10kR_PRT
@@ -240,7 +240,7 @@ Friend Class Specifications
 
                     '---- Spec Calculation in Volts
 
-                    ppmOfReading = Math.Abs(reading) * spec_pct_reading
+                    ppmOfReading = Math.Abs(reading) * spec_ppm_reading
                     ' When the range term is not positive, ppmOfRange keeps its initial 0.
                     If spec_ppm_range > 0 Then ppmOfRange = CalibratorLimits.rangeMax(range) * spec_ppm_range
 
@@ -263,7 +263,7 @@ Friend Class Specifications
                         prefix_index = prefix_index + 1
                     End If
                     If showcalc Then
-                        FormMessage.ShowAutoCloseMessage("ppm_reading_spec = " & spec_pct_reading.ToString & vbCr & _
+                        FormMessage.ShowAutoCloseMessage("ppm_reading_spec = " & spec_ppm_reading.ToString & vbCr & _
                                                          "ppm_range_spec = " & spec_ppm_range.ToString & vbCr & _
                                                          "range_prefix_index = " & prefix_index.ToString & vbCr & _
                                                          "ppm of Reading = " & ppmOfReading.ToString & vbCr & _
