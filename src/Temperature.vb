@@ -59,9 +59,9 @@ Class Temperature
 
         ' prt_index must be 0 to 6 or the array read throws.
         r0 = Convert.ToDouble(Probe_Lin_Data(ProbeDataType.ITS_R0, prt_index), Globalization.CultureInfo.InvariantCulture)
-        a_HIGH = Convert.ToDouble(Probe_Lin_Data(ProbeDataType.ITS_a_high, prt_index), Globalization.CultureInfo.InvariantCulture)
-        b_HIGH = Convert.ToDouble(Probe_Lin_Data(ProbeDataType.ITS_b_high, prt_index), Globalization.CultureInfo.InvariantCulture)
-        c_HIGH = Convert.ToDouble(Probe_Lin_Data(ProbeDataType.ITS_c_high, prt_index), Globalization.CultureInfo.InvariantCulture)
+        a_high = Convert.ToDouble(Probe_Lin_Data(ProbeDataType.ITS_a_high, prt_index), Globalization.CultureInfo.InvariantCulture)
+        b_high = Convert.ToDouble(Probe_Lin_Data(ProbeDataType.ITS_b_high, prt_index), Globalization.CultureInfo.InvariantCulture)
+        c_high = Convert.ToDouble(Probe_Lin_Data(ProbeDataType.ITS_c_high, prt_index), Globalization.CultureInfo.InvariantCulture)
         a_low = Convert.ToDouble(Probe_Lin_Data(ProbeDataType.ITS_a_low, prt_index), Globalization.CultureInfo.InvariantCulture)
         b_low = Convert.ToDouble(Probe_Lin_Data(ProbeDataType.ITS_b_low, prt_index), Globalization.CultureInfo.InvariantCulture)
 
@@ -117,7 +117,7 @@ Class Temperature
             'Beta range calculation 0.0 to 660.00 deg C
             'Z =  W_x - [A HIGH * (W_x - 1)+ B HIGH *(W_x - 1) ^2+ C HIGH(W_x - 1) ^3]
             'T =((z) - 2.64 )/1.64
-            z = W_x - (a_HIGH * (W_x - 1) + b_HIGH * (W_x - 1) * (W_x - 1) + c_HIGH * (W_x - 1) * (W_x - 1) * (W_x - 1))
+            z = W_x - (a_high * (W_x - 1) + b_high * (W_x - 1) * (W_x - 1) + c_high * (W_x - 1) * (W_x - 1) * (W_x - 1))
             ' At z = 1 the base is (1 - 2.64)/1.64 = -1.
             For i = 1 To 9
                 t = t + alpha_coeffs(i) * ((z - 2.64) / 1.64) ^ i
