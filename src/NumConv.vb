@@ -38,7 +38,7 @@ Public Class NumConv
     Public Shared Function Convert_To_Base(ByVal Value_String As String) As Decimal
         Dim Code As String
         Dim Value As Decimal
-        Dim Before As Decimal
+        Dim Multiplier As Decimal
         Dim After As String
         Code = ""
         After = ""
@@ -62,23 +62,23 @@ Public Class NumConv
 
         If After <> "" Then
             Select Case Left(After, 1)
-                Case "T" : Before = 1000000000000D
-                Case "G" : Before = 1000000000D
-                Case "M" : Before = 1000000D
-                Case "k" : Before = 1000D
-                Case "K" : Before = 1000D
-                Case "m" : Before = 0.001D
-                Case "u" : Before = 0.000001D
-                Case "μ" : Before = 0.000001D
-                Case "n" : Before = 0.000000001D
-                Case "p" : Before = 0.000000000001D
-                Case "f" : Before = 0.000000000000001D
-                Case "a" : Before = 0.000000000000000001D
+                Case "T" : Multiplier = 1000000000000D
+                Case "G" : Multiplier = 1000000000D
+                Case "M" : Multiplier = 1000000D
+                Case "k" : Multiplier = 1000D
+                Case "K" : Multiplier = 1000D
+                Case "m" : Multiplier = 0.001D
+                Case "u" : Multiplier = 0.000001D
+                Case "μ" : Multiplier = 0.000001D
+                Case "n" : Multiplier = 0.000000001D
+                Case "p" : Multiplier = 0.000000000001D
+                Case "f" : Multiplier = 0.000000000000001D
+                Case "a" : Multiplier = 0.000000000000000001D
                 Case Else
-                    Before = 1D
+                    Multiplier = 1D
             End Select
 
-            Value = Value * Before
+            Value = Value * Multiplier
         End If
 
         Convert_To_Base = Value
