@@ -40,7 +40,6 @@ Public Class NumConv
         Dim Value As Decimal
         Dim Multiplier As Decimal
         Dim After As String
-        Code = ""
         After = ""
 
 
