@@ -71,7 +71,7 @@ Friend Class Specifications
         Dim high_spec_index As Integer
         Dim spec_ppm_range As Decimal
         Dim prefix_index As Formatting.prefix
-        Dim elec_blank_found As Integer
+        Dim elec_column As Integer
         Dim this_spec As String
         Dim spec_value As Decimal
         Dim ppmOfReading As Decimal
@@ -79,7 +79,7 @@ Friend Class Specifications
 
         spec_value = 0
         this_spec = ""
-        elec_blank_found = 0
+        elec_column = 0
         Try
 
             ' Readings of 1E15 or more are treated as an over-range marker.
@@ -165,21 +165,21 @@ Friend Class Specifications
                         ' columns 2 to 7.
                         Select Case elec_volts
                             Case Is <= 10
-                                elec_blank_found = 1
+                                elec_column = 1
                             Case 50
-                                elec_blank_found = 2
+                                elec_column = 2
                             Case 100
-                                elec_blank_found = 3
+                                elec_column = 3
                             Case 150
-                                elec_blank_found = 4
+                                elec_column = 4
                             Case 200
-                                elec_blank_found = 5
+                                elec_column = 5
                             Case 250
-                                elec_blank_found = 6
+                                elec_column = 6
                             Case 300
-                                elec_blank_found = 7
+                                elec_column = 7
                         End Select
-                        spec_ppm_reading = Convert.ToDecimal(specificationarray(range, elec_blank_found))
+                        spec_ppm_reading = Convert.ToDecimal(specificationarray(range, elec_column))
                         spec_ppm_range = 0
                         prefix_index = Formatting.prefix.Micro
                     Case R_100R_PRT To R_10kR_PRT
