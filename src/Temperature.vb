@@ -196,7 +196,7 @@ Class Temperature
     End Function
     'Sets standard coefficients for IEC operation.
     Public Shared Sub set_default_IEC_coefficients(ByVal probeindex As Integer)
-        'Part I: Set R0, a, b and c per IEC-60751 Appendix A
+        'Sets R0, a, b and c per IEC-60751 Appendix A
         'This table comes from IEC 60751 Appendix A
 
         Temperature.Probe_Lin_Data(Temperature.ProbeDataType.IEC_R0, probeindex) = "100"
