@@ -550,20 +550,20 @@ Partial Public Class MainForm
         GC.Collect()
 
         ' Bytes are divided by 1000, so 1,600,000 bytes shows as 1600 kb.
-        CurrrentMemorySize = GC.GetTotalMemory(True) / 1000.0#
+        CurrentMemorySize = GC.GetTotalMemory(True) / 1000.0#
 
         ' A value of 0 marks the first call, so the baseline is the first measured figure.
-        If InitialMemorySize = 0.0# Then InitialMemorySize = CurrrentMemorySize
-        If CurrrentMemorySize > PeakMemorySize Then PeakMemorySize = CurrrentMemorySize
+        If InitialMemorySize = 0.0# Then InitialMemorySize = CurrentMemorySize
+        If CurrentMemorySize > PeakMemorySize Then PeakMemorySize = CurrentMemorySize
 
         LabelMemInfo1.Text = " INI=" & Format(InitialMemorySize, "####0.000") & "kb" & Chr(13)
-        LabelMemInfo1.Text &= " SYS=" & Format(CurrrentMemorySize, "####0.000") & "kb" & Chr(13)
+        LabelMemInfo1.Text &= " SYS=" & Format(CurrentMemorySize, "####0.000") & "kb" & Chr(13)
         LabelMemInfo1.Text &= " PK=" & Format(PeakMemorySize, "####0.000") & "kb" & Chr(13)
-        LabelMemInfo1.Text &= " INC=" & Format(CurrrentMemorySize - InitialMemorySize, "####0") & "kb"
+        LabelMemInfo1.Text &= " INC=" & Format(CurrentMemorySize - InitialMemorySize, "####0") & "kb"
 
         ' The form is closed whenever usage has grown by more than 1500 kb since the first figure
         ' (the INC above), whether or not the debug panel is visible.
-        If CurrrentMemorySize - InitialMemorySize > 1500.0# Then
+        If CurrentMemorySize - InitialMemorySize > 1500.0# Then
             FormMessage.ShowAutoCloseMessage("Starting Screen Saver...", 2.0#, True, 600, 80)
             Me.Close()
         End If

@@ -22,7 +22,7 @@ Partial Public Class MainForm
     Dim ScreenSave_Active As Boolean = False
 
     Dim InitialMemorySize As Double = 0.0
-    Dim CurrrentMemorySize As Double = 0.0
+    Dim CurrentMemorySize As Double = 0.0
     Dim PeakMemorySize As Double = 0.0
 
     Dim trigger_remote_reading As Boolean = False
