@@ -7,7 +7,7 @@ Class ErrorHandling
         InvalidFunction
     End Enum
 
-    Sub inserError(ByVal errorType As Integer)
+    Sub insertError(ByVal errorType As Integer)
 
     End Sub
 
