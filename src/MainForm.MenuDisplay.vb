@@ -503,11 +503,11 @@ Partial Public Class MainForm
 
             End If
 
-            ' This compares the menuPages value as a number, so only pages whose underlying value
-            ' is 12 or less get the autorange marker. Reordering or inserting members in menuPages
-            ' changes which pages get it. The RESE pages are excluded because they use button 0
-            ' for the 0 V setting.
-            If menuPage <= 12 And menuPage <> menuPages.RESE_P1 And menuPage <> menuPages.RESE_P2 Then
+            ' This compares the menuPages value in order, so only the range pages, DCV to ACI_P2,
+            ' get the autorange marker. Reordering or inserting members in menuPages changes which
+            ' pages get it. The RESE pages are excluded because they use button 0 for the 0 V
+            ' setting.
+            If menuPage <= menuPages.ACI_P2 And menuPage <> menuPages.RESE_P1 And menuPage <> menuPages.RESE_P2 Then
                 If calibrator.DMM_Autorange = 1 Then
                     menuButtons(0).ForeColor = Color.Yellow
                     menuButtons(0).Text = yellow_cursor_start + menuButtons(0).Text + yellow_cursor_end
