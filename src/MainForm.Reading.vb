@@ -170,12 +170,10 @@ Partial Public Class MainForm
             End If
             ' If shunt mode is also on, the PRT conversion takes the shunt-converted value.
             If prt_active Then
-                Dim my_freq As String = ""
                 ' freq_control shows the resistance before it is converted to temperature. Later
                 ' steps keep this text unless the reading is over range.
                 freq_control.Text = calibrator.FormattedReading(calibrator.DMM_Range, calibrator.calculated_reading, calibrator.DMM_Digits, "")
                 If freq_control.Visible = False Then freq_control.Visible = True
-                my_freq = freq_control.Text
                 If Probe_Config_Data(5, active_prt_probe) = "ITS" Then
                     calibrator.calculated_reading = PRT_to_temperature_ITS(calibrator.calculated_reading, active_prt_probe)
                 Else
