@@ -515,11 +515,11 @@ Partial Public Class MainForm
             ElseIf menuPage = menuPages.config_frequencyTechnique Then
                 Select Case button
                     Case 0
-                        calibrator.set_frequency_mode(CInt(FrequencyMode.Counter))
+                        calibrator.set_frequency_mode(FrequencyMode.Counter)
                         MenuLock = False
                         UpdateMenuDisplay()
                     Case 1
-                        calibrator.set_frequency_mode(CInt(FrequencyMode.Period))
+                        calibrator.set_frequency_mode(FrequencyMode.Period)
                         MenuLock = False
                         UpdateMenuDisplay()
                     Case 2

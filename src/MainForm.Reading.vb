@@ -162,7 +162,7 @@ Partial Public Class MainForm
                 End If
 
                 ' This shows the nulled volts before conversion to current.
-                LabelMode.Text = translate("Measured Volts").ToString & " : " & calibrator.FormattedReading(calibrator.DMM_Range, calibrator.DMM_Reading, calibrator.DMM_Digits, "")
+                LabelMode.Text = translate("Measured Volts") & " : " & calibrator.FormattedReading(calibrator.DMM_Range, calibrator.DMM_Reading, calibrator.DMM_Digits, "")
                 If LabelMode.Visible = False Then LabelMode.Visible = True
             Else
                 calculated_units = ""
