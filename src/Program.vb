@@ -387,30 +387,24 @@ Structure SYSTEMTIME
         Return directoryName
     End Function
     Public Shared Function GetTime() As String
-        Dim s As String
         Dim t As New Program.SYSTEMTIME()
         GetLocalTime(t)
         ' Prefixing "0" and keeping the last two characters pads single digits, so 7 gives
         ' "07" and 12 stays "12".
-        s = NumConv.Right(("0" + t.wHour.ToString), 2) _
+        Return NumConv.Right(("0" + t.wHour.ToString), 2) _
          + ":" + NumConv.Right(("0" + t.wMinute.ToString), 2)
-        Return s
     End Function
     Public Shared Function GetDatestring_dd_mm_yy() As String
-        Dim s As String
         Dim t As New Program.SYSTEMTIME()
         GetLocalTime(t)
-        s = NumConv.Right(("0" + t.wDay.ToString), 2) _
+        Return NumConv.Right(("0" + t.wDay.ToString), 2) _
          + "/" + NumConv.Right(("0" + t.wMonth.ToString), 2) + "/" + NumConv.Right(("0" + t.wYear.ToString), 2)
-        Return s
     End Function
     Public Shared Function GetDatestring_mm_dd_yy() As String
-        Dim s As String
         Dim t As New Program.SYSTEMTIME()
         GetLocalTime(t)
-        s = NumConv.Right(("0" + t.wMonth.ToString), 2) _
+        Return NumConv.Right(("0" + t.wMonth.ToString), 2) _
          + "/" + NumConv.Right(("0" + t.wDay.ToString), 2) + "/" + NumConv.Right(("0" + t.wYear.ToString), 2)
-        Return s
     End Function
     Public Shared Sub SetTime(ByVal new_h As Integer, _
                                       ByVal new_m As Integer)
