@@ -516,12 +516,12 @@ continue_after_prt_mode_quit_test:
     ''' </summary>
     Private Sub start_settings_mode(Optional ByVal ForceMenuPage As FormMenu.menuPages = FormMenu.menuPages.SettingsMenu, _
                                            Optional ByVal ForceInputMode As String = "")
-        Dim testFormMenu As New FormMenu(calibrator, serialInput, calibrator_remote, ForceMenuPage, ForceInputMode)
+        Dim menuForm As New FormMenu(calibrator, serialInput, calibrator_remote, ForceMenuPage, ForceInputMode)
         calibrator.send_command("J0", True)
         Me.listenToSerialInput = False
-        testFormMenu.RunOnClose(AddressOf ResumeWhenOtherFormCloses)
-        testFormMenu.RunOnQuit(AddressOf QuitWhenOtherFormCloses)
-        testFormMenu.Show()
+        menuForm.RunOnClose(AddressOf ResumeWhenOtherFormCloses)
+        menuForm.RunOnQuit(AddressOf QuitWhenOtherFormCloses)
+        menuForm.Show()
     End Sub
 
     ''' <summary>
