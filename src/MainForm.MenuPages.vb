@@ -744,40 +744,40 @@ Partial Public Class MainForm
         ' so the function returns False.
         Try
 
-            Dim formSmallConsole As FormHelp = New FormHelp
-            formSmallConsole.Show()
-            formSmallConsole.Refresh()
+            Dim helpForm As FormHelp = New FormHelp
+            helpForm.Show()
+            helpForm.Refresh()
 
             If isVoltageRange(calibrator.Range) Then
-                formSmallConsole.set_picture("connections_voltage")
-                formSmallConsole.SetHeading(File_io.translate("Voltage Connection Diagram"))
+                helpForm.set_picture("connections_voltage")
+                helpForm.SetHeading(File_io.translate("Voltage Connection Diagram"))
             ElseIf isCurrentRange(calibrator.Range) Then
 
             ElseIf isResistanceRange(calibrator.Range) Then
                 ' Every resistance range gets the 2-wire diagram.
-                formSmallConsole.set_picture("connections_ohms_2_wire")
-                formSmallConsole.SetHeading(File_io.translate("2-Wire Resistance Connection Diagram"))
+                helpForm.set_picture("connections_ohms_2_wire")
+                helpForm.SetHeading(File_io.translate("2-Wire Resistance Connection Diagram"))
             ElseIf isCapacitanceRange(calibrator.Range) Then
-                formSmallConsole.set_picture("connections_capacitance")
-                formSmallConsole.SetHeading(File_io.translate("Capacitance Connection Diagram"))
+                helpForm.set_picture("connections_capacitance")
+                helpForm.SetHeading(File_io.translate("Capacitance Connection Diagram"))
             ElseIf isInductanceRange(calibrator.Range) Then
-                formSmallConsole.set_picture("connections_inductance")
-                formSmallConsole.SetHeading(File_io.translate("Inductance Connection Diagram"))
+                helpForm.set_picture("connections_inductance")
+                helpForm.SetHeading(File_io.translate("Inductance Connection Diagram"))
             ElseIf isPWMRange(calibrator.Range) Then
-                formSmallConsole.set_picture("connections_pwm")
-                formSmallConsole.SetHeading(File_io.translate("Pulse Width Modulation / Duty Cycle Connection Diagram"))
+                helpForm.set_picture("connections_pwm")
+                helpForm.SetHeading(File_io.translate("Pulse Width Modulation / Duty Cycle Connection Diagram"))
             ElseIf isFrequencyRange(calibrator.Range) Then
-                formSmallConsole.set_picture("connections_frequency")
-                formSmallConsole.SetHeading(File_io.translate("Frequency Connection Diagram"))
+                helpForm.set_picture("connections_frequency")
+                helpForm.SetHeading(File_io.translate("Frequency Connection Diagram"))
             ElseIf isRPMRange(calibrator.Range) Then
-                formSmallConsole.set_picture("connections_tacho")
-                formSmallConsole.SetHeading(File_io.translate("Tachometer Connection Diagram"))
+                helpForm.set_picture("connections_tacho")
+                helpForm.SetHeading(File_io.translate("Tachometer Connection Diagram"))
             ElseIf isThermocoupleRange(calibrator.Range) Then
-                formSmallConsole.set_picture("connections_thermo")
-                formSmallConsole.SetHeading(File_io.translate("Thermocouple Simulation Connection Diagram"))
+                helpForm.set_picture("connections_thermo")
+                helpForm.SetHeading(File_io.translate("Thermocouple Simulation Connection Diagram"))
             Else
-                formSmallConsole.set_picture("connections_voltage")
-                formSmallConsole.SetHeading(File_io.translate("Voltage Connection Diagram"))
+                helpForm.set_picture("connections_voltage")
+                helpForm.SetHeading(File_io.translate("Voltage Connection Diagram"))
             End If
 
         Catch ex As Exception
