@@ -16,34 +16,34 @@ Partial Public Class MainForm
         Dim ap As String = "▶▶"
         Dim an As String = "◀◀"
 
-        Dim ohms1 As String = "100Ω"
-        Dim ohms4 As String = "1kΩ"
-        Dim ohmsp4 As String = "10kΩ"
-        Dim ohms5 As String = "1Ω"
-        Dim ohms6 As String = "HI Ω " & ap
-        Dim Ipm As String = an & " pA"
-        Dim ohms2 As String = "100MΩ"
-        Dim ohms3 As String = "1GΩ"
+        Dim ohms100 As String = "100Ω"
+        Dim ohms1k As String = "1kΩ"
+        Dim ohms10k As String = "10kΩ"
+        Dim ohms1 As String = "1Ω"
+        Dim ohmsHigh As String = "HI Ω " & ap
+        Dim picoAmps As String = an & " pA"
+        Dim ohms100M As String = "100MΩ"
+        Dim ohms1G As String = "1GΩ"
 
         ' Blanking a label is how a key is removed for a model. The loop below hides any key whose
         ' text ends up empty. Models whose number contains "09" or "71" lose the 1Ω, HI Ω and pA
         ' keys.
         If ModelNumber.Contains("09") Or ModelNumber.Contains("71") Then
-            ohms5 = ""
-            ohms6 = ""
-            Ipm = ""
+            ohms1 = ""
+            ohmsHigh = ""
+            picoAmps = ""
         End If
         ' A model number containing "71" additionally loses the 100MΩ and 1GΩ keys.
         If ModelNumber.Contains("71") Then
-            ohms2 = ""
-            ohms3 = ""
+            ohms100M = ""
+            ohms1G = ""
         End If
 
         ' In low-current ohms mode, the 100Ω, 1kΩ and 10kΩ keys carry an LO suffix.
         If calibrator.Ohms_Mode = calibrator.OhmsMode.Low_I Then
-            ohms1 = "100Ω LO"
-            ohms4 = "1kΩ LO"
-            ohmsp4 = "10kΩ LO"
+            ohms100 = "100Ω LO"
+            ohms1k = "1kΩ LO"
+            ohms10k = "10kΩ LO"
 
         End If
 
@@ -86,9 +86,9 @@ Partial Public Class MainForm
 
         menuText(2, 0) = units
         menuText(2, 1) = File_io.translate("10Ω")
-        menuText(2, 2) = File_io.translate(ohms1)
-        menuText(2, 3) = File_io.translate(ohms4)
-        menuText(2, 4) = File_io.translate(ohmsp4)
+        menuText(2, 2) = File_io.translate(ohms100)
+        menuText(2, 3) = File_io.translate(ohms1k)
+        menuText(2, 4) = File_io.translate(ohms10k)
         menuText(2, 5) = File_io.translate("100kΩ")
         menuText(2, 6) = ap
 
@@ -96,16 +96,16 @@ Partial Public Class MainForm
         menuText(3, 1) = an
         menuText(3, 2) = File_io.translate("1MΩ")
         menuText(3, 3) = File_io.translate("10MΩ")
-        menuText(3, 4) = File_io.translate(ohms2)
-        menuText(3, 5) = File_io.translate(ohms3)
-        menuText(3, 6) = File_io.translate(ohms6)
+        menuText(3, 4) = File_io.translate(ohms100M)
+        menuText(3, 5) = File_io.translate(ohms1G)
+        menuText(3, 6) = File_io.translate(ohmsHigh)
 
         menuText(4, 0) = units
-        menuText(4, 1) = File_io.translate(ohms5)
+        menuText(4, 1) = File_io.translate(ohms1)
         menuText(4, 2) = File_io.translate("10Ω")
-        menuText(4, 3) = File_io.translate(ohms1)
-        menuText(4, 4) = File_io.translate(ohms4)
-        menuText(4, 5) = File_io.translate(ohmsp4)
+        menuText(4, 3) = File_io.translate(ohms100)
+        menuText(4, 4) = File_io.translate(ohms1k)
+        menuText(4, 5) = File_io.translate(ohms10k)
         menuText(4, 6) = ap
 
         menuText(5, 0) = units
@@ -133,7 +133,7 @@ Partial Public Class MainForm
         menuText(7, 6) = ""
 
         menuText(8, 0) = units
-        menuText(8, 1) = File_io.translate(Ipm)
+        menuText(8, 1) = File_io.translate(picoAmps)
         menuText(8, 2) = File_io.translate("100uA")
         menuText(8, 3) = File_io.translate("1mA")
         menuText(8, 4) = File_io.translate("10mA")
