@@ -13,15 +13,15 @@ Partial Public Class MainForm
         Dim menuText(,) As String
         Dim prefix As String = "- "
         Dim suffix As String = " -"
-        Dim ap As String = "▶▶"
-        Dim an As String = "◀◀"
+        Dim arrowNext As String = "▶▶"
+        Dim arrowBack As String = "◀◀"
 
         Dim ohms100 As String = "100Ω"
         Dim ohms1k As String = "1kΩ"
         Dim ohms10k As String = "10kΩ"
         Dim ohms1 As String = "1Ω"
-        Dim ohmsHigh As String = "HI Ω " & ap
-        Dim picoAmps As String = an & " pA"
+        Dim ohmsHigh As String = "HI Ω " & arrowNext
+        Dim picoAmps As String = arrowBack & " pA"
         Dim ohms100M As String = "100MΩ"
         Dim ohms1G As String = "1GΩ"
 
@@ -90,10 +90,10 @@ Partial Public Class MainForm
         menuText(2, 3) = File_io.translate(ohms1k)
         menuText(2, 4) = File_io.translate(ohms10k)
         menuText(2, 5) = File_io.translate("100kΩ")
-        menuText(2, 6) = ap
+        menuText(2, 6) = arrowNext
 
         menuText(3, 0) = units
-        menuText(3, 1) = an
+        menuText(3, 1) = arrowBack
         menuText(3, 2) = File_io.translate("1MΩ")
         menuText(3, 3) = File_io.translate("10MΩ")
         menuText(3, 4) = File_io.translate(ohms100M)
@@ -106,10 +106,10 @@ Partial Public Class MainForm
         menuText(4, 3) = File_io.translate(ohms100)
         menuText(4, 4) = File_io.translate(ohms1k)
         menuText(4, 5) = File_io.translate(ohms10k)
-        menuText(4, 6) = ap
+        menuText(4, 6) = arrowNext
 
         menuText(5, 0) = units
-        menuText(5, 1) = an
+        menuText(5, 1) = arrowBack
         menuText(5, 2) = File_io.translate("100kΩ")
         menuText(5, 3) = ""
         menuText(5, 4) = ""
@@ -117,15 +117,15 @@ Partial Public Class MainForm
         menuText(5, 6) = ""
 
         menuText(6, 0) = File_io.translate("OFF")
-        menuText(6, 1) = an & " LO Ω"
+        menuText(6, 1) = arrowBack & " LO Ω"
         menuText(6, 2) = File_io.translate("10V")
         menuText(6, 3) = File_io.translate("50V")
         menuText(6, 4) = File_io.translate("100V")
         menuText(6, 5) = File_io.translate("150V")
-        menuText(6, 6) = ap
+        menuText(6, 6) = arrowNext
 
         menuText(7, 0) = File_io.translate("OFF")
-        menuText(7, 1) = an
+        menuText(7, 1) = arrowBack
         menuText(7, 2) = File_io.translate("200V")
         menuText(7, 3) = File_io.translate("250V")
         menuText(7, 4) = File_io.translate("300V")
@@ -138,10 +138,10 @@ Partial Public Class MainForm
         menuText(8, 3) = File_io.translate("1mA")
         menuText(8, 4) = File_io.translate("10mA")
         menuText(8, 5) = File_io.translate("100mA")
-        menuText(8, 6) = ap
+        menuText(8, 6) = arrowNext
 
         menuText(9, 0) = units
-        menuText(9, 1) = an
+        menuText(9, 1) = arrowBack
         menuText(9, 2) = File_io.translate("1A")
         menuText(9, 3) = File_io.translate("10A")
         menuText(9, 4) = File_io.translate("30A")
@@ -154,7 +154,7 @@ Partial Public Class MainForm
         menuText(10, 3) = File_io.translate("1uA")
         menuText(10, 4) = File_io.translate("10uA")
         menuText(10, 5) = File_io.translate("")
-        menuText(10, 6) = ap
+        menuText(10, 6) = arrowNext
 
         menuText(11, 0) = units
         menuText(11, 1) = File_io.translate("100uA")
@@ -162,10 +162,10 @@ Partial Public Class MainForm
         menuText(11, 3) = File_io.translate("10mA")
         menuText(11, 4) = File_io.translate("100mA")
         menuText(11, 5) = File_io.translate("1A")
-        menuText(11, 6) = ap
+        menuText(11, 6) = arrowNext
 
         menuText(12, 0) = units
-        menuText(12, 1) = an
+        menuText(12, 1) = arrowBack
         menuText(12, 2) = File_io.translate("10A")
         menuText(12, 3) = File_io.translate("30A")
         menuText(12, 4) = File_io.translate("")
@@ -197,7 +197,7 @@ Partial Public Class MainForm
         menuText(15, 6) = ""
 
         menuText(16, 0) = File_io.translate("CJC SETUP")
-        menuText(16, 1) = an
+        menuText(16, 1) = arrowBack
         menuText(16, 2) = File_io.translate("TYPE R")
         menuText(16, 3) = File_io.translate("TYPE S")
         menuText(16, 4) = File_io.translate("TYPE T")
@@ -273,7 +273,7 @@ Partial Public Class MainForm
         menuText(25, 2) = "500ms"
         menuText(25, 3) = "1s"
         menuText(25, 4) = "2s"
-        menuText(25, 5) = ap
+        menuText(25, 5) = arrowNext
         menuText(25, 6) = File_io.translate("BACK")
 
         menuText(26, 0) = "4s"
@@ -281,7 +281,7 @@ Partial Public Class MainForm
         menuText(26, 2) = "16s"
         menuText(26, 3) = "32s"
         menuText(26, 4) = ""
-        menuText(26, 5) = an
+        menuText(26, 5) = arrowBack
         menuText(26, 6) = File_io.translate("BACK")
 
         menuText(27, 0) = File_io.translate("AUTO")
@@ -369,10 +369,10 @@ Partial Public Class MainForm
         menuText(37, 2) = "TYPE J"
         menuText(37, 3) = "TYPE K"
         menuText(37, 4) = "TYPE N"
-        menuText(37, 5) = ap
+        menuText(37, 5) = arrowNext
         menuText(37, 6) = "BACK"
 
-        menuText(38, 0) = an
+        menuText(38, 0) = arrowBack
         menuText(38, 1) = "TYPE R"
         menuText(38, 2) = "TYPE S"
         menuText(38, 3) = "TYPE T"
