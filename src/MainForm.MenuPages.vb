@@ -47,13 +47,13 @@ Partial Public Class MainForm
 
         End If
 
-        Dim units As String
+        Dim autoKeyText As String
         ' Key 0 on most function pages shows this label: CAL MODE while calibration mode is on,
         ' AUTO otherwise.
         If calibrator.Calibration_Mode = True Then
-            units = File_io.translate("CAL MODE")
+            autoKeyText = File_io.translate("CAL MODE")
         Else
-            units = File_io.translate("AUTO")
+            autoKeyText = File_io.translate("AUTO")
         End If
 
 
@@ -68,7 +68,7 @@ Partial Public Class MainForm
         ' buttons, would index past it.
         ReDim menuText(38, 6)
 
-        menuText(0, 0) = units
+        menuText(0, 0) = autoKeyText
         menuText(0, 1) = File_io.translate("100mV")
         menuText(0, 2) = File_io.translate("1V")
         menuText(0, 3) = File_io.translate("10V")
@@ -76,7 +76,7 @@ Partial Public Class MainForm
         menuText(0, 5) = File_io.translate("1kV")
         menuText(0, 6) = ""
 
-        menuText(1, 0) = units
+        menuText(1, 0) = autoKeyText
         menuText(1, 1) = File_io.translate("100mV")
         menuText(1, 2) = File_io.translate("1V")
         menuText(1, 3) = File_io.translate("10V")
@@ -84,7 +84,7 @@ Partial Public Class MainForm
         menuText(1, 5) = File_io.translate("1kV")
         menuText(1, 6) = ""
 
-        menuText(2, 0) = units
+        menuText(2, 0) = autoKeyText
         menuText(2, 1) = File_io.translate("10Ω")
         menuText(2, 2) = File_io.translate(ohms100)
         menuText(2, 3) = File_io.translate(ohms1k)
@@ -92,7 +92,7 @@ Partial Public Class MainForm
         menuText(2, 5) = File_io.translate("100kΩ")
         menuText(2, 6) = arrowNext
 
-        menuText(3, 0) = units
+        menuText(3, 0) = autoKeyText
         menuText(3, 1) = arrowBack
         menuText(3, 2) = File_io.translate("1MΩ")
         menuText(3, 3) = File_io.translate("10MΩ")
@@ -100,7 +100,7 @@ Partial Public Class MainForm
         menuText(3, 5) = File_io.translate(ohms1G)
         menuText(3, 6) = File_io.translate(ohmsHigh)
 
-        menuText(4, 0) = units
+        menuText(4, 0) = autoKeyText
         menuText(4, 1) = File_io.translate(ohms1)
         menuText(4, 2) = File_io.translate("10Ω")
         menuText(4, 3) = File_io.translate(ohms100)
@@ -108,7 +108,7 @@ Partial Public Class MainForm
         menuText(4, 5) = File_io.translate(ohms10k)
         menuText(4, 6) = arrowNext
 
-        menuText(5, 0) = units
+        menuText(5, 0) = autoKeyText
         menuText(5, 1) = arrowBack
         menuText(5, 2) = File_io.translate("100kΩ")
         menuText(5, 3) = ""
@@ -132,7 +132,7 @@ Partial Public Class MainForm
         menuText(7, 5) = ""
         menuText(7, 6) = ""
 
-        menuText(8, 0) = units
+        menuText(8, 0) = autoKeyText
         menuText(8, 1) = File_io.translate(picoAmps)
         menuText(8, 2) = File_io.translate("100uA")
         menuText(8, 3) = File_io.translate("1mA")
@@ -140,7 +140,7 @@ Partial Public Class MainForm
         menuText(8, 5) = File_io.translate("100mA")
         menuText(8, 6) = arrowNext
 
-        menuText(9, 0) = units
+        menuText(9, 0) = autoKeyText
         menuText(9, 1) = arrowBack
         menuText(9, 2) = File_io.translate("1A")
         menuText(9, 3) = File_io.translate("10A")
@@ -148,7 +148,7 @@ Partial Public Class MainForm
         menuText(9, 5) = File_io.translate("")
         menuText(9, 6) = File_io.translate("")
 
-        menuText(10, 0) = units
+        menuText(10, 0) = autoKeyText
         menuText(10, 1) = File_io.translate("10nA")
         menuText(10, 2) = File_io.translate("100nA")
         menuText(10, 3) = File_io.translate("1uA")
@@ -156,7 +156,7 @@ Partial Public Class MainForm
         menuText(10, 5) = File_io.translate("")
         menuText(10, 6) = arrowNext
 
-        menuText(11, 0) = units
+        menuText(11, 0) = autoKeyText
         menuText(11, 1) = File_io.translate("100uA")
         menuText(11, 2) = File_io.translate("1mA")
         menuText(11, 3) = File_io.translate("10mA")
@@ -164,7 +164,7 @@ Partial Public Class MainForm
         menuText(11, 5) = File_io.translate("1A")
         menuText(11, 6) = arrowNext
 
-        menuText(12, 0) = units
+        menuText(12, 0) = autoKeyText
         menuText(12, 1) = arrowBack
         menuText(12, 2) = File_io.translate("10A")
         menuText(12, 3) = File_io.translate("30A")
