@@ -41,32 +41,32 @@ Partial Public Class MainForm
                     Case 0
                         set_auto_cal_state()
                     Case 1
-                        calibrator.set_range(45)
+                        calibrator.set_range(R_10R_2W)
                     Case 2
                         ' Key 2 sets the current mode explicitly after choosing the range. Keys 3
                         ' and 4 rely on Ohms_Mode already being set. Low_I ranges 49 to 51 pair
                         ' with High_I ranges 46 to 48.
                         If calibrator.Ohms_Mode = OhmsMode.Low_I Then
-                            calibrator.set_range(49)
+                            calibrator.set_range(R_100R_2W_LowI)
                             calibrator.setOhmsMode(OhmsMode.Low_I)
                         Else
-                            calibrator.set_range(46)
+                            calibrator.set_range(R_100R_2W)
                             calibrator.setOhmsMode(OhmsMode.High_I)
                         End If
                     Case 3
                         If calibrator.Ohms_Mode = OhmsMode.Low_I Then
-                            calibrator.set_range(50)
+                            calibrator.set_range(R_1kR_2W_LowI)
                         Else
-                            calibrator.set_range(47)
+                            calibrator.set_range(R_1kR_2W)
                         End If
                     Case 4
                         If calibrator.Ohms_Mode = OhmsMode.Low_I Then
-                            calibrator.set_range(51)
+                            calibrator.set_range(R_10kR_2W_LowI)
                         Else
-                            calibrator.set_range(48)
+                            calibrator.set_range(R_10kR_2W)
                         End If
                     Case 5
-                        calibrator.set_range(52)
+                        calibrator.set_range(R_100kR_2W)
                     Case 6
                         SetMenuPage(menuPages.RES2_P2)
                         MenuLock = True
@@ -79,23 +79,23 @@ Partial Public Class MainForm
                         SetMenuPage(menuPages.RES2_P1)
                         MenuLock = True
                     Case 2
-                        calibrator.set_range(53)
+                        calibrator.set_range(R_1MR_2W)
                     Case 3
-                        calibrator.set_range(54)
+                        calibrator.set_range(R_10MR_2W)
                     Case 4
                         ' On models whose number contains "71", keys 4 and 5 do nothing except the
                         ' status refresh below.
                         If Settings.ModelNumber.Contains("71") Then Exit Select
-                        calibrator.set_range(70)
+                        calibrator.set_range(R_100MR_2W)
                     Case 5
                         If Settings.ModelNumber.Contains("71") Then Exit Select
-                        calibrator.set_range(71)
+                        calibrator.set_range(R_1GR_2W)
                     Case 6
                         ' Exit Select skips the rest of the case but still reaches getStatus.
                         If Settings.ModelNumber.Contains("09") Or Settings.ModelNumber.Contains("71") Then Exit Select
                         MenuLock = False
                         ' Selects range 56 with the electro voltage at 0 and auto range on.
-                        calibrator.set_range(56)
+                        calibrator.set_range(R_10uA_Elec)
                         calibrator.set_electro_voltage(0)
                         calibrator.set_auto_range(True)
                 End Select
@@ -106,28 +106,28 @@ Partial Public Class MainForm
                     Case 1
                         ' This key is ignored on models whose number contains "09" or "71".
                         If Settings.ModelNumber.Contains("09") Or Settings.ModelNumber.Contains("71") Then Exit Select
-                        calibrator.set_range(33)
+                        calibrator.set_range(R_1R_4W)
                     Case 2
-                        calibrator.set_range(34)
+                        calibrator.set_range(R_10R_4W)
                     Case 3
                         ' On the 4-wire page, Low_I ranges 38 to 40 pair with High_I ranges 35 to
                         ' 37.
                         If calibrator.Ohms_Mode = OhmsMode.Low_I Then
-                            calibrator.set_range(38)
+                            calibrator.set_range(R_100R_4W_LowI)
                         Else
-                            calibrator.set_range(35)
+                            calibrator.set_range(R_100R_4W)
                         End If
                     Case 4
                         If calibrator.Ohms_Mode = OhmsMode.Low_I Then
-                            calibrator.set_range(39)
+                            calibrator.set_range(R_1kR_4W_LowI)
                         Else
-                            calibrator.set_range(36)
+                            calibrator.set_range(R_1kR_4W)
                         End If
                     Case 5
                         If calibrator.Ohms_Mode = OhmsMode.Low_I Then
-                            calibrator.set_range(40)
+                            calibrator.set_range(R_10kR_4W_LowI)
                         Else
-                            calibrator.set_range(37)
+                            calibrator.set_range(R_10kR_4W)
                         End If
                     Case 6
                         SetMenuPage(menuPages.RES4_P2)
@@ -141,7 +141,7 @@ Partial Public Class MainForm
                         SetMenuPage(menuPages.RES4_P1)
                         MenuLock = True
                     Case 2
-                        calibrator.set_range(41)
+                        calibrator.set_range(R_100kR_4W)
                 End Select
             ElseIf menuPage = menuPages.RESE_P1 Then
                 Select Case button
@@ -149,7 +149,7 @@ Partial Public Class MainForm
                     Case 0
                         calibrator.set_electro_voltage(0)
                     Case 1
-                        calibrator.set_range(54)
+                        calibrator.set_range(R_10MR_2W)
                     Case 2
                         calibrator.set_electro_voltage(10)
                     Case 3
@@ -184,7 +184,7 @@ Partial Public Class MainForm
                         ' This key is ignored on models whose number contains "09" or "71".
                         If Settings.ModelNumber.Contains("09") Or Settings.ModelNumber.Contains("71") Then Exit Select
                         MenuLock = False
-                        calibrator.set_range(9)
+                        calibrator.set_range(R_10uA_DC)
                     Case 2, 3, 4, 5
                         ' Keys 2 to 5 map to ranges 10 to 13.
                         calibrator.set_range(button - 2 + 10)
@@ -200,11 +200,11 @@ Partial Public Class MainForm
                         SetMenuPage(menuPages.DCI_P1)
                         MenuLock = True
                     Case 2
-                        calibrator.set_range(14)
+                        calibrator.set_range(R_1A_DC)
                     Case 3
-                        calibrator.set_range(15)
+                        calibrator.set_range(R_10A_DC)
                     Case 4
-                        calibrator.set_range(16)
+                        calibrator.set_range(R_30A_DC)
                 End Select
             ElseIf menuPage = menuPages.DCI_P3 Then
                 ' The lock is cleared for every key on this page, including the empty key 5.
@@ -213,18 +213,18 @@ Partial Public Class MainForm
                     Case 0
                         set_auto_cal_state()
                     Case 1
-                        calibrator.set_range(6)
+                        calibrator.set_range(R_10nA_DC)
                     Case 2
-                        calibrator.set_range(7)
+                        calibrator.set_range(R_100nA_DC)
                     Case 3
-                        calibrator.set_range(8)
+                        calibrator.set_range(R_1uA_DC)
                     Case 4
-                        calibrator.set_range(9)
+                        calibrator.set_range(R_10uA_DC)
 
                     Case 5
                     Case 6
                         MenuLock = False
-                        calibrator.set_range(10)
+                        calibrator.set_range(R_100uA_DC)
                 End Select
             ElseIf menuPage = menuPages.ACI_P1 Then
                 Select Case button
@@ -245,9 +245,9 @@ Partial Public Class MainForm
                         SetMenuPage(menuPages.ACI_P1)
                         MenuLock = True
                     Case 2
-                        calibrator.set_range(28)
+                        calibrator.set_range(R_10A_AC)
                     Case 3
-                        calibrator.set_range(29)
+                        calibrator.set_range(R_30A_AC)
                 End Select
             ElseIf menuPage = menuPages.TC_P1 Then
                 Select Case button
@@ -411,7 +411,7 @@ Partial Public Class MainForm
                     Case 6
                         ' Leaving shunt mode returns to range 1 with auto range on.
                         Settings.Shunt_Mode = False
-                        calibrator.set_range(1)
+                        calibrator.set_range(R_100mV_DC)
                         calibrator.set_auto_range(True)
                         MenuLock = False
                         UpdateMenuDisplay()
