@@ -221,12 +221,12 @@ continue_after_error_code:
                                         End If
                                     Case 47
                                         If Not calibrator.getFunction(calibrator.DMM_Range) = CalibratorLimits.DMMFunctions.RES2 Then
-                                            calibrator.set_range(54)
+                                            calibrator.set_range(R_10MR_2W)
                                             calibrator.set_auto_range(True)
                                         End If
                                     Case 36
                                         If Not calibrator.getFunction(calibrator.DMM_Range) = CalibratorLimits.DMMFunctions.RES4 Then
-                                            calibrator.set_range(41)
+                                            calibrator.set_range(R_100kR_4W)
                                             calibrator.set_auto_range(True)
                                         End If
                                     Case 14
@@ -245,7 +245,7 @@ continue_after_error_code:
                                         If ModelNumber.Contains("09") Or ModelNumber.Contains("71") Then
                                             FormMessage.ShowAutoCloseMessage(translate("Option not fitted"), 2, False, 600, 80)
                                         Else
-                                            calibrator.set_range(64)
+                                            calibrator.set_range(R_Thermocouple)
                                         End If
                                     Case 39
                                         If ModelNumber.Contains("09") Or ModelNumber.Contains("71") Then
@@ -538,20 +538,20 @@ continue_after_prt_mode_quit_test:
             start_settings_mode(FormMenu.menuPages.PRT_Main)
 
         ElseIf selected_function = RemoteFunctions.pA Then
-            calibrator.set_range(6)
+            calibrator.set_range(R_10nA_DC)
         ElseIf selected_function = RemoteFunctions.High_Res Then
-            calibrator.set_range(56)
+            calibrator.set_range(R_10uA_Elec)
             calibrator.set_electro_voltage(0.0)
         ElseIf selected_function = RemoteFunctions.Shunt_Mode_DC Then
-            calibrator.set_range(2)
+            calibrator.set_range(R_1V_DC)
             SetMenuPage(menuPages.shunt_mode)
         ElseIf selected_function = RemoteFunctions.Shunt_Mode_AC Then
-            calibrator.set_range(19)
+            calibrator.set_range(R_1V_AC)
             SetMenuPage(menuPages.shunt_mode)
         ElseIf selected_function = RemoteFunctions.SetMathsDisplay Then
             SetupMathsDisplay()
         ElseIf selected_function = RemoteFunctions.DCV Then
-            calibrator.set_range(5)
+            calibrator.set_range(R_1000V_DC)
         ElseIf selected_function = RemoteFunctions.Configure_Backlight Then
             set_backlight_timeout()
         ElseIf selected_function = RemoteFunctions.Activate_Screensaver Then
