@@ -4,7 +4,6 @@ Option Explicit On
 Imports System
 Imports System.Math
 Imports Microsoft.WindowsCE.Forms
-Imports IEEE.GPIB
 Imports System.Drawing
 
 Partial Public Class MainForm

@@ -1,5 +1,4 @@
 Option Explicit On
-Imports Calibrator.Utility
 Imports System.Runtime.InteropServices
 Imports Microsoft.WindowsCE.Forms
 Imports System.Math
