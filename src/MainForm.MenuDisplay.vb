@@ -25,7 +25,7 @@ Partial Public Class MainForm
 
     Public Sub UpdateMenuDisplay()
         Dim screen_id_loc As Integer
-        Dim screen_id As Integer
+        Dim dmmRange As Integer
         Dim row_loc As Integer
         Dim yellow_cursor_start As String
         Dim yellow_cursor_end As String
@@ -36,9 +36,9 @@ Partial Public Class MainForm
             yellow_cursor_start = "- "
             yellow_cursor_end = " -"
 
-            screen_id = calibrator.DMM_Range
+            dmmRange = calibrator.DMM_Range
 
-            If screen_id >= 1 AndAlso screen_id <= 5 Then
+            If dmmRange >= 1 AndAlso dmmRange <= 5 Then
 
                 If Settings.Shunt_Mode = False Then
 
@@ -65,7 +65,7 @@ Partial Public Class MainForm
                 End If
 
 
-            ElseIf screen_id >= 18 AndAlso screen_id <= 22 Then
+            ElseIf dmmRange >= 18 AndAlso dmmRange <= 22 Then
 
                 If Settings.Shunt_Mode = False Then
 
@@ -90,7 +90,7 @@ Partial Public Class MainForm
 
 
                 ' --- Resistance 2W (4W) Page 1
-            ElseIf screen_id >= 45 AndAlso screen_id <= 48 Then
+            ElseIf dmmRange >= 45 AndAlso dmmRange <= 48 Then
 
                 If MenuLock = False Or menuPage = menuPages.RES2_P1 Then SetMenuPage(menuPages.RES2_P1)
 
@@ -107,7 +107,7 @@ Partial Public Class MainForm
                 End If
 
 
-            ElseIf screen_id >= 49 AndAlso screen_id <= 51 Then
+            ElseIf dmmRange >= 49 AndAlso dmmRange <= 51 Then
 
                 If MenuLock = False Or menuPage = menuPages.RES2_P1 Then SetMenuPage(menuPages.RES2_P1)
 
@@ -122,7 +122,7 @@ Partial Public Class MainForm
                     End If
                 End If
 
-            ElseIf screen_id = 52 Then
+            ElseIf dmmRange = 52 Then
 
                 If MenuLock = False Or menuPage = menuPages.RES2_P1 Then SetMenuPage(menuPages.RES2_P1)
 
@@ -135,7 +135,7 @@ Partial Public Class MainForm
                     End If
                 End If
 
-            ElseIf (screen_id >= 53 AndAlso screen_id <= 54) OrElse (screen_id = 70) OrElse (screen_id = 71) Then
+            ElseIf (dmmRange >= 53 AndAlso dmmRange <= 54) OrElse (dmmRange = 70) OrElse (dmmRange = 71) Then
 
                 If MenuLock = False Or menuPage = menuPages.RES2_P2 Then SetMenuPage(menuPages.RES2_P2)
 
@@ -163,7 +163,7 @@ Partial Public Class MainForm
                 End If
 
                 ' --- Resistance 4W Ex
-            ElseIf screen_id >= 33 AndAlso screen_id <= 37 Then
+            ElseIf dmmRange >= 33 AndAlso dmmRange <= 37 Then
 
                 If MenuLock = False Or menuPage = menuPages.RES4_P1 Then SetMenuPage(menuPages.RES4_P1)
 
@@ -179,7 +179,7 @@ Partial Public Class MainForm
                 End If
 
 
-            ElseIf screen_id >= 38 AndAlso screen_id <= 40 Then
+            ElseIf dmmRange >= 38 AndAlso dmmRange <= 40 Then
 
                 If MenuLock = False Or menuPage = menuPages.RES4_P1 Then SetMenuPage(menuPages.RES4_P1)
 
@@ -195,7 +195,7 @@ Partial Public Class MainForm
 
                 End If
 
-            ElseIf screen_id = 41 Then
+            ElseIf dmmRange = 41 Then
 
                 If MenuLock = False Or menuPage = menuPages.RES4_P2 Then SetMenuPage(menuPages.RES4_P2)
 
@@ -209,7 +209,7 @@ Partial Public Class MainForm
                 End If
 
 
-            ElseIf screen_id >= 56 AndAlso screen_id <= 59 Then
+            ElseIf dmmRange >= 56 AndAlso dmmRange <= 59 Then
 
 
                 ' While the menu is locked on RESE_P2, this path stays on page 2 even when the
@@ -275,7 +275,7 @@ Partial Public Class MainForm
 
                 End If
 
-            ElseIf screen_id >= 10 AndAlso screen_id <= 13 Then
+            ElseIf dmmRange >= 10 AndAlso dmmRange <= 13 Then
 
                 If MenuLock = False Or menuPage = menuPages.DCI_P1 Then SetMenuPage(menuPages.DCI_P1)
 
@@ -289,7 +289,7 @@ Partial Public Class MainForm
 
                 End If
                 ' --- DCI Page 2
-            ElseIf screen_id >= 14 AndAlso screen_id <= 16 Then
+            ElseIf dmmRange >= 14 AndAlso dmmRange <= 16 Then
 
                 If MenuLock = False Or menuPage = menuPages.DCI_P2 Then SetMenuPage(menuPages.DCI_P2)
 
@@ -303,7 +303,7 @@ Partial Public Class MainForm
 
                 End If
                 ' --- DCI Page 3
-            ElseIf screen_id >= 6 AndAlso screen_id <= 9 Then
+            ElseIf dmmRange >= 6 AndAlso dmmRange <= 9 Then
 
                 If MenuLock = False Or menuPage = menuPages.DCI_P3 Then SetMenuPage(menuPages.DCI_P3)
 
@@ -317,7 +317,7 @@ Partial Public Class MainForm
 
                 End If
                 ' --- ACI Page 1
-            ElseIf screen_id >= 23 AndAlso screen_id <= 27 Then
+            ElseIf dmmRange >= 23 AndAlso dmmRange <= 27 Then
 
                 If MenuLock = False Or menuPage = menuPages.ACI_P1 Then SetMenuPage(menuPages.ACI_P1)
 
@@ -331,7 +331,7 @@ Partial Public Class MainForm
 
                 End If
                 ' --- ACI Page 2
-            ElseIf screen_id >= 28 AndAlso screen_id <= 29 Then
+            ElseIf dmmRange >= 28 AndAlso dmmRange <= 29 Then
 
                 If MenuLock = False Or menuPage = menuPages.ACI_P2 Then SetMenuPage(menuPages.ACI_P2)
 
@@ -345,21 +345,21 @@ Partial Public Class MainForm
 
                 End If
                 ' --- FREQUENCY 
-            ElseIf screen_id = 999 Then
+            ElseIf dmmRange = 999 Then
 
                 SetMenuPage(menuPages.FREQ)
 
                 ' --- PRT
-            ElseIf screen_id >= 60 AndAlso screen_id <= 62 Then
+            ElseIf dmmRange >= 60 AndAlso dmmRange <= 62 Then
 
                 SetMenuPage(menuPages.PRT)
 
-            ElseIf screen_id = 63 Then
+            ElseIf dmmRange = 63 Then
 
                 SetMenuPage(menuPages.Pressure)
 
                 ' TC
-            ElseIf screen_id = 64 Then
+            ElseIf dmmRange = 64 Then
 
                 ' Unlike the other ranges, this uses And with <>. TC_P1 is never set again while
                 ' it is showing, and a locked menu is never switched.
