@@ -115,7 +115,7 @@ Partial Public Class MainForm
         Me.PanelBlank = New System.Windows.Forms.Panel
         Me.TimerSave = New System.Windows.Forms.Timer
         Me.PanelSaver = New System.Windows.Forms.Panel
-        Me.LabelRemote = New System.Windows.Forms.Label
+        Me.LabelSaver = New System.Windows.Forms.Label
         Me.labelshift = New System.Windows.Forms.Label
         Me.PanelShift = New System.Windows.Forms.Panel
         Me.timerPanelBlank = New System.Windows.Forms.Timer
@@ -895,22 +895,22 @@ Partial Public Class MainForm
         '
         Me.PanelSaver.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.PanelSaver.BackColor = System.Drawing.Color.White
-        Me.PanelSaver.Controls.Add(Me.LabelRemote)
+        Me.PanelSaver.Controls.Add(Me.LabelSaver)
         Me.PanelSaver.Location = New System.Drawing.Point(0, 324)
         Me.PanelSaver.Name = "PanelSaver"
         Me.PanelSaver.Size = New System.Drawing.Size(1280, 60)
         Me.PanelSaver.Visible = False
         '
-        'LabelRemote
+        'LabelSaver
         '
-        Me.LabelRemote.BackColor = System.Drawing.Color.White
-        Me.LabelRemote.Font = New System.Drawing.Font("Tahoma", 28.0!, System.Drawing.FontStyle.Bold)
-        Me.LabelRemote.ForeColor = System.Drawing.Color.LightGray
-        Me.LabelRemote.Location = New System.Drawing.Point(12, 5)
-        Me.LabelRemote.Name = "LabelRemote"
-        Me.LabelRemote.Size = New System.Drawing.Size(1257, 47)
-        Me.LabelRemote.Text = "PRESS ANY KEY TO ACTIVATE"
-        Me.LabelRemote.TextAlign = System.Drawing.ContentAlignment.TopCenter
+        Me.LabelSaver.BackColor = System.Drawing.Color.White
+        Me.LabelSaver.Font = New System.Drawing.Font("Tahoma", 28.0!, System.Drawing.FontStyle.Bold)
+        Me.LabelSaver.ForeColor = System.Drawing.Color.LightGray
+        Me.LabelSaver.Location = New System.Drawing.Point(12, 5)
+        Me.LabelSaver.Name = "LabelSaver"
+        Me.LabelSaver.Size = New System.Drawing.Size(1257, 47)
+        Me.LabelSaver.Text = "PRESS ANY KEY TO ACTIVATE"
+        Me.LabelSaver.TextAlign = System.Drawing.ContentAlignment.TopCenter
         '
         'labelshift
         '

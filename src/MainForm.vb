@@ -49,7 +49,7 @@ Partial Public Class MainForm
     Friend WithEvents LabelMathsHeader As System.Windows.Forms.Label
     Friend WithEvents LabelMathsSettings As System.Windows.Forms.Label
     Friend WithEvents TimerSave As System.Windows.Forms.Timer
-    Friend WithEvents LabelRemote As System.Windows.Forms.Label
+    Friend WithEvents LabelSaver As System.Windows.Forms.Label
     Friend WithEvents ListBoxSerialData As System.Windows.Forms.ListBox
     Friend WithEvents LabelMemInfo1 As System.Windows.Forms.Label
     Friend WithEvents PanelMem As System.Windows.Forms.Panel
