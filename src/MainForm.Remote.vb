@@ -272,30 +272,30 @@ Partial Public Class MainForm
                                 If UCase(rx_data).Contains("RANG") Then
                                     Select Case (True) ' different format of range
                                         Case (UCase(rx_data).Contains("XCURRENT:AC")) Or (UCase(rx_data).Contains("XCURR:AC"))
-                                            calibrator.DMM_Range = 19
+                                            calibrator.DMM_Range = R_1V_AC
                                         Case (UCase(rx_data).Contains("XCURR")) Or (UCase(rx_data).Contains("XCURRENT")) Or (UCase(rx_data).Contains("XCURR:DC")) Or (UCase(rx_data).Contains("XCURRENT:DC"))
-                                            calibrator.DMM_Range = 2
+                                            calibrator.DMM_Range = R_1V_DC
                                         Case (UCase(rx_data).Contains("DCV")) Or (UCase(rx_data).Contains("VOLT:DC")) Or (UCase(rx_data).Contains("VOLTAGE:DC"))
-                                            calibrator.DMM_Range = 5
+                                            calibrator.DMM_Range = R_1000V_DC
                                         Case (UCase(rx_data).Contains("ACV")) Or (UCase(rx_data).Contains("VOLT:AC")) Or (UCase(rx_data).Contains("VOLTAGE:AC"))
-                                            calibrator.DMM_Range = 22
+                                            calibrator.DMM_Range = R_1000V_AC
                                         Case (UCase(rx_data).Contains("DCI")) Or (UCase(rx_data).Contains("CURR:DC")) Or (UCase(rx_data).Contains("CURRENT:DC"))
-                                            calibrator.DMM_Range = 14
+                                            calibrator.DMM_Range = R_1A_DC
                                         Case (UCase(rx_data).Contains("ACI")) Or (UCase(rx_data).Contains("CURR:AC")) Or (UCase(rx_data).Contains("CURRENT:AC"))
-                                            calibrator.DMM_Range = 27
+                                            calibrator.DMM_Range = R_1A_AC
                                         Case (UCase(rx_data).Contains("FRES"))
-                                            calibrator.DMM_Range = 41
+                                            calibrator.DMM_Range = R_100kR_4W
                                         Case (UCase(rx_data).Contains("RES"))
-                                            calibrator.DMM_Range = 71
+                                            calibrator.DMM_Range = R_1GR_2W
                                         Case (UCase(rx_data).Contains("TEMP")) Or (UCase(rx_data).Contains("TC")) Or (UCase(rx_data).Contains("THERMOCOUPLE"))
-                                            calibrator.DMM_Range = 64
+                                            calibrator.DMM_Range = R_Thermocouple
                                         Case (UCase(rx_data).Contains("PRT")) Or (UCase(rx_data).Contains("RTD"))
-                                            calibrator.DMM_Range = 61
+                                            calibrator.DMM_Range = R_1kR_PRT
                                         Case (UCase(rx_data).Contains("FREQ"))
                                             If isACRange(calibrator.DMM_Range) Then
                                                 calibrator.set_frequency_remote(True)
                                             Else
-                                                calibrator.DMM_Range = 22
+                                                calibrator.DMM_Range = R_1000V_AC
                                                 calibrator.set_frequency_remote(True)
                                             End If
                                     End Select
@@ -308,137 +308,137 @@ Partial Public Class MainForm
                                     Case 1 To 5 ' DCV RANGES
                                         Select Case CDec(range_val)
                                             Case Is <= 0.1D
-                                                calibrator.set_range(1)
+                                                calibrator.set_range(R_100mV_DC)
                                             Case Is <= 1
-                                                calibrator.set_range(2)
+                                                calibrator.set_range(R_1V_DC)
                                             Case Is <= 10
-                                                calibrator.set_range(3)
+                                                calibrator.set_range(R_10V_DC)
                                             Case Is <= 100
-                                                calibrator.set_range(4)
+                                                calibrator.set_range(R_100V_DC)
                                             Case Else ' 1000V so only do this if 1000 vdc option is on
-                                                calibrator.set_range(5)
+                                                calibrator.set_range(R_1000V_DC)
                                         End Select
                                     Case 18 To 22 ' ACV RANGES
                                         Select Case CDec(range_val)
                                             Case Is <= 0.1D
-                                                calibrator.set_range(18)
+                                                calibrator.set_range(R_100mV_AC)
                                             Case Is <= 1
-                                                calibrator.set_range(19)
+                                                calibrator.set_range(R_1V_AC)
                                             Case Is <= 10
-                                                calibrator.set_range(20)
+                                                calibrator.set_range(R_10V_AC)
                                             Case Is <= 100
-                                                calibrator.set_range(21)
+                                                calibrator.set_range(R_100V_AC)
                                             Case Else
-                                                calibrator.set_range(22)
+                                                calibrator.set_range(R_1000V_AC)
                                         End Select
                                     Case 6 To 16 ' DCI RANGES
                                         Select Case CDec(range_val)
                                             Case Is <= 0.00000001D
-                                                calibrator.set_range(6)
+                                                calibrator.set_range(R_10nA_DC)
                                             Case Is <= 0.0000001D
-                                                calibrator.set_range(7)
+                                                calibrator.set_range(R_100nA_DC)
                                             Case Is <= 0.000001D
-                                                calibrator.set_range(8)
+                                                calibrator.set_range(R_1uA_DC)
                                             Case Is <= 0.00001D
-                                                calibrator.set_range(9)
+                                                calibrator.set_range(R_10uA_DC)
                                             Case Is <= 0.0001D
-                                                calibrator.set_range(10)
+                                                calibrator.set_range(R_100uA_DC)
                                             Case Is <= 0.001D
-                                                calibrator.set_range(11)
+                                                calibrator.set_range(R_1mA_DC)
                                             Case Is <= 0.01D
-                                                calibrator.set_range(12)
+                                                calibrator.set_range(R_10mA_DC)
                                             Case Is <= 0.1D
-                                                calibrator.set_range(13)
+                                                calibrator.set_range(R_100mA_DC)
                                             Case Is <= 1
-                                                calibrator.set_range(14)
+                                                calibrator.set_range(R_1A_DC)
                                             Case Is <= 10 ' this just brings up a warning message
-                                                calibrator.set_range(15)
+                                                calibrator.set_range(R_10A_DC)
                                             Case Else
-                                                calibrator.set_range(16)
+                                                calibrator.set_range(R_30A_DC)
                                         End Select
                                     Case 23 To 29 ' ACI RANGES
                                         Select Case CDec(range_val)
                                             Case Is <= 0.0001D
-                                                calibrator.set_range(23)
+                                                calibrator.set_range(R_100uA_AC)
                                             Case Is <= 0.001D
-                                                calibrator.set_range(24)
+                                                calibrator.set_range(R_1mA_AC)
                                             Case Is <= 0.01D
-                                                calibrator.set_range(25)
+                                                calibrator.set_range(R_10mA_AC)
                                             Case Is <= 0.1D
-                                                calibrator.set_range(26)
+                                                calibrator.set_range(R_100mA_AC)
                                             Case Is <= 1
-                                                calibrator.set_range(27)
+                                                calibrator.set_range(R_1A_AC)
                                             Case Is <= 10 ' this just brings up a warning message
-                                                calibrator.set_range(28)
+                                                calibrator.set_range(R_10A_AC)
                                             Case Else ' this will ask you if you are sure
-                                                calibrator.set_range(29)
+                                                calibrator.set_range(R_30A_AC)
                                         End Select
                                     Case 45 To 54
                                         Select Case CDec(range_val) ' Resistance range minimum: +50E-1 Ohm, maximum: +100E+7 Ohm
                                             Case Is <= 10
-                                                calibrator.set_range(45)
+                                                calibrator.set_range(R_10R_2W)
                                             Case Is <= 100
-                                                calibrator.set_range(46)
+                                                calibrator.set_range(R_100R_2W)
                                             Case Is <= 1000
-                                                calibrator.set_range(47)
+                                                calibrator.set_range(R_1kR_2W)
                                             Case Is <= 10000
-                                                calibrator.set_range(48)
+                                                calibrator.set_range(R_10kR_2W)
                                             Case Is <= 100000
-                                                calibrator.set_range(52)
+                                                calibrator.set_range(R_100kR_2W)
                                             Case Is <= 1000000
-                                                calibrator.set_range(53)
+                                                calibrator.set_range(R_1MR_2W)
                                             Case Is <= 10000000
-                                                calibrator.set_range(54)
+                                                calibrator.set_range(R_10MR_2W)
                                             Case Is <= 100000000
-                                                calibrator.set_range(70)
+                                                calibrator.set_range(R_100MR_2W)
                                             Case Is <= 1000000000
-                                                calibrator.set_range(71)
+                                                calibrator.set_range(R_1GR_2W)
                                             Case Else
-                                                calibrator.set_range(56)
+                                                calibrator.set_range(R_10uA_Elec)
                                                 calibrator.set_auto_range(True)
                                         End Select
                                     Case 70 To 71 'Handle the legacy ohm range
                                         Select Case CDec(range_val) ' Resistance range minimum: +50E-1 Ohm, maximum: +100E+7 Ohm
                                             Case Is <= 10
-                                                calibrator.set_range(45)
+                                                calibrator.set_range(R_10R_2W)
                                             Case Is <= 100
-                                                calibrator.set_range(46)
+                                                calibrator.set_range(R_100R_2W)
                                             Case Is <= 1000
-                                                calibrator.set_range(47)
+                                                calibrator.set_range(R_1kR_2W)
                                             Case Is <= 10000
-                                                calibrator.set_range(48)
+                                                calibrator.set_range(R_10kR_2W)
                                             Case Is <= 100000
-                                                calibrator.set_range(52)
+                                                calibrator.set_range(R_100kR_2W)
                                             Case Is <= 1000000
-                                                calibrator.set_range(53)
+                                                calibrator.set_range(R_1MR_2W)
                                             Case Is <= 10000000
-                                                calibrator.set_range(54)
+                                                calibrator.set_range(R_10MR_2W)
                                             Case Is <= 100000000
-                                                calibrator.set_range(70)
+                                                calibrator.set_range(R_100MR_2W)
                                             Case Is <= 1000000000
-                                                calibrator.set_range(71)
+                                                calibrator.set_range(R_1GR_2W)
                                             Case Else
-                                                calibrator.set_range(56)
+                                                calibrator.set_range(R_10uA_Elec)
                                                 calibrator.set_auto_range(True)
                                         End Select
                                     Case 33 To 41
                                         'CODE FOR FORCED RESISTANCE MODE
                                         Select Case CDec(range_val) ' Resistance range minimum: +50E-1 Ohm, maximum: +100E+7 Ohm
                                             Case Is <= 1
-                                                calibrator.set_range(33)
+                                                calibrator.set_range(R_1R_4W)
                                             Case Is <= 10
-                                                calibrator.set_range(34)
+                                                calibrator.set_range(R_10R_4W)
                                             Case Is <= 100
-                                                calibrator.set_range(35)
+                                                calibrator.set_range(R_100R_4W)
                                             Case Is <= 1000
-                                                calibrator.set_range(36)
+                                                calibrator.set_range(R_1kR_4W)
                                             Case Is <= 10000
-                                                calibrator.set_range(37)
+                                                calibrator.set_range(R_10kR_4W)
                                             Case Else
-                                                calibrator.set_range(41)
+                                                calibrator.set_range(R_100kR_4W)
                                         End Select
                                     Case 64
-                                        calibrator.set_range(64)
+                                        calibrator.set_range(R_Thermocouple)
                                         If range_val.Contains("0") Then
                                             calibrator.thermocouple_auto_cj = False
                                         ElseIf range_val.Contains("1") Then
@@ -468,11 +468,11 @@ Partial Public Class MainForm
                                     End If
                                 ElseIf (rx_data.Contains("ACV")) Then
                                     If Not CalibratorLimits.isVoltageRange(calibrator.DMM_Range) Then
-                                        calibrator.set_range(22) 'Select ACV if we aren't already on a voltage ac range
+                                        calibrator.set_range(R_1000V_AC) 'Select ACV if we aren't already on a voltage ac range
                                     End If
                                 ElseIf (rx_data.Contains("ACI")) Then
                                     If Not CalibratorLimits.isCurrentRange(calibrator.DMM_Range) Then
-                                        calibrator.set_range(27) 'Select ACI if we aren't already on a current ac range
+                                        calibrator.set_range(R_1A_AC) 'Select ACI if we aren't already on a current ac range
                                     End If
                                 End If
                             ElseIf UCase(rx_data).Contains("AUTO") Then
@@ -485,32 +485,32 @@ Partial Public Class MainForm
                                         Case 18 To 22 ' ACV RANGES
                                             Select Case CDec(range_val)
                                                 Case Is <= 0.1D
-                                                    calibrator.set_range(18)
+                                                    calibrator.set_range(R_100mV_AC)
                                                 Case Is <= 1
-                                                    calibrator.set_range(19)
+                                                    calibrator.set_range(R_1V_AC)
                                                 Case Is <= 10
-                                                    calibrator.set_range(20)
+                                                    calibrator.set_range(R_10V_AC)
                                                 Case Is <= 100
-                                                    calibrator.set_range(21)
+                                                    calibrator.set_range(R_100V_AC)
                                                 Case Else
-                                                    calibrator.set_range(22)
+                                                    calibrator.set_range(R_1000V_AC)
                                             End Select
                                         Case 23 To 29 ' ACI RANGES
                                             Select Case CDec(range_val)
                                                 Case Is <= 0.0001D
-                                                    calibrator.set_range(23)
+                                                    calibrator.set_range(R_100uA_AC)
                                                 Case Is <= 0.001D
-                                                    calibrator.set_range(24)
+                                                    calibrator.set_range(R_1mA_AC)
                                                 Case Is <= 0.01D
-                                                    calibrator.set_range(25)
+                                                    calibrator.set_range(R_10mA_AC)
                                                 Case Is <= 0.1D
-                                                    calibrator.set_range(26)
+                                                    calibrator.set_range(R_100mA_AC)
                                                 Case Is <= 1
-                                                    calibrator.set_range(27)
+                                                    calibrator.set_range(R_1A_AC)
                                                 Case Is <= 10 ' this just brings up a warning message
-                                                    calibrator.set_range(28)
+                                                    calibrator.set_range(R_10A_AC)
                                                 Case Else ' this will ask you if you are sure
-                                                    calibrator.set_range(29)
+                                                    calibrator.set_range(R_30A_AC)
                                             End Select
                                     End Select
                                 Catch ex As Exception 'Do nothing
@@ -540,12 +540,12 @@ Partial Public Class MainForm
                             If UCase(rx_data).Contains("FUNC") Then ' search for the function command
                                 Select Case True
                                     Case (UCase(rx_data).Contains("XCURRENT:AC")) Or (UCase(rx_data).Contains("XCURR:AC")) ' Commands to turn the calibrator into shunt mode
-                                        calibrator.set_range(19)
+                                        calibrator.set_range(R_1V_AC)
                                         selected_function = RemoteFunctions.Shunt_Mode_AC
                                         Shunt_Mode = True
                                         start_function_mode()
                                     Case (UCase(rx_data).Contains("XCURR")) Or (UCase(rx_data).Contains("XCURRENT")) Or (UCase(rx_data).Contains("XCURR:DC")) Or (UCase(rx_data).Contains("XCURRENT:DC"))
-                                        calibrator.set_range(2)
+                                        calibrator.set_range(R_1V_DC)
                                         Shunt_Mode = True
                                         selected_function = RemoteFunctions.Shunt_Mode_DC
                                         start_function_mode()
@@ -553,28 +553,28 @@ Partial Public Class MainForm
                                         selected_function = RemoteFunctions.DCV
                                         Shunt_Mode = False
                                         start_function_mode()
-                                        calibrator.set_range(5)
+                                        calibrator.set_range(R_1000V_DC)
                                     Case (UCase(rx_data).Contains("ACV")) Or (UCase(rx_data).Contains("VOLT:AC")) Or (UCase(rx_data).Contains("VOLTAGE:AC"))
                                         selected_function = RemoteFunctions.None
                                         Shunt_Mode = False
                                         start_function_mode()
-                                        calibrator.set_range(22)
+                                        calibrator.set_range(R_1000V_AC)
                                     Case (UCase(rx_data).Contains("DCI")) Or (UCase(rx_data).Contains("CURR:DC")) Or (UCase(rx_data).Contains("CURRENT:DC"))
                                         selected_function = RemoteFunctions.None
                                         Shunt_Mode = False
                                         start_function_mode()
-                                        calibrator.set_range(14)
+                                        calibrator.set_range(R_1A_DC)
                                     Case (UCase(rx_data).Contains("ACI")) Or (UCase(rx_data).Contains("CURR:AC")) Or (UCase(rx_data).Contains("CURRENT:AC"))
                                         selected_function = RemoteFunctions.None
                                         Shunt_Mode = False
                                         start_function_mode()
-                                        calibrator.set_range(27)
+                                        calibrator.set_range(R_1A_AC)
 
                                         selected_function = RemoteFunctions.None
                                         Shunt_Mode = False
                                         start_function_mode()
                                     Case (UCase(rx_data).Contains("FRES"))
-                                        calibrator.set_range(41)
+                                        calibrator.set_range(R_100kR_4W)
                                         selected_function = RemoteFunctions.None
                                         Shunt_Mode = False
                                         start_function_mode()
@@ -582,18 +582,18 @@ Partial Public Class MainForm
                                         selected_function = RemoteFunctions.None
                                         Shunt_Mode = False
                                         start_function_mode()
-                                        calibrator.set_range(71)
+                                        calibrator.set_range(R_1GR_2W)
                                     Case (UCase(rx_data).Contains("TEMP")) Or (UCase(rx_data).Contains("TC"))
                                         selected_function = RemoteFunctions.TC
                                         Shunt_Mode = False
                                         start_function_mode()
                                         ' Fix to update thermocouple type UI after we get command
                                         calibrator.set_tc_range(calibrator.thermocouple_type, calibrator.thermocouple_cj_temp, calibrator.thermocouple_auto_cj)
-                                        calibrator.set_range(64)
+                                        calibrator.set_range(R_Thermocouple)
                                     Case (UCase(rx_data).Contains("PRT")) Or (UCase(rx_data).Contains("RTD"))
                                         selected_function = RemoteFunctions.PRT
                                         Shunt_Mode = False
-                                        calibrator.set_range(61)
+                                        calibrator.set_range(R_1kR_PRT)
                                         start_function_mode()
                                 End Select
                             End If
@@ -761,19 +761,19 @@ Partial Public Class MainForm
                         ElseIf UCase(rx_data).Contains("FUNC") Then ' set the function
                             Select Case True
                                 Case UCase(rx_data).Contains("DCV")
-                                    If (Not isVoltageRange(calibrator.DMM_Range)) Or isACRange(calibrator.DMM_Range) Then calibrator.set_range(5)
+                                    If (Not isVoltageRange(calibrator.DMM_Range)) Or isACRange(calibrator.DMM_Range) Then calibrator.set_range(R_1000V_DC)
                                 Case UCase(rx_data).Contains("ACV")
-                                    calibrator.set_range(22)
+                                    calibrator.set_range(R_1000V_AC)
                                 Case UCase(rx_data).Contains("DCI")
-                                    calibrator.set_range(14)
+                                    calibrator.set_range(R_1A_DC)
                                 Case UCase(rx_data).Contains("ACI")
-                                    calibrator.set_range(27)
+                                    calibrator.set_range(R_1A_AC)
                                 Case UCase(rx_data).Contains("OHMF")
-                                    calibrator.set_range(41)
+                                    calibrator.set_range(R_100kR_4W)
                                 Case UCase(rx_data).Contains("OHM")
-                                    calibrator.set_range(71)
+                                    calibrator.set_range(R_1GR_2W)
                                 Case UCase(rx_data).Contains("FREQ") ' FRequency 
-                                    If Not isACRange(calibrator.DMM_Range) Then calibrator.set_range(20)
+                                    If Not isACRange(calibrator.DMM_Range) Then calibrator.set_range(R_10V_AC)
                                     If calibrator.Frequency_Mode = False Then calibrator.set_frequency_remote(True)
                             End Select
                         End If
