@@ -1,5 +1,4 @@
 Option Explicit On
-Imports Calibrator.Utility
 Imports System.Runtime.InteropServices
 Imports Microsoft.WindowsCE.Forms
 Imports System.Math
@@ -26,7 +25,7 @@ Partial Public Class MainForm
 
     Public Sub UpdateMenuDisplay()
         Dim screen_id_loc As Integer
-        Dim screen_id As Integer
+        Dim dmmRange As Integer
         Dim row_loc As Integer
         Dim yellow_cursor_start As String
         Dim yellow_cursor_end As String
@@ -37,9 +36,9 @@ Partial Public Class MainForm
             yellow_cursor_start = "- "
             yellow_cursor_end = " -"
 
-            screen_id = calibrator.DMM_Range
+            dmmRange = calibrator.DMM_Range
 
-            If screen_id >= 1 AndAlso screen_id <= 5 Then
+            If dmmRange >= 1 AndAlso dmmRange <= 5 Then
 
                 If Settings.Shunt_Mode = False Then
 
@@ -66,7 +65,7 @@ Partial Public Class MainForm
                 End If
 
 
-            ElseIf screen_id >= 18 AndAlso screen_id <= 22 Then
+            ElseIf dmmRange >= 18 AndAlso dmmRange <= 22 Then
 
                 If Settings.Shunt_Mode = False Then
 
@@ -91,7 +90,7 @@ Partial Public Class MainForm
 
 
                 ' --- Resistance 2W (4W) Page 1
-            ElseIf screen_id >= 45 AndAlso screen_id <= 48 Then
+            ElseIf dmmRange >= 45 AndAlso dmmRange <= 48 Then
 
                 If MenuLock = False Or menuPage = menuPages.RES2_P1 Then SetMenuPage(menuPages.RES2_P1)
 
@@ -108,7 +107,7 @@ Partial Public Class MainForm
                 End If
 
 
-            ElseIf screen_id >= 49 AndAlso screen_id <= 51 Then
+            ElseIf dmmRange >= 49 AndAlso dmmRange <= 51 Then
 
                 If MenuLock = False Or menuPage = menuPages.RES2_P1 Then SetMenuPage(menuPages.RES2_P1)
 
@@ -123,7 +122,7 @@ Partial Public Class MainForm
                     End If
                 End If
 
-            ElseIf screen_id = 52 Then
+            ElseIf dmmRange = 52 Then
 
                 If MenuLock = False Or menuPage = menuPages.RES2_P1 Then SetMenuPage(menuPages.RES2_P1)
 
@@ -136,7 +135,7 @@ Partial Public Class MainForm
                     End If
                 End If
 
-            ElseIf (screen_id >= 53 AndAlso screen_id <= 54) OrElse (screen_id = 70) OrElse (screen_id = 71) Then
+            ElseIf (dmmRange >= 53 AndAlso dmmRange <= 54) OrElse (dmmRange = 70) OrElse (dmmRange = 71) Then
 
                 If MenuLock = False Or menuPage = menuPages.RES2_P2 Then SetMenuPage(menuPages.RES2_P2)
 
@@ -164,7 +163,7 @@ Partial Public Class MainForm
                 End If
 
                 ' --- Resistance 4W Ex
-            ElseIf screen_id >= 33 AndAlso screen_id <= 37 Then
+            ElseIf dmmRange >= 33 AndAlso dmmRange <= 37 Then
 
                 If MenuLock = False Or menuPage = menuPages.RES4_P1 Then SetMenuPage(menuPages.RES4_P1)
 
@@ -180,7 +179,7 @@ Partial Public Class MainForm
                 End If
 
 
-            ElseIf screen_id >= 38 AndAlso screen_id <= 40 Then
+            ElseIf dmmRange >= 38 AndAlso dmmRange <= 40 Then
 
                 If MenuLock = False Or menuPage = menuPages.RES4_P1 Then SetMenuPage(menuPages.RES4_P1)
 
@@ -196,7 +195,7 @@ Partial Public Class MainForm
 
                 End If
 
-            ElseIf screen_id = 41 Then
+            ElseIf dmmRange = 41 Then
 
                 If MenuLock = False Or menuPage = menuPages.RES4_P2 Then SetMenuPage(menuPages.RES4_P2)
 
@@ -210,7 +209,7 @@ Partial Public Class MainForm
                 End If
 
 
-            ElseIf screen_id >= 56 AndAlso screen_id <= 59 Then
+            ElseIf dmmRange >= 56 AndAlso dmmRange <= 59 Then
 
 
                 ' While the menu is locked on RESE_P2, this path stays on page 2 even when the
@@ -276,7 +275,7 @@ Partial Public Class MainForm
 
                 End If
 
-            ElseIf screen_id >= 10 AndAlso screen_id <= 13 Then
+            ElseIf dmmRange >= 10 AndAlso dmmRange <= 13 Then
 
                 If MenuLock = False Or menuPage = menuPages.DCI_P1 Then SetMenuPage(menuPages.DCI_P1)
 
@@ -290,7 +289,7 @@ Partial Public Class MainForm
 
                 End If
                 ' --- DCI Page 2
-            ElseIf screen_id >= 14 AndAlso screen_id <= 16 Then
+            ElseIf dmmRange >= 14 AndAlso dmmRange <= 16 Then
 
                 If MenuLock = False Or menuPage = menuPages.DCI_P2 Then SetMenuPage(menuPages.DCI_P2)
 
@@ -304,7 +303,7 @@ Partial Public Class MainForm
 
                 End If
                 ' --- DCI Page 3
-            ElseIf screen_id >= 6 AndAlso screen_id <= 9 Then
+            ElseIf dmmRange >= 6 AndAlso dmmRange <= 9 Then
 
                 If MenuLock = False Or menuPage = menuPages.DCI_P3 Then SetMenuPage(menuPages.DCI_P3)
 
@@ -318,7 +317,7 @@ Partial Public Class MainForm
 
                 End If
                 ' --- ACI Page 1
-            ElseIf screen_id >= 23 AndAlso screen_id <= 27 Then
+            ElseIf dmmRange >= 23 AndAlso dmmRange <= 27 Then
 
                 If MenuLock = False Or menuPage = menuPages.ACI_P1 Then SetMenuPage(menuPages.ACI_P1)
 
@@ -332,7 +331,7 @@ Partial Public Class MainForm
 
                 End If
                 ' --- ACI Page 2
-            ElseIf screen_id >= 28 AndAlso screen_id <= 29 Then
+            ElseIf dmmRange >= 28 AndAlso dmmRange <= 29 Then
 
                 If MenuLock = False Or menuPage = menuPages.ACI_P2 Then SetMenuPage(menuPages.ACI_P2)
 
@@ -346,21 +345,21 @@ Partial Public Class MainForm
 
                 End If
                 ' --- FREQUENCY 
-            ElseIf screen_id = 999 Then
+            ElseIf dmmRange = 999 Then
 
                 SetMenuPage(menuPages.FREQ)
 
                 ' --- PRT
-            ElseIf screen_id >= 60 AndAlso screen_id <= 62 Then
+            ElseIf dmmRange >= 60 AndAlso dmmRange <= 62 Then
 
                 SetMenuPage(menuPages.PRT)
 
-            ElseIf screen_id = 63 Then
+            ElseIf dmmRange = 63 Then
 
                 SetMenuPage(menuPages.Pressure)
 
                 ' TC
-            ElseIf screen_id = 64 Then
+            ElseIf dmmRange = 64 Then
 
                 ' Unlike the other ranges, this uses And with <>. TC_P1 is never set again while
                 ' it is showing, and a locked menu is never switched.
@@ -503,11 +502,11 @@ Partial Public Class MainForm
 
             End If
 
-            ' This compares the menuPages value as a number, so only pages whose underlying value
-            ' is 12 or less get the autorange marker. Reordering or inserting members in menuPages
-            ' changes which pages get it. The RESE pages are excluded because they use button 0
-            ' for the 0 V setting.
-            If menuPage <= 12 And menuPage <> menuPages.RESE_P1 And menuPage <> menuPages.RESE_P2 Then
+            ' This compares the menuPages value in order, so only the range pages, DCV to ACI_P2,
+            ' get the autorange marker. Reordering or inserting members in menuPages changes which
+            ' pages get it. The RESE pages are excluded because they use button 0 for the 0 V
+            ' setting.
+            If menuPage <= menuPages.ACI_P2 And menuPage <> menuPages.RESE_P1 And menuPage <> menuPages.RESE_P2 Then
                 If calibrator.DMM_Autorange = 1 Then
                     menuButtons(0).ForeColor = Color.Yellow
                     menuButtons(0).Text = yellow_cursor_start + menuButtons(0).Text + yellow_cursor_end
@@ -550,20 +549,20 @@ Partial Public Class MainForm
         GC.Collect()
 
         ' Bytes are divided by 1000, so 1,600,000 bytes shows as 1600 kb.
-        CurrrentMemorySize = GC.GetTotalMemory(True) / 1000.0#
+        CurrentMemorySize = GC.GetTotalMemory(True) / 1000.0#
 
         ' A value of 0 marks the first call, so the baseline is the first measured figure.
-        If InitialMemorySize = 0.0# Then InitialMemorySize = CurrrentMemorySize
-        If CurrrentMemorySize > PeakMemorySize Then PeakMemorySize = CurrrentMemorySize
+        If InitialMemorySize = 0.0# Then InitialMemorySize = CurrentMemorySize
+        If CurrentMemorySize > PeakMemorySize Then PeakMemorySize = CurrentMemorySize
 
         LabelMemInfo1.Text = " INI=" & Format(InitialMemorySize, "####0.000") & "kb" & Chr(13)
-        LabelMemInfo1.Text &= " SYS=" & Format(CurrrentMemorySize, "####0.000") & "kb" & Chr(13)
+        LabelMemInfo1.Text &= " SYS=" & Format(CurrentMemorySize, "####0.000") & "kb" & Chr(13)
         LabelMemInfo1.Text &= " PK=" & Format(PeakMemorySize, "####0.000") & "kb" & Chr(13)
-        LabelMemInfo1.Text &= " INC=" & Format(CurrrentMemorySize - InitialMemorySize, "####0") & "kb"
+        LabelMemInfo1.Text &= " INC=" & Format(CurrentMemorySize - InitialMemorySize, "####0") & "kb"
 
         ' The form is closed whenever usage has grown by more than 1500 kb since the first figure
         ' (the INC above), whether or not the debug panel is visible.
-        If CurrrentMemorySize - InitialMemorySize > 1500.0# Then
+        If CurrentMemorySize - InitialMemorySize > 1500.0# Then
             FormMessage.ShowAutoCloseMessage("Starting Screen Saver...", 2.0#, True, 600, 80)
             Me.Close()
         End If

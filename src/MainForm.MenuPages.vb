@@ -13,47 +13,47 @@ Partial Public Class MainForm
         Dim menuText(,) As String
         Dim prefix As String = "- "
         Dim suffix As String = " -"
-        Dim ap As String = "▶▶"
-        Dim an As String = "◀◀"
+        Dim arrowNext As String = "▶▶"
+        Dim arrowBack As String = "◀◀"
 
-        Dim ohms1 As String = "100Ω"
-        Dim ohms4 As String = "1kΩ"
-        Dim ohmsp4 As String = "10kΩ"
-        Dim ohms5 As String = "1Ω"
-        Dim ohms6 As String = "HI Ω " & ap
-        Dim Ipm As String = an & " pA"
-        Dim ohms2 As String = "100MΩ"
-        Dim ohms3 As String = "1GΩ"
+        Dim ohms100 As String = "100Ω"
+        Dim ohms1k As String = "1kΩ"
+        Dim ohms10k As String = "10kΩ"
+        Dim ohms1 As String = "1Ω"
+        Dim ohmsHigh As String = "HI Ω " & arrowNext
+        Dim picoAmps As String = arrowBack & " pA"
+        Dim ohms100M As String = "100MΩ"
+        Dim ohms1G As String = "1GΩ"
 
         ' Blanking a label is how a key is removed for a model. The loop below hides any key whose
         ' text ends up empty. Models whose number contains "09" or "71" lose the 1Ω, HI Ω and pA
         ' keys.
         If ModelNumber.Contains("09") Or ModelNumber.Contains("71") Then
-            ohms5 = ""
-            ohms6 = ""
-            Ipm = ""
+            ohms1 = ""
+            ohmsHigh = ""
+            picoAmps = ""
         End If
         ' A model number containing "71" additionally loses the 100MΩ and 1GΩ keys.
         If ModelNumber.Contains("71") Then
-            ohms2 = ""
-            ohms3 = ""
+            ohms100M = ""
+            ohms1G = ""
         End If
 
         ' In low-current ohms mode, the 100Ω, 1kΩ and 10kΩ keys carry an LO suffix.
         If calibrator.Ohms_Mode = calibrator.OhmsMode.Low_I Then
-            ohms1 = "100Ω LO"
-            ohms4 = "1kΩ LO"
-            ohmsp4 = "10kΩ LO"
+            ohms100 = "100Ω LO"
+            ohms1k = "1kΩ LO"
+            ohms10k = "10kΩ LO"
 
         End If
 
-        Dim units As String
+        Dim autoKeyText As String
         ' Key 0 on most function pages shows this label: CAL MODE while calibration mode is on,
         ' AUTO otherwise.
         If calibrator.Calibration_Mode = True Then
-            units = File_io.translate("CAL MODE")
+            autoKeyText = File_io.translate("CAL MODE")
         Else
-            units = File_io.translate("AUTO")
+            autoKeyText = File_io.translate("AUTO")
         End If
 
 
@@ -68,7 +68,7 @@ Partial Public Class MainForm
         ' buttons, would index past it.
         ReDim menuText(38, 6)
 
-        menuText(0, 0) = units
+        menuText(0, 0) = autoKeyText
         menuText(0, 1) = File_io.translate("100mV")
         menuText(0, 2) = File_io.translate("1V")
         menuText(0, 3) = File_io.translate("10V")
@@ -76,7 +76,7 @@ Partial Public Class MainForm
         menuText(0, 5) = File_io.translate("1kV")
         menuText(0, 6) = ""
 
-        menuText(1, 0) = units
+        menuText(1, 0) = autoKeyText
         menuText(1, 1) = File_io.translate("100mV")
         menuText(1, 2) = File_io.translate("1V")
         menuText(1, 3) = File_io.translate("10V")
@@ -84,32 +84,32 @@ Partial Public Class MainForm
         menuText(1, 5) = File_io.translate("1kV")
         menuText(1, 6) = ""
 
-        menuText(2, 0) = units
+        menuText(2, 0) = autoKeyText
         menuText(2, 1) = File_io.translate("10Ω")
-        menuText(2, 2) = File_io.translate(ohms1)
-        menuText(2, 3) = File_io.translate(ohms4)
-        menuText(2, 4) = File_io.translate(ohmsp4)
+        menuText(2, 2) = File_io.translate(ohms100)
+        menuText(2, 3) = File_io.translate(ohms1k)
+        menuText(2, 4) = File_io.translate(ohms10k)
         menuText(2, 5) = File_io.translate("100kΩ")
-        menuText(2, 6) = ap
+        menuText(2, 6) = arrowNext
 
-        menuText(3, 0) = units
-        menuText(3, 1) = an
+        menuText(3, 0) = autoKeyText
+        menuText(3, 1) = arrowBack
         menuText(3, 2) = File_io.translate("1MΩ")
         menuText(3, 3) = File_io.translate("10MΩ")
-        menuText(3, 4) = File_io.translate(ohms2)
-        menuText(3, 5) = File_io.translate(ohms3)
-        menuText(3, 6) = File_io.translate(ohms6)
+        menuText(3, 4) = File_io.translate(ohms100M)
+        menuText(3, 5) = File_io.translate(ohms1G)
+        menuText(3, 6) = File_io.translate(ohmsHigh)
 
-        menuText(4, 0) = units
-        menuText(4, 1) = File_io.translate(ohms5)
+        menuText(4, 0) = autoKeyText
+        menuText(4, 1) = File_io.translate(ohms1)
         menuText(4, 2) = File_io.translate("10Ω")
-        menuText(4, 3) = File_io.translate(ohms1)
-        menuText(4, 4) = File_io.translate(ohms4)
-        menuText(4, 5) = File_io.translate(ohmsp4)
-        menuText(4, 6) = ap
+        menuText(4, 3) = File_io.translate(ohms100)
+        menuText(4, 4) = File_io.translate(ohms1k)
+        menuText(4, 5) = File_io.translate(ohms10k)
+        menuText(4, 6) = arrowNext
 
-        menuText(5, 0) = units
-        menuText(5, 1) = an
+        menuText(5, 0) = autoKeyText
+        menuText(5, 1) = arrowBack
         menuText(5, 2) = File_io.translate("100kΩ")
         menuText(5, 3) = ""
         menuText(5, 4) = ""
@@ -117,55 +117,55 @@ Partial Public Class MainForm
         menuText(5, 6) = ""
 
         menuText(6, 0) = File_io.translate("OFF")
-        menuText(6, 1) = an & " LO Ω"
+        menuText(6, 1) = arrowBack & " LO Ω"
         menuText(6, 2) = File_io.translate("10V")
         menuText(6, 3) = File_io.translate("50V")
         menuText(6, 4) = File_io.translate("100V")
         menuText(6, 5) = File_io.translate("150V")
-        menuText(6, 6) = ap
+        menuText(6, 6) = arrowNext
 
         menuText(7, 0) = File_io.translate("OFF")
-        menuText(7, 1) = an
+        menuText(7, 1) = arrowBack
         menuText(7, 2) = File_io.translate("200V")
         menuText(7, 3) = File_io.translate("250V")
         menuText(7, 4) = File_io.translate("300V")
         menuText(7, 5) = ""
         menuText(7, 6) = ""
 
-        menuText(8, 0) = units
-        menuText(8, 1) = File_io.translate(Ipm)
+        menuText(8, 0) = autoKeyText
+        menuText(8, 1) = File_io.translate(picoAmps)
         menuText(8, 2) = File_io.translate("100uA")
         menuText(8, 3) = File_io.translate("1mA")
         menuText(8, 4) = File_io.translate("10mA")
         menuText(8, 5) = File_io.translate("100mA")
-        menuText(8, 6) = ap
+        menuText(8, 6) = arrowNext
 
-        menuText(9, 0) = units
-        menuText(9, 1) = an
+        menuText(9, 0) = autoKeyText
+        menuText(9, 1) = arrowBack
         menuText(9, 2) = File_io.translate("1A")
         menuText(9, 3) = File_io.translate("10A")
         menuText(9, 4) = File_io.translate("30A")
         menuText(9, 5) = File_io.translate("")
         menuText(9, 6) = File_io.translate("")
 
-        menuText(10, 0) = units
+        menuText(10, 0) = autoKeyText
         menuText(10, 1) = File_io.translate("10nA")
         menuText(10, 2) = File_io.translate("100nA")
         menuText(10, 3) = File_io.translate("1uA")
         menuText(10, 4) = File_io.translate("10uA")
         menuText(10, 5) = File_io.translate("")
-        menuText(10, 6) = ap
+        menuText(10, 6) = arrowNext
 
-        menuText(11, 0) = units
+        menuText(11, 0) = autoKeyText
         menuText(11, 1) = File_io.translate("100uA")
         menuText(11, 2) = File_io.translate("1mA")
         menuText(11, 3) = File_io.translate("10mA")
         menuText(11, 4) = File_io.translate("100mA")
         menuText(11, 5) = File_io.translate("1A")
-        menuText(11, 6) = ap
+        menuText(11, 6) = arrowNext
 
-        menuText(12, 0) = units
-        menuText(12, 1) = an
+        menuText(12, 0) = autoKeyText
+        menuText(12, 1) = arrowBack
         menuText(12, 2) = File_io.translate("10A")
         menuText(12, 3) = File_io.translate("30A")
         menuText(12, 4) = File_io.translate("")
@@ -197,7 +197,7 @@ Partial Public Class MainForm
         menuText(15, 6) = ""
 
         menuText(16, 0) = File_io.translate("CJC SETUP")
-        menuText(16, 1) = an
+        menuText(16, 1) = arrowBack
         menuText(16, 2) = File_io.translate("TYPE R")
         menuText(16, 3) = File_io.translate("TYPE S")
         menuText(16, 4) = File_io.translate("TYPE T")
@@ -273,7 +273,7 @@ Partial Public Class MainForm
         menuText(25, 2) = "500ms"
         menuText(25, 3) = "1s"
         menuText(25, 4) = "2s"
-        menuText(25, 5) = ap
+        menuText(25, 5) = arrowNext
         menuText(25, 6) = File_io.translate("BACK")
 
         menuText(26, 0) = "4s"
@@ -281,7 +281,7 @@ Partial Public Class MainForm
         menuText(26, 2) = "16s"
         menuText(26, 3) = "32s"
         menuText(26, 4) = ""
-        menuText(26, 5) = an
+        menuText(26, 5) = arrowBack
         menuText(26, 6) = File_io.translate("BACK")
 
         menuText(27, 0) = File_io.translate("AUTO")
@@ -369,10 +369,10 @@ Partial Public Class MainForm
         menuText(37, 2) = "TYPE J"
         menuText(37, 3) = "TYPE K"
         menuText(37, 4) = "TYPE N"
-        menuText(37, 5) = ap
+        menuText(37, 5) = arrowNext
         menuText(37, 6) = "BACK"
 
-        menuText(38, 0) = an
+        menuText(38, 0) = arrowBack
         menuText(38, 1) = "TYPE R"
         menuText(38, 2) = "TYPE S"
         menuText(38, 3) = "TYPE T"
@@ -744,40 +744,40 @@ Partial Public Class MainForm
         ' so the function returns False.
         Try
 
-            Dim formSmallConsole As FormHelp = New FormHelp
-            formSmallConsole.Show()
-            formSmallConsole.Refresh()
+            Dim helpForm As FormHelp = New FormHelp
+            helpForm.Show()
+            helpForm.Refresh()
 
             If isVoltageRange(calibrator.Range) Then
-                formSmallConsole.set_picture("connections_voltage")
-                formSmallConsole.SetHeading(File_io.translate("Voltage Connection Diagram"))
+                helpForm.set_picture("connections_voltage")
+                helpForm.SetHeading(File_io.translate("Voltage Connection Diagram"))
             ElseIf isCurrentRange(calibrator.Range) Then
 
             ElseIf isResistanceRange(calibrator.Range) Then
                 ' Every resistance range gets the 2-wire diagram.
-                formSmallConsole.set_picture("connections_ohms_2_wire")
-                formSmallConsole.SetHeading(File_io.translate("2-Wire Resistance Connection Diagram"))
+                helpForm.set_picture("connections_ohms_2_wire")
+                helpForm.SetHeading(File_io.translate("2-Wire Resistance Connection Diagram"))
             ElseIf isCapacitanceRange(calibrator.Range) Then
-                formSmallConsole.set_picture("connections_capacitance")
-                formSmallConsole.SetHeading(File_io.translate("Capacitance Connection Diagram"))
+                helpForm.set_picture("connections_capacitance")
+                helpForm.SetHeading(File_io.translate("Capacitance Connection Diagram"))
             ElseIf isInductanceRange(calibrator.Range) Then
-                formSmallConsole.set_picture("connections_inductance")
-                formSmallConsole.SetHeading(File_io.translate("Inductance Connection Diagram"))
+                helpForm.set_picture("connections_inductance")
+                helpForm.SetHeading(File_io.translate("Inductance Connection Diagram"))
             ElseIf isPWMRange(calibrator.Range) Then
-                formSmallConsole.set_picture("connections_pwm")
-                formSmallConsole.SetHeading(File_io.translate("Pulse Width Modulation / Duty Cycle Connection Diagram"))
+                helpForm.set_picture("connections_pwm")
+                helpForm.SetHeading(File_io.translate("Pulse Width Modulation / Duty Cycle Connection Diagram"))
             ElseIf isFrequencyRange(calibrator.Range) Then
-                formSmallConsole.set_picture("connections_frequency")
-                formSmallConsole.SetHeading(File_io.translate("Frequency Connection Diagram"))
+                helpForm.set_picture("connections_frequency")
+                helpForm.SetHeading(File_io.translate("Frequency Connection Diagram"))
             ElseIf isRPMRange(calibrator.Range) Then
-                formSmallConsole.set_picture("connections_tacho")
-                formSmallConsole.SetHeading(File_io.translate("Tachometer Connection Diagram"))
+                helpForm.set_picture("connections_tacho")
+                helpForm.SetHeading(File_io.translate("Tachometer Connection Diagram"))
             ElseIf isThermocoupleRange(calibrator.Range) Then
-                formSmallConsole.set_picture("connections_thermo")
-                formSmallConsole.SetHeading(File_io.translate("Thermocouple Simulation Connection Diagram"))
+                helpForm.set_picture("connections_thermo")
+                helpForm.SetHeading(File_io.translate("Thermocouple Simulation Connection Diagram"))
             Else
-                formSmallConsole.set_picture("connections_voltage")
-                formSmallConsole.SetHeading(File_io.translate("Voltage Connection Diagram"))
+                helpForm.set_picture("connections_voltage")
+                helpForm.SetHeading(File_io.translate("Voltage Connection Diagram"))
             End If
 
         Catch ex As Exception
