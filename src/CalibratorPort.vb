@@ -18,13 +18,13 @@ Public Class CalibratorPort
 
     Private serialHandler As SerialInput
     Private read_lock As Boolean
-    Private showmsg As Boolean
+    Private message_mode As Boolean
     Private readingbuffer As String = ""
     Private poll As Thread
     Private polling As Boolean = True
     ' Held while the handler reads a line and while a caller takes the port for send-and-read.
     Private port_lock As New Object
-    Public Sub New(ByVal handler As SerialInput, ByVal portname As String, ByVal User_BaudRate As Integer, ByVal User_Timeout As Integer, Optional ByVal term_char As String = vbCr, Optional ByVal showMsg1 As Boolean = False)
+    Public Sub New(ByVal handler As SerialInput, ByVal portname As String, ByVal User_BaudRate As Integer, ByVal User_Timeout As Integer, Optional ByVal term_char As String = vbCr, Optional ByVal messageMode As Boolean = False)
         port = New SerialPort
 
         port.PortName = portname
@@ -37,10 +37,10 @@ Public Class CalibratorPort
         port.WriteTimeout = User_Timeout
         port.NewLine = term_char
         port.ReadBufferSize = 400000
-        ' With showMsg1 set, the timeouts and terminator given as arguments are replaced by a 1 ms
+        ' With messageMode set, the timeouts and terminator given as arguments are replaced by a 1 ms
         ' read timeout, a 500 ms write timeout and CR LF. If setting them fails, the earlier
         ' values stay.
-        If showMsg1 Then
+        If messageMode Then
             Try
                 ' Set the read/write timeouts
                 port.DtrEnable = True
@@ -57,7 +57,7 @@ Public Class CalibratorPort
         ' The handler and the message mode are stored before Open, so an event raised as soon as
         ' the port opens already has somewhere to deliver data, read in the right mode.
         serialHandler = handler
-        showmsg = showMsg1
+        message_mode = messageMode
 
         port.Open()
         read_lock = False
@@ -86,7 +86,7 @@ Public Class CalibratorPort
             Try
                 ' Chunks build up in readingbuffer. Each complete line, ended by CR or LF, goes out
                 ' as its own command; an unfinished tail stays for the next chunk.
-                If (showmsg) Then
+                If (message_mode) Then
                     Dim count As Int32 = port.BytesToRead
                     Dim buff((count) - 1) As Char
                     Dim c As Int32 = port.Read(buff, 0, count)
