@@ -32,7 +32,7 @@ Public Class CalibratorPort
         port.DataBits = 8
         port.Handshake = Handshake.None
         port.Parity = Parity.None
-        port.StopBits = StopBits.[One]
+        port.StopBits = StopBits.One
         port.ReadTimeout = User_Timeout
         port.WriteTimeout = User_Timeout
         port.NewLine = term_char
@@ -88,9 +88,9 @@ Public Class CalibratorPort
                 ' as its own command; an unfinished tail stays for the next chunk.
                 If (message_mode) Then
                     Dim count As Int32 = port.BytesToRead
-                    Dim buff((count) - 1) As Char
+                    Dim buff(count - 1) As Char
                     Dim c As Int32 = port.Read(buff, 0, count)
-                    readingbuffer = readingbuffer & New [String](buff, 0, c)
+                    readingbuffer = readingbuffer & New String(buff, 0, c)
 
                     Dim lines() As String = readingbuffer.Split(New Char() {vbCr, vbLf})
                     readingbuffer = lines(lines.Length - 1)
