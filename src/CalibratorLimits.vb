@@ -134,15 +134,15 @@ Public Class CalibratorLimits
 
         Select Case range
 
-            Case 1
+            Case R_100mV_DC
                 string_value = "100mV DC"
-            Case 2
+            Case R_1V_DC
                 string_value = "1V DC"
-            Case 3
+            Case R_10V_DC
                 string_value = "10V DC"
-            Case 4
+            Case R_100V_DC
                 string_value = "100V DC"
-            Case 5
+            Case R_1000V_DC
                 string_value = "1kV DC"
 
 
@@ -160,19 +160,19 @@ Public Class CalibratorLimits
 
 
 
-            Case 10
+            Case R_100uA_DC
                 string_value = "100uA DC"
-            Case 11
+            Case R_1mA_DC
                 string_value = "1mA DC"
-            Case 12
+            Case R_10mA_DC
                 string_value = "10mA DC"
-            Case 13
+            Case R_100mA_DC
                 string_value = "100mA DC"
-            Case 14
+            Case R_1A_DC
                 string_value = "1A DC"
-            Case 15
+            Case R_10A_DC
                 string_value = "10A DC"
-            Case 16
+            Case R_30A_DC
                 string_value = "30A DC"
 
             Case R_10mV_AC
@@ -592,7 +592,7 @@ Public Class CalibratorLimits
     End Function
 
     ''' <summary>
-    ''' "11 To 13, 24 To 26" are 1mA to 100mA, in DC and then in AC. The kilo spans 36–41 and 47–52
+    ''' The milli spans run from 1mA to 100mA, in DC and then in AC. The kilo spans 36–41 and 47–52
     ''' also take in the LowI ranges and the 100kΩ ranges. Unlisted ranges get no prefix.
     ''' </summary>
     Public Shared Function prefixForDisplay(ByVal range As Integer) As Formatting.prefix
@@ -603,7 +603,7 @@ Public Class CalibratorLimits
                 Return Formatting.prefix.Milli
             Case R_100uA_DC, R_100uA_AC
                 Return Formatting.prefix.Micro
-            Case 11 To 13, 24 To 26
+            Case R_1mA_DC To R_100mA_DC, R_1mA_AC To R_100mA_AC
                 Return Formatting.prefix.Milli
             Case R_10nA_DC, R_100nA_DC
                 Return Formatting.prefix.Nano
