@@ -838,12 +838,11 @@ Public Class CalibratorLimits
     End Function
 
     ''' <summary>
-    ''' R_10A_AC is used here for its value, 28, which is the last index timebaseSubrangeName names
-    ''' (2ns).
+    ''' 28 is the last index timebaseSubrangeName names (2ns).
     ''' </summary>
     Public Shared Function isScopeTimebaseSubRange(ByVal range As Integer) As Boolean
 
-        If range >= 0 AndAlso range <= R_10A_AC Then Return True
+        If range >= 0 AndAlso range <= 28 Then Return True
 
         Return False
 
