@@ -2225,35 +2225,35 @@ Public Class Calibrator
   ''' </summary>
   Public Function getFunction(ByVal range As Integer) As CalibratorLimits.DMMFunctions
     Select Case range
-      Case 1 To 5
+      Case R_100mV_DC To R_1000V_DC
         Return CalibratorLimits.DMMFunctions.DCV
-      Case 18 To 22
+      Case R_100mV_AC To R_1000V_AC
         Return CalibratorLimits.DMMFunctions.ACV
-      Case 44 To 54, 70 To 71, 73
+      Case R_1R_2W To R_10MR_2W, R_100MR_2W To R_1GR_2W, R_10MR_INT_2W
         If Not Settings.prt_active Then
           Return CalibratorLimits.DMMFunctions.RES2
         Else
           Return CalibratorLimits.DMMFunctions.PRT
         End If
-      Case 33 To 43
+      Case R_1R_4W To R_10MR_4W
         If Not Settings.prt_active Then
           Return CalibratorLimits.DMMFunctions.RES4
         Else
           Return CalibratorLimits.DMMFunctions.PRT
         End If
-      Case 6 To 16
+      Case R_10nA_DC To R_30A_DC
         Return CalibratorLimits.DMMFunctions.DCI
-      Case 23 To 29
+      Case R_100uA_AC To R_30A_AC
         Return CalibratorLimits.DMMFunctions.ACI
-      Case 999
+      Case R_Frequency
         Return CalibratorLimits.DMMFunctions.FREQUENCY
-      Case 60 To 62
+      Case R_100R_PRT To R_10kR_PRT
         Return CalibratorLimits.DMMFunctions.PRT
-      Case 63
+      Case R_Pressure
         Return CalibratorLimits.DMMFunctions.PRESSURE
-      Case 64
+      Case R_Thermocouple
         Return CalibratorLimits.DMMFunctions.TC
-      Case 56 To 59
+      Case R_10uA_Elec To R_10nA_Elec
         Return CalibratorLimits.DMMFunctions.ELECTRO_R
     End Select
   End Function
