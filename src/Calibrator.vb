@@ -425,7 +425,7 @@ Public Class Calibrator
   ''' cleared, then the display and front-panel commands are sent.
   ''' </summary>
   Public Sub reset()
-    set_range(5)
+    set_range(R_1000V_DC)
     set_auto_range(False)
     prt_active = False
     DMM_Sample_Count = 0
@@ -2130,7 +2130,7 @@ Public Class Calibrator
         ' In manual trigger mode a reading is taken only when get_next_reading is set, and that
         ' request is used up here.
         If trigger_Mode = TriggerMode.Trigger_Auto Or (trigger_Mode = TriggerMode.Trigger_Manual And get_next_reading = True) Then
-          If DMM_Range = 70 Or DMM_Range = 71 Then
+          If DMM_Range = R_100MR_2W Or DMM_Range = R_1GR_2W Then
             Dim R_T As Double
             ' Ranges 70 and 71 measure in parallel with DividerValue, so the unknown is
             ' 1/(1/reading - 1/divider). For example, a reading of 9 MΩ with a 10 MΩ divider
@@ -2138,11 +2138,11 @@ Public Class Calibrator
             ' which the limit below turns into the over-range value.
             R_T = (1 / CDbl(newdataSet(5))) - (1 / DividerValue)
             R_T = 1 / R_T
-            If DMM_Range = 70 Then
+            If DMM_Range = R_100MR_2W Then
               ' Results above the range limit, or below -100, are replaced with 1.0E+15, which
               ' FormattedReading shows as over-range.
               If R_T > 110000000 Then R_T = 1.0E+15
-            ElseIf DMM_Range = 71 Then
+            ElseIf DMM_Range = R_1GR_2W Then
               If R_T > 1100000000 Then R_T = 1.0E+15
             End If
             If R_T < -100 Then R_T = 1.0E+15
@@ -2191,14 +2191,14 @@ Public Class Calibrator
           ' The long layout updates the reading only in auto trigger mode, and a failure in this
           ' block does not prevent the return of 2.
           If trigger_Mode = TriggerMode.Trigger_Auto Then
-            If DMM_Range = 70 Or DMM_Range = 71 Then
+            If DMM_Range = R_100MR_2W Or DMM_Range = R_1GR_2W Then
               Dim R_T As Double = (1 / CDbl(newdataSet(9))) - (1 / DividerValue)
               R_T = 1 / R_T
-              If DMM_Range = 70 Then
+              If DMM_Range = R_100MR_2W Then
                 ' The limits here are 101 MΩ and 1.01 GΩ, not the 110 MΩ and 1.1 GΩ used in the
                 ' short layout.
                 If R_T > 101000000 Then R_T = 1.0E+15
-              ElseIf DMM_Range = 71 Then
+              ElseIf DMM_Range = R_1GR_2W Then
                 If R_T > 1010000000 Then R_T = 1.0E+15
               End If
               If R_T < -100 Then R_T = 1.0E+15
@@ -2379,7 +2379,7 @@ Public Class Calibrator
     Dim messageThread As New System.Threading.Thread(AddressOf show100MRMessage)
     messageThread.Start()
     Me.Ohm100MRCal = True
-    set_range(73)
+    set_range(R_10MR_INT_2W)
     send_command("F5")
     DMM_Sample_Count = 0
     DMM_Reading_List.Clear()
@@ -2394,7 +2394,7 @@ Public Class Calibrator
     File_io.save10MRValue(value)
     Me.Ohm100MRCal = False
     File_io.loadDividerValue()
-    set_range(70)
+    set_range(R_100MR_2W)
   End Sub
 
   Private Sub show100MRMessage()
