@@ -1622,7 +1622,7 @@ Public Class Calibrator
     If command = "" Or command = "FREQ" Then
 
       If CalibratorLimits.isACRange(Me.DMM_Range) = False Then
-        set_range(22)
+        set_range(R_1000V_AC)
         set_auto_range(True)
       End If
 
@@ -1643,7 +1643,7 @@ Public Class Calibrator
           If CalibratorLimits.isVoltageRange(Me.DMM_Range) Then
 
             If InStr(UCase(command), "AUTO") > 0 Then
-              set_range(22)
+              set_range(R_1000V_AC)
               set_auto_range(True)
               Me.Frequency_Mode = True
               set_frequency_mode(1)
@@ -1655,15 +1655,15 @@ Public Class Calibrator
                 ' value that does not parse only shows a message.
                 tval = Convert.ToDouble(command)
                 If tval <= 0.1 Then
-                  set_range(18)
+                  set_range(R_100mV_AC)
                 ElseIf tval <= 1 Then
-                  set_range(19)
+                  set_range(R_1V_AC)
                 ElseIf tval <= 10 Then
-                  set_range(20)
+                  set_range(R_10V_AC)
                 ElseIf tval <= 100 Then
-                  set_range(21)
+                  set_range(R_100V_AC)
                 Else
-                  set_range(22)
+                  set_range(R_1000V_AC)
                 End If
                 Me.Frequency_Mode = True
                 set_frequency_mode(1)
@@ -1675,7 +1675,7 @@ Public Class Calibrator
           ElseIf CalibratorLimits.isCurrentRange(Me.DMM_Range) Then
 
             If InStr(UCase(command), "AUTO") > 0 Then
-              set_range(27)
+              set_range(R_1A_AC)
               set_auto_range(True)
               Me.Frequency_Mode = True
               set_frequency_mode(1)
@@ -1686,19 +1686,19 @@ Public Class Calibrator
                 ' above 10.
                 tval = Convert.ToDouble(command)
                 If tval <= 0.0001 Then
-                  set_range(23)
+                  set_range(R_100uA_AC)
                 ElseIf tval <= 0.001 Then
-                  set_range(24)
+                  set_range(R_1mA_AC)
                 ElseIf tval <= 0.01 Then
-                  set_range(25)
+                  set_range(R_10mA_AC)
                 ElseIf tval <= 0.1 Then
-                  set_range(26)
+                  set_range(R_100mA_AC)
                 ElseIf tval <= 1 Then
-                  set_range(27)
+                  set_range(R_1A_AC)
                 ElseIf tval <= 10 Then
-                  set_range(28)
+                  set_range(R_10A_AC)
                 Else
-                  set_range(29)
+                  set_range(R_30A_AC)
                 End If
                 Me.Frequency_Mode = True
                 set_frequency_mode(1)
