@@ -732,203 +732,203 @@ Public Class Calibrator
 
     If reading < 1E+15 Then
       Select Case range
-        Case 1
+        Case R_100mV_DC
           sigFigs = 3
           displayUnits = "mV"
           Factor = 1000
-        Case 2
+        Case R_1V_DC
           sigFigs = 1
           displayUnits = "V"
-        Case 3
+        Case R_10V_DC
           sigFigs = 2
           displayUnits = "V"
-        Case 4
+        Case R_100V_DC
           sigFigs = 3
           displayUnits = "V"
-        Case 5
+        Case R_1000V_DC
           sigFigs = 1
           displayUnits = "kV"
           Factor = 0.001
-        Case 6
+        Case R_10nA_DC
           sigFigs = 2
           displayUnits = "nA"
           Factor = 1000000000
-        Case 7
+        Case R_100nA_DC
           sigFigs = 3
           displayUnits = "nA"
           Factor = 1000000000
-        Case 8
+        Case R_1uA_DC
           sigFigs = 1
           displayUnits = "uA"
           Factor = 1000000
-        Case 9
+        Case R_10uA_DC
           sigFigs = 2
           displayUnits = "uA"
           Factor = 1000000
-        Case 10
+        Case R_100uA_DC
           sigFigs = 3
           displayUnits = "uA"
           Factor = 1000000
-        Case 11
+        Case R_1mA_DC
           sigFigs = 1
           displayUnits = "mA"
           Factor = 1000
-        Case 12
+        Case R_10mA_DC
           sigFigs = 2
           displayUnits = "mA"
           Factor = 1000
-        Case 13
+        Case R_100mA_DC
           sigFigs = 3
           displayUnits = "mA"
           Factor = 1000
-        Case 14
+        Case R_1A_DC
           sigFigs = 1
           displayUnits = "A"
-        Case 15
+        Case R_10A_DC
           sigFigs = 2
           displayUnits = "A"
-        Case 16
+        Case R_30A_DC
           sigFigs = 2
           displayUnits = "A"
-        Case 17
+        Case R_10mV_AC
           sigFigs = 2
           displayUnits = "mV"
           Factor = 1000
-        Case 18
+        Case R_100mV_AC
           sigFigs = 3
           displayUnits = "mV"
           Factor = 1000
-        Case 19
+        Case R_1V_AC
           sigFigs = 1
           displayUnits = "V"
-        Case 20
+        Case R_10V_AC
           sigFigs = 2
           displayUnits = "V"
-        Case 21
+        Case R_100V_AC
           sigFigs = 3
           displayUnits = "V"
-        Case 22
+        Case R_1000V_AC
           sigFigs = 1
           displayUnits = "kV"
           Factor = 0.001
-        Case 23
+        Case R_100uA_AC
           sigFigs = 3
           displayUnits = "uA"
           Factor = 1000000
-        Case 24
+        Case R_1mA_AC
           sigFigs = 1
           displayUnits = "mA"
           Factor = 1000
-        Case 25
+        Case R_10mA_AC
           sigFigs = 2
           displayUnits = "mA"
           Factor = 1000
-        Case 26
+        Case R_100mA_AC
           sigFigs = 3
           displayUnits = "mA"
           Factor = 1000
-        Case 27
+        Case R_1A_AC
           sigFigs = 1
           displayUnits = "A"
-        Case 28
+        Case R_10A_AC
           sigFigs = 2
           displayUnits = "A"
-        Case 29
+        Case R_30A_AC
           sigFigs = 2
           displayUnits = "A"
-        Case 33
+        Case R_1R_4W
           sigFigs = 1
           displayUnits = "Ω"
-        Case 34
+        Case R_10R_4W
           sigFigs = 2
           displayUnits = "Ω"
-        Case 35
+        Case R_100R_4W
           sigFigs = 3
           displayUnits = "Ω"
-        Case 36
-          sigFigs = 1
-          displayUnits = "kΩ"
-          Factor = 0.001
-        Case 37
-          sigFigs = 2
-          displayUnits = "kΩ"
-          Factor = 0.001
-        Case 38
-          sigFigs = 3
-          displayUnits = "Ω"
-        Case 39
+        Case R_1kR_4W
           sigFigs = 1
           displayUnits = "kΩ"
           Factor = 0.001
-        Case 40
+        Case R_10kR_4W
           sigFigs = 2
           displayUnits = "kΩ"
           Factor = 0.001
-        Case 41
+        Case R_100R_4W_LowI
+          sigFigs = 3
+          displayUnits = "Ω"
+        Case R_1kR_4W_LowI
+          sigFigs = 1
+          displayUnits = "kΩ"
+          Factor = 0.001
+        Case R_10kR_4W_LowI
+          sigFigs = 2
+          displayUnits = "kΩ"
+          Factor = 0.001
+        Case R_100kR_4W
           sigFigs = 3
           displayUnits = "kΩ"
           Factor = 0.001
-        Case 42
+        Case R_1MR_4W
           sigFigs = 1
           displayUnits = "MΩ"
           Factor = 0.000001
-        Case 43
+        Case R_10MR_4W
           sigFigs = 2
           displayUnits = "MΩ"
           Factor = 0.000001
-        Case 44
+        Case R_1R_2W
           sigFigs = 1
           displayUnits = "Ω"
-        Case 45
+        Case R_10R_2W
           sigFigs = 2
           displayUnits = "Ω"
-        Case 46
+        Case R_100R_2W
           sigFigs = 3
           displayUnits = "Ω"
-        Case 47
-          sigFigs = 1
-          displayUnits = "kΩ"
-          Factor = 0.001
-        Case 48
-          sigFigs = 2
-          displayUnits = "kΩ"
-          Factor = 0.001
-        Case 49
-          sigFigs = 3
-          displayUnits = "Ω"
-        Case 50
+        Case R_1kR_2W
           sigFigs = 1
           displayUnits = "kΩ"
           Factor = 0.001
-        Case 51
+        Case R_10kR_2W
           sigFigs = 2
           displayUnits = "kΩ"
           Factor = 0.001
-        Case 52
+        Case R_100R_2W_LowI
+          sigFigs = 3
+          displayUnits = "Ω"
+        Case R_1kR_2W_LowI
+          sigFigs = 1
+          displayUnits = "kΩ"
+          Factor = 0.001
+        Case R_10kR_2W_LowI
+          sigFigs = 2
+          displayUnits = "kΩ"
+          Factor = 0.001
+        Case R_100kR_2W
           sigFigs = 3
           displayUnits = "kΩ"
           Factor = 0.001
-        Case 53
+        Case R_1MR_2W
           sigFigs = 1
           displayUnits = "MΩ"
           Factor = 0.000001
-        Case 54
+        Case R_10MR_2W
           sigFigs = 2
           displayUnits = "MΩ"
           Factor = 0.000001
-        Case 70
+        Case R_100MR_2W
           sigFigs = 3
           displayUnits = "MΩ"
           Factor = 0.000001
-        Case 71
+        Case R_1GR_2W
           sigFigs = 2
           displayUnits = "GΩ"
           Factor = 0.000000001
-        Case 73
+        Case R_10MR_INT_2W
           sigFigs = 2
           displayUnits = "MΩ"
           Factor = 0.000001
-        Case 56
+        Case R_10uA_Elec
           ' On the electrometer ranges 56 to 59 the unit and decimal places depend on the output
           ' voltage set by set_electro_voltage, not on digits.
           Select Case Me.DMM_Electrometer_V
@@ -943,7 +943,7 @@ Public Class Calibrator
               Factor = 0.000001
               resolutionDP = 5
           End Select
-        Case 57
+        Case R_1uA_Elec
           Select Case Me.DMM_Electrometer_V
             Case Is <= 110
               sigFigs = 3
@@ -956,7 +956,7 @@ Public Class Calibrator
               Factor = 0.000000001
               resolutionDP = 7
           End Select
-        Case 58
+        Case R_100nA_Elec
           Select Case Me.DMM_Electrometer_V
             Case Is <= 110
               sigFigs = 1
@@ -969,18 +969,18 @@ Public Class Calibrator
               Factor = 0.000000001
               resolutionDP = 6
           End Select
-        Case 59
+        Case R_10nA_Elec
           sigFigs = 1
           displayUnits = "TΩ"
           Factor = 0.000000000001
           resolutionDP = 7
-        Case 60
-        Case 61
-        Case 62
-        Case 63
+        Case R_100R_PRT
+        Case R_1kR_PRT
+        Case R_10kR_PRT
+        Case R_Pressure
           sigFigs = 1
           displayUnits = "bar"
-        Case 64
+        Case R_Thermocouple
           sigFigs = 4
           displayUnits = getTempUnits()
       End Select
@@ -997,7 +997,7 @@ Public Class Calibrator
 
       ' For the thermocouple range, digits 4, 5 and 6 give 0, 1 and 2 decimal places. Any other
       ' value gives 0.
-      If range = 64 Then
+      If range = R_Thermocouple Then
         Select Case digits
           Case 4
             resolutionDP = 0
@@ -1009,7 +1009,7 @@ Public Class Calibrator
             resolutionDP = 0
         End Select
       Else
-        If range = 56 Or range = 57 Or range = 58 Or range = 59 Then
+        If range = R_10uA_Elec Or range = R_1uA_Elec Or range = R_100nA_Elec Or range = R_10nA_Elec Then
 
         Else
           ' This works out to digits + 1 - sigFigs. For example, range 4 (sigFigs 3) with digits
