@@ -1061,7 +1061,7 @@ Public Class Calibrator
 
           If x = 3 And I < Len(displayString) Then
 
-            If display_format = 0 Then
+            If display_format = display_format_types.UK_comma_and_thou_sep Then
               resultString = resultString & ","
             Else
               resultString = resultString & " "
@@ -1102,7 +1102,7 @@ Public Class Calibrator
 
       ' Format 2 turns the decimal point into a comma. This runs after grouping, so that format
       ' groups with spaces.
-      If display_format = 2 Then
+      If display_format = display_format_types.EUR_dp_no_thou_sep Then
         resultString = resultString.Replace(".", ",")
       End If
 
@@ -1274,7 +1274,7 @@ Public Class Calibrator
 
         If x = 3 And I < Len(displayString) Then
 
-          If display_format = 0 Then
+          If display_format = display_format_types.UK_comma_and_thou_sep Then
             resultString = resultString & ","
           Else
             resultString = resultString & " "
@@ -1286,7 +1286,7 @@ Public Class Calibrator
 
       Next
 
-      If display_format = 2 Then
+      If display_format = display_format_types.EUR_dp_no_thou_sep Then
         resultString = resultString.Replace(".", ",")
       End If
 
