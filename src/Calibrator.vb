@@ -2468,7 +2468,7 @@ Public Class Calibrator
     measured_value_scaled = NumConv.Convert_To_Base(measured_value)
     Dim newCalFactor As Decimal
     Dim added_zbit_val As Decimal = 0
-    If calibration_point = 2 Then
+    If calibration_point = ZERO_FACTOR Then
       If CalibratorLimits.isActiveResistanceRange(calibration_range) = True Then
         newCalFactor = existing_calfactor - ((measured_value_scaled - calibration_nominal) / (NumConv.GetZBitCalc("R", added_zbit_val)))
         WriteCalFactor(Me.Range, calibration_point, newCalFactor)
@@ -2486,12 +2486,12 @@ Public Class Calibrator
         End If
         FormMessage.ShowAutoCloseMessage("Adjusting Zero Calibration Point...", 1.0, True, 600, 80)
         Me.WriteCalFactor(calibration_range, calibration_point, newCalFactor)
-        Dim newFSBalanceFactor As Decimal = getCalfactor(calibration_range, 0)
+        Dim newFSBalanceFactor As Decimal = getCalfactor(calibration_range, POS_FACTOR)
         ' Factor 0 is scaled by added_zbit_val / (added_zbit_val - calDiff). If calDiff equals
         ' added_zbit_val, this Decimal division throws.
         newFSBalanceFactor = newFSBalanceFactor * (added_zbit_val / (added_zbit_val - calDiff))
         FormMessage.ShowAutoCloseMessage("Adjusting Full Scale / Zero Balance...", 1.0, True, 600, 80)
-        Me.WriteCalFactor(calibration_range, 0, newFSBalanceFactor)
+        Me.WriteCalFactor(calibration_range, POS_FACTOR, newFSBalanceFactor)
 
       Else
         If CalibratorLimits.isVoltageRange(calibration_range) Then
