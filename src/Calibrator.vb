@@ -500,13 +500,11 @@ Public Class Calibrator
   End Function
 
   Public Function readTD() As String
-    Dim response As String = calibratorPort.send_string_and_readline("T")
-    Return response
+    Return calibratorPort.send_string_and_readline("T")
   End Function
 
   Public Function read_calibrator(ByVal command As String) As String
-    Dim response As String = calibratorPort.send_string_and_readline(command)
-    Return response
+    Return calibratorPort.send_string_and_readline(command)
   End Function
 
   Public Sub SetDMMSampleState()
@@ -627,21 +625,13 @@ Public Class Calibrator
   End Function
 
   Public Function readAdapterValue() As String
-    Dim result As String = calibratorPort.send_string_and_readline("READ?")
-    Dim numericResult As String = Nothing
-    Try
-      numericResult = result
-    Catch ex As Exception
-      numericResult = Nothing
-    End Try
-    Return numericResult
+    Return calibratorPort.send_string_and_readline("READ?")
   End Function
 
 
   Public Function readVersionInfo() As String
     Try
-      Dim result As String = calibratorPort.send_string_and_readline("T")
-      Return result
+      Return calibratorPort.send_string_and_readline("T")
     Catch ex As Exception
       Return ""
     End Try
@@ -2570,13 +2560,11 @@ Public Class Calibrator
   End Sub
 
   Public Function getCalFactorForRange(ByVal range_num As Integer) As String
-    Dim response As String = calibratorPort.send_string_and_readline("Y" & range_num)
-    Return response
+    Return calibratorPort.send_string_and_readline("Y" & range_num)
   End Function
 
   Public Function getOptions() As String
-    Dim response As String = calibratorPort.send_string_and_readline("SYSTEM:OPTIONS ?")
-    Return response
+    Return calibratorPort.send_string_and_readline("SYSTEM:OPTIONS ?")
   End Function
 
   Public Sub calibrator_close_port()
