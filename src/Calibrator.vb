@@ -712,7 +712,7 @@ Public Class Calibrator
     Dim pointPos As Integer
     Dim formatstring As String
     Dim resultString As String
-    Dim Factor As New Single
+    Dim Factor As Single
     Dim decimalPos As Integer
     Dim resolutionDP As Integer
     Dim displayUnits As String = ""
@@ -1126,7 +1126,7 @@ Public Class Calibrator
     Dim sigFigs As Integer
     Dim resolutionDP As Integer
     Dim formatstring As String
-    Dim Factor As New Single
+    Dim Factor As Single
     Dim decimalPos As Integer
     Dim rightPart As Integer
     Dim displayUnits As String = ""
