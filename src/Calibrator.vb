@@ -109,7 +109,7 @@ Public Class Calibrator
   End Enum
 
   Public Enum SeparatorMode
-    Seperator_Decimal
+    Separator_Decimal
     Separator_Comma
   End Enum
 
@@ -197,7 +197,7 @@ Public Class Calibrator
   Public get_next_reading As Boolean = False
   Public guard_Mode As GuardMode = GuardMode.Guard_Floating
   Public Terminal_Mode As TerminalMode = TerminalMode.Terminal_F
-  Public Separator_Mode As SeparatorMode = SeparatorMode.Seperator_Decimal
+  Public Separator_Mode As SeparatorMode = SeparatorMode.Separator_Decimal
 
   Public CF_Pos As Long = 0
   Public CF_Neg As Long = 0
