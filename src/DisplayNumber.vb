@@ -119,7 +119,7 @@ Public Class DisplayNumber
     End Sub
 
     Public Function valueString() As String
-        Return "" + number.ToString
+        Return number.ToString
     End Function
 
     Protected Overridable Function displayPrefix(ByVal range As Integer) As Formatting.prefix
@@ -201,7 +201,7 @@ Public Class DisplayNumber
                 Next
             End If
 
-            Return "" + fval.ToString(tstr.ToString) + Formatting.prefixString(prefix) + unitString(unit(range))
+            Return fval.ToString(tstr.ToString) + Formatting.prefixString(prefix) + unitString(unit(range))
         Catch ex As Exception
             FormMessage.ShowMessage("A problem occurred while formatting display (formattedstring)." + vbCr + "Parameters : " + range.ToString + " : " + hasFocus.ToString + " : " + prefix.ToString + " : " + IsFreqDisplay.ToString + " : " + vbCr + "Click OK to continue.", 80)
             ' After showing the message, the display falls back to "0".
