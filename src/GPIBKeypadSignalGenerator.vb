@@ -365,13 +365,11 @@ Class GPIBControl
     End Function
 
     Function read() As String
-        Dim resp As String = ""
         ' The query is sent first; "++read eoi" then makes the adapter read the instrument's reply
         ' until EOI so ReadLine can receive it.
         port.WriteLine("READ?")
         port.WriteLine("++read eoi")
-        resp = port.ReadLine()
-        Return resp
+        Return port.ReadLine()
     End Function
 
 
@@ -507,7 +505,7 @@ Class MiniCircuitsSSG
             ssgClient = New UdpClient(remoteBroadcastPort)
 
             Dim commandStringBytes As Byte() = _
-            System.Text.Encoding.UTF8.GetBytes(("MCL_SSG?"))
+            System.Text.Encoding.UTF8.GetBytes("MCL_SSG?")
 
             ' Initialise the IPEndpoint with Broadcast Address and use the Remote Server Port
             ipBroadcast = New IPEndPoint(IPAddress.Broadcast, remoteServerPort)
@@ -533,9 +531,8 @@ Class MiniCircuitsSSG
                 ssgIPAddress = Settings.signalGeneratorIPAddress
                 Display_SSG_Errors = True
             Else
-                Dim msg As String = ("High Bandwidth Module not detected")
                 If Display_SSG_Errors = True Then
-                    FormMessage.ShowMessage(msg, 80)
+                    FormMessage.ShowMessage("High Bandwidth Module not detected", 80)
                 End If
                 ssgIPAddress = Nothing
             End If
