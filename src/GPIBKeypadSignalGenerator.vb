@@ -241,7 +241,7 @@ Partial Public Class MainForm
 
     End Sub
 
-#Region "SaveMeRoutines"
+#Region "Screen blanking"
 
     Public Sub ClearScreen(ByVal enable As Boolean)
         If enable Then
