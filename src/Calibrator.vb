@@ -2542,9 +2542,7 @@ Public Class Calibrator
   Public Sub downloadCalFactors()
 
     Dim file_name As String
-    Dim fact_range As Integer
 
-    fact_range = 201
     file_name = "Backup -" & Format(Now, "yyyyMMdd-HHmm")
 
     If Not System.IO.Directory.Exists(Settings.calBackupPath) Then
