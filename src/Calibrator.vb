@@ -1565,10 +1565,10 @@ Public Class Calibrator
       Me.DMM_Last_Range = new_range
       If CalibratorLimits.isACRange(new_range) Then
         If Me.Frequency_Mode = False Then
-          set_frequency_mode(False)
+          set_frequency_mode(frequencyMode.Counter)
         End If
       Else
-        set_frequency_mode(False)
+        set_frequency_mode(frequencyMode.Counter)
         Me.Frequency_Mode = False
       End If
     Catch ex As Exception
@@ -1584,7 +1584,7 @@ Public Class Calibrator
   Public Sub set_frequency_mode(ByVal frequency_mode As Integer)
     'Set mode to counter
     Try
-      If frequency_mode = False Then
+      If frequency_mode = frequencyMode.Counter Then
         calibratorPort.send_string("dC")
         Me.Frequency_Measure_Mode = frequencyMode.Counter
       Else
@@ -1599,7 +1599,7 @@ Public Class Calibrator
   Public Sub set_frequency_remote(ByVal enabled As Boolean)
     'Enable or disable frequency measurement
     If enabled = True Then
-      set_frequency_mode(1)
+      set_frequency_mode(frequencyMode.Period)
       Me.Frequency_Mode = True
     Else
       Me.Frequency_Mode = False
@@ -1616,7 +1616,7 @@ Public Class Calibrator
         set_auto_range(True)
       End If
 
-      set_frequency_mode(1)
+      set_frequency_mode(frequencyMode.Period)
       Me.Frequency_Mode = True
     Else
       'Process secondary commands
@@ -1636,7 +1636,7 @@ Public Class Calibrator
               set_range(R_1000V_AC)
               set_auto_range(True)
               Me.Frequency_Mode = True
-              set_frequency_mode(1)
+              set_frequency_mode(frequencyMode.Period)
             Else
               Try
                 Dim tval As Double
@@ -1656,7 +1656,7 @@ Public Class Calibrator
                   set_range(R_1000V_AC)
                 End If
                 Me.Frequency_Mode = True
-                set_frequency_mode(1)
+                set_frequency_mode(frequencyMode.Period)
               Catch ex As Exception
                 FormMessage.ShowAutoCloseMessage("Could not parse command : " & command, 0.5, True, 600, 80)
               End Try
@@ -1668,7 +1668,7 @@ Public Class Calibrator
               set_range(R_1A_AC)
               set_auto_range(True)
               Me.Frequency_Mode = True
-              set_frequency_mode(1)
+              set_frequency_mode(frequencyMode.Period)
             Else
               Try
                 Dim tval As Double
@@ -1691,7 +1691,7 @@ Public Class Calibrator
                   set_range(R_30A_AC)
                 End If
                 Me.Frequency_Mode = True
-                set_frequency_mode(1)
+                set_frequency_mode(frequencyMode.Period)
               Catch ex As Exception
                 FormMessage.ShowAutoCloseMessage("Could not parse command : " & command, 0.5, True, 600, 80)
               End Try
