@@ -299,7 +299,7 @@ Class GPIBControl
         port = New SerialPort(Settings.GPIBSerialportName)
         port.BaudRate = 9600
         ' Every command and reply is terminated by a carriage return.
-        port.NewLine = Chr(13)
+        port.NewLine = vbCr
         ' ReadLine throws a TimeoutException if no reply arrives within 10 s, which the
         ' constructor's retry catches.
         port.ReadTimeout = 10000
