@@ -109,7 +109,7 @@ Public Class Calibrator
   End Enum
 
   Public Enum SeparatorMode
-    Seperator_Decimal
+    Separator_Decimal
     Separator_Comma
   End Enum
 
@@ -197,7 +197,7 @@ Public Class Calibrator
   Public get_next_reading As Boolean = False
   Public guard_Mode As GuardMode = GuardMode.Guard_Floating
   Public Terminal_Mode As TerminalMode = TerminalMode.Terminal_F
-  Public Separator_Mode As SeparatorMode = SeparatorMode.Seperator_Decimal
+  Public Separator_Mode As SeparatorMode = SeparatorMode.Separator_Decimal
 
   Public CF_Pos As Long = 0
   Public CF_Neg As Long = 0
@@ -425,7 +425,7 @@ Public Class Calibrator
   ''' cleared, then the display and front-panel commands are sent.
   ''' </summary>
   Public Sub reset()
-    set_range(5)
+    set_range(R_1000V_DC)
     set_auto_range(False)
     prt_active = False
     DMM_Sample_Count = 0
@@ -500,13 +500,11 @@ Public Class Calibrator
   End Function
 
   Public Function readTD() As String
-    Dim response As String = calibratorPort.send_string_and_readline("T")
-    Return response
+    Return calibratorPort.send_string_and_readline("T")
   End Function
 
   Public Function read_calibrator(ByVal command As String) As String
-    Dim response As String = calibratorPort.send_string_and_readline(command)
-    Return response
+    Return calibratorPort.send_string_and_readline(command)
   End Function
 
   Public Sub SetDMMSampleState()
@@ -627,21 +625,13 @@ Public Class Calibrator
   End Function
 
   Public Function readAdapterValue() As String
-    Dim result As String = calibratorPort.send_string_and_readline("READ?")
-    Dim numericResult As String = Nothing
-    Try
-      numericResult = result
-    Catch ex As Exception
-      numericResult = Nothing
-    End Try
-    Return numericResult
+    Return calibratorPort.send_string_and_readline("READ?")
   End Function
 
 
   Public Function readVersionInfo() As String
     Try
-      Dim result As String = calibratorPort.send_string_and_readline("T")
-      Return result
+      Return calibratorPort.send_string_and_readline("T")
     Catch ex As Exception
       Return ""
     End Try
@@ -722,7 +712,7 @@ Public Class Calibrator
     Dim pointPos As Integer
     Dim formatstring As String
     Dim resultString As String
-    Dim Factor As New Single
+    Dim Factor As Single
     Dim decimalPos As Integer
     Dim resolutionDP As Integer
     Dim displayUnits As String = ""
@@ -732,203 +722,203 @@ Public Class Calibrator
 
     If reading < 1E+15 Then
       Select Case range
-        Case 1
+        Case R_100mV_DC
           sigFigs = 3
           displayUnits = "mV"
           Factor = 1000
-        Case 2
+        Case R_1V_DC
           sigFigs = 1
           displayUnits = "V"
-        Case 3
+        Case R_10V_DC
           sigFigs = 2
           displayUnits = "V"
-        Case 4
+        Case R_100V_DC
           sigFigs = 3
           displayUnits = "V"
-        Case 5
+        Case R_1000V_DC
           sigFigs = 1
           displayUnits = "kV"
           Factor = 0.001
-        Case 6
+        Case R_10nA_DC
           sigFigs = 2
           displayUnits = "nA"
           Factor = 1000000000
-        Case 7
+        Case R_100nA_DC
           sigFigs = 3
           displayUnits = "nA"
           Factor = 1000000000
-        Case 8
+        Case R_1uA_DC
           sigFigs = 1
           displayUnits = "uA"
           Factor = 1000000
-        Case 9
+        Case R_10uA_DC
           sigFigs = 2
           displayUnits = "uA"
           Factor = 1000000
-        Case 10
+        Case R_100uA_DC
           sigFigs = 3
           displayUnits = "uA"
           Factor = 1000000
-        Case 11
+        Case R_1mA_DC
           sigFigs = 1
           displayUnits = "mA"
           Factor = 1000
-        Case 12
+        Case R_10mA_DC
           sigFigs = 2
           displayUnits = "mA"
           Factor = 1000
-        Case 13
+        Case R_100mA_DC
           sigFigs = 3
           displayUnits = "mA"
           Factor = 1000
-        Case 14
+        Case R_1A_DC
           sigFigs = 1
           displayUnits = "A"
-        Case 15
+        Case R_10A_DC
           sigFigs = 2
           displayUnits = "A"
-        Case 16
+        Case R_30A_DC
           sigFigs = 2
           displayUnits = "A"
-        Case 17
+        Case R_10mV_AC
           sigFigs = 2
           displayUnits = "mV"
           Factor = 1000
-        Case 18
+        Case R_100mV_AC
           sigFigs = 3
           displayUnits = "mV"
           Factor = 1000
-        Case 19
+        Case R_1V_AC
           sigFigs = 1
           displayUnits = "V"
-        Case 20
+        Case R_10V_AC
           sigFigs = 2
           displayUnits = "V"
-        Case 21
+        Case R_100V_AC
           sigFigs = 3
           displayUnits = "V"
-        Case 22
+        Case R_1000V_AC
           sigFigs = 1
           displayUnits = "kV"
           Factor = 0.001
-        Case 23
+        Case R_100uA_AC
           sigFigs = 3
           displayUnits = "uA"
           Factor = 1000000
-        Case 24
+        Case R_1mA_AC
           sigFigs = 1
           displayUnits = "mA"
           Factor = 1000
-        Case 25
+        Case R_10mA_AC
           sigFigs = 2
           displayUnits = "mA"
           Factor = 1000
-        Case 26
+        Case R_100mA_AC
           sigFigs = 3
           displayUnits = "mA"
           Factor = 1000
-        Case 27
+        Case R_1A_AC
           sigFigs = 1
           displayUnits = "A"
-        Case 28
+        Case R_10A_AC
           sigFigs = 2
           displayUnits = "A"
-        Case 29
+        Case R_30A_AC
           sigFigs = 2
           displayUnits = "A"
-        Case 33
+        Case R_1R_4W
           sigFigs = 1
           displayUnits = "Ω"
-        Case 34
+        Case R_10R_4W
           sigFigs = 2
           displayUnits = "Ω"
-        Case 35
+        Case R_100R_4W
           sigFigs = 3
           displayUnits = "Ω"
-        Case 36
-          sigFigs = 1
-          displayUnits = "kΩ"
-          Factor = 0.001
-        Case 37
-          sigFigs = 2
-          displayUnits = "kΩ"
-          Factor = 0.001
-        Case 38
-          sigFigs = 3
-          displayUnits = "Ω"
-        Case 39
+        Case R_1kR_4W
           sigFigs = 1
           displayUnits = "kΩ"
           Factor = 0.001
-        Case 40
+        Case R_10kR_4W
           sigFigs = 2
           displayUnits = "kΩ"
           Factor = 0.001
-        Case 41
+        Case R_100R_4W_LowI
+          sigFigs = 3
+          displayUnits = "Ω"
+        Case R_1kR_4W_LowI
+          sigFigs = 1
+          displayUnits = "kΩ"
+          Factor = 0.001
+        Case R_10kR_4W_LowI
+          sigFigs = 2
+          displayUnits = "kΩ"
+          Factor = 0.001
+        Case R_100kR_4W
           sigFigs = 3
           displayUnits = "kΩ"
           Factor = 0.001
-        Case 42
+        Case R_1MR_4W
           sigFigs = 1
           displayUnits = "MΩ"
           Factor = 0.000001
-        Case 43
+        Case R_10MR_4W
           sigFigs = 2
           displayUnits = "MΩ"
           Factor = 0.000001
-        Case 44
+        Case R_1R_2W
           sigFigs = 1
           displayUnits = "Ω"
-        Case 45
+        Case R_10R_2W
           sigFigs = 2
           displayUnits = "Ω"
-        Case 46
+        Case R_100R_2W
           sigFigs = 3
           displayUnits = "Ω"
-        Case 47
-          sigFigs = 1
-          displayUnits = "kΩ"
-          Factor = 0.001
-        Case 48
-          sigFigs = 2
-          displayUnits = "kΩ"
-          Factor = 0.001
-        Case 49
-          sigFigs = 3
-          displayUnits = "Ω"
-        Case 50
+        Case R_1kR_2W
           sigFigs = 1
           displayUnits = "kΩ"
           Factor = 0.001
-        Case 51
+        Case R_10kR_2W
           sigFigs = 2
           displayUnits = "kΩ"
           Factor = 0.001
-        Case 52
+        Case R_100R_2W_LowI
+          sigFigs = 3
+          displayUnits = "Ω"
+        Case R_1kR_2W_LowI
+          sigFigs = 1
+          displayUnits = "kΩ"
+          Factor = 0.001
+        Case R_10kR_2W_LowI
+          sigFigs = 2
+          displayUnits = "kΩ"
+          Factor = 0.001
+        Case R_100kR_2W
           sigFigs = 3
           displayUnits = "kΩ"
           Factor = 0.001
-        Case 53
+        Case R_1MR_2W
           sigFigs = 1
           displayUnits = "MΩ"
           Factor = 0.000001
-        Case 54
+        Case R_10MR_2W
           sigFigs = 2
           displayUnits = "MΩ"
           Factor = 0.000001
-        Case 70
+        Case R_100MR_2W
           sigFigs = 3
           displayUnits = "MΩ"
           Factor = 0.000001
-        Case 71
+        Case R_1GR_2W
           sigFigs = 2
           displayUnits = "GΩ"
           Factor = 0.000000001
-        Case 73
+        Case R_10MR_INT_2W
           sigFigs = 2
           displayUnits = "MΩ"
           Factor = 0.000001
-        Case 56
+        Case R_10uA_Elec
           ' On the electrometer ranges 56 to 59 the unit and decimal places depend on the output
           ' voltage set by set_electro_voltage, not on digits.
           Select Case Me.DMM_Electrometer_V
@@ -943,7 +933,7 @@ Public Class Calibrator
               Factor = 0.000001
               resolutionDP = 5
           End Select
-        Case 57
+        Case R_1uA_Elec
           Select Case Me.DMM_Electrometer_V
             Case Is <= 110
               sigFigs = 3
@@ -956,7 +946,7 @@ Public Class Calibrator
               Factor = 0.000000001
               resolutionDP = 7
           End Select
-        Case 58
+        Case R_100nA_Elec
           Select Case Me.DMM_Electrometer_V
             Case Is <= 110
               sigFigs = 1
@@ -969,18 +959,18 @@ Public Class Calibrator
               Factor = 0.000000001
               resolutionDP = 6
           End Select
-        Case 59
+        Case R_10nA_Elec
           sigFigs = 1
           displayUnits = "TΩ"
           Factor = 0.000000000001
           resolutionDP = 7
-        Case 60
-        Case 61
-        Case 62
-        Case 63
+        Case R_100R_PRT
+        Case R_1kR_PRT
+        Case R_10kR_PRT
+        Case R_Pressure
           sigFigs = 1
           displayUnits = "bar"
-        Case 64
+        Case R_Thermocouple
           sigFigs = 4
           displayUnits = getTempUnits()
       End Select
@@ -997,7 +987,7 @@ Public Class Calibrator
 
       ' For the thermocouple range, digits 4, 5 and 6 give 0, 1 and 2 decimal places. Any other
       ' value gives 0.
-      If range = 64 Then
+      If range = R_Thermocouple Then
         Select Case digits
           Case 4
             resolutionDP = 0
@@ -1009,7 +999,7 @@ Public Class Calibrator
             resolutionDP = 0
         End Select
       Else
-        If range = 56 Or range = 57 Or range = 58 Or range = 59 Then
+        If range = R_10uA_Elec Or range = R_1uA_Elec Or range = R_100nA_Elec Or range = R_10nA_Elec Then
 
         Else
           ' This works out to digits + 1 - sigFigs. For example, range 4 (sigFigs 3) with digits
@@ -1061,7 +1051,7 @@ Public Class Calibrator
 
           If x = 3 And I < Len(displayString) Then
 
-            If display_format = 0 Then
+            If display_format = display_format_types.UK_comma_and_thou_sep Then
               resultString = resultString & ","
             Else
               resultString = resultString & " "
@@ -1102,7 +1092,7 @@ Public Class Calibrator
 
       ' Format 2 turns the decimal point into a comma. This runs after grouping, so that format
       ' groups with spaces.
-      If display_format = 2 Then
+      If display_format = display_format_types.EUR_dp_no_thou_sep Then
         resultString = resultString.Replace(".", ",")
       End If
 
@@ -1136,7 +1126,7 @@ Public Class Calibrator
     Dim sigFigs As Integer
     Dim resolutionDP As Integer
     Dim formatstring As String
-    Dim Factor As New Single
+    Dim Factor As Single
     Dim decimalPos As Integer
     Dim rightPart As Integer
     Dim displayUnits As String = ""
@@ -1274,7 +1264,7 @@ Public Class Calibrator
 
         If x = 3 And I < Len(displayString) Then
 
-          If display_format = 0 Then
+          If display_format = display_format_types.UK_comma_and_thou_sep Then
             resultString = resultString & ","
           Else
             resultString = resultString & " "
@@ -1286,7 +1276,7 @@ Public Class Calibrator
 
       Next
 
-      If display_format = 2 Then
+      If display_format = display_format_types.EUR_dp_no_thou_sep Then
         resultString = resultString.Replace(".", ",")
       End If
 
@@ -1575,10 +1565,10 @@ Public Class Calibrator
       Me.DMM_Last_Range = new_range
       If CalibratorLimits.isACRange(new_range) Then
         If Me.Frequency_Mode = False Then
-          set_frequency_mode(False)
+          set_frequency_mode(frequencyMode.Counter)
         End If
       Else
-        set_frequency_mode(False)
+        set_frequency_mode(frequencyMode.Counter)
         Me.Frequency_Mode = False
       End If
     Catch ex As Exception
@@ -1594,7 +1584,7 @@ Public Class Calibrator
   Public Sub set_frequency_mode(ByVal frequency_mode As Integer)
     'Set mode to counter
     Try
-      If frequency_mode = False Then
+      If frequency_mode = frequencyMode.Counter Then
         calibratorPort.send_string("dC")
         Me.Frequency_Measure_Mode = frequencyMode.Counter
       Else
@@ -1609,7 +1599,7 @@ Public Class Calibrator
   Public Sub set_frequency_remote(ByVal enabled As Boolean)
     'Enable or disable frequency measurement
     If enabled = True Then
-      set_frequency_mode(1)
+      set_frequency_mode(frequencyMode.Period)
       Me.Frequency_Mode = True
     Else
       Me.Frequency_Mode = False
@@ -1622,11 +1612,11 @@ Public Class Calibrator
     If command = "" Or command = "FREQ" Then
 
       If CalibratorLimits.isACRange(Me.DMM_Range) = False Then
-        set_range(22)
+        set_range(R_1000V_AC)
         set_auto_range(True)
       End If
 
-      set_frequency_mode(1)
+      set_frequency_mode(frequencyMode.Period)
       Me.Frequency_Mode = True
     Else
       'Process secondary commands
@@ -1643,10 +1633,10 @@ Public Class Calibrator
           If CalibratorLimits.isVoltageRange(Me.DMM_Range) Then
 
             If InStr(UCase(command), "AUTO") > 0 Then
-              set_range(22)
+              set_range(R_1000V_AC)
               set_auto_range(True)
               Me.Frequency_Mode = True
-              set_frequency_mode(1)
+              set_frequency_mode(frequencyMode.Period)
             Else
               Try
                 Dim tval As Double
@@ -1655,18 +1645,18 @@ Public Class Calibrator
                 ' value that does not parse only shows a message.
                 tval = Convert.ToDouble(command)
                 If tval <= 0.1 Then
-                  set_range(18)
+                  set_range(R_100mV_AC)
                 ElseIf tval <= 1 Then
-                  set_range(19)
+                  set_range(R_1V_AC)
                 ElseIf tval <= 10 Then
-                  set_range(20)
+                  set_range(R_10V_AC)
                 ElseIf tval <= 100 Then
-                  set_range(21)
+                  set_range(R_100V_AC)
                 Else
-                  set_range(22)
+                  set_range(R_1000V_AC)
                 End If
                 Me.Frequency_Mode = True
-                set_frequency_mode(1)
+                set_frequency_mode(frequencyMode.Period)
               Catch ex As Exception
                 FormMessage.ShowAutoCloseMessage("Could not parse command : " & command, 0.5, True, 600, 80)
               End Try
@@ -1675,10 +1665,10 @@ Public Class Calibrator
           ElseIf CalibratorLimits.isCurrentRange(Me.DMM_Range) Then
 
             If InStr(UCase(command), "AUTO") > 0 Then
-              set_range(27)
+              set_range(R_1A_AC)
               set_auto_range(True)
               Me.Frequency_Mode = True
-              set_frequency_mode(1)
+              set_frequency_mode(frequencyMode.Period)
             Else
               Try
                 Dim tval As Double
@@ -1686,22 +1676,22 @@ Public Class Calibrator
                 ' above 10.
                 tval = Convert.ToDouble(command)
                 If tval <= 0.0001 Then
-                  set_range(23)
+                  set_range(R_100uA_AC)
                 ElseIf tval <= 0.001 Then
-                  set_range(24)
+                  set_range(R_1mA_AC)
                 ElseIf tval <= 0.01 Then
-                  set_range(25)
+                  set_range(R_10mA_AC)
                 ElseIf tval <= 0.1 Then
-                  set_range(26)
+                  set_range(R_100mA_AC)
                 ElseIf tval <= 1 Then
-                  set_range(27)
+                  set_range(R_1A_AC)
                 ElseIf tval <= 10 Then
-                  set_range(28)
+                  set_range(R_10A_AC)
                 Else
-                  set_range(29)
+                  set_range(R_30A_AC)
                 End If
                 Me.Frequency_Mode = True
-                set_frequency_mode(1)
+                set_frequency_mode(frequencyMode.Period)
               Catch ex As Exception
                 FormMessage.ShowAutoCloseMessage("Could not parse command : " & command, 0.5, True, 600, 80)
               End Try
@@ -2130,7 +2120,7 @@ Public Class Calibrator
         ' In manual trigger mode a reading is taken only when get_next_reading is set, and that
         ' request is used up here.
         If trigger_Mode = TriggerMode.Trigger_Auto Or (trigger_Mode = TriggerMode.Trigger_Manual And get_next_reading = True) Then
-          If DMM_Range = 70 Or DMM_Range = 71 Then
+          If DMM_Range = R_100MR_2W Or DMM_Range = R_1GR_2W Then
             Dim R_T As Double
             ' Ranges 70 and 71 measure in parallel with DividerValue, so the unknown is
             ' 1/(1/reading - 1/divider). For example, a reading of 9 MΩ with a 10 MΩ divider
@@ -2138,11 +2128,11 @@ Public Class Calibrator
             ' which the limit below turns into the over-range value.
             R_T = (1 / CDbl(newdataSet(5))) - (1 / DividerValue)
             R_T = 1 / R_T
-            If DMM_Range = 70 Then
+            If DMM_Range = R_100MR_2W Then
               ' Results above the range limit, or below -100, are replaced with 1.0E+15, which
               ' FormattedReading shows as over-range.
               If R_T > 110000000 Then R_T = 1.0E+15
-            ElseIf DMM_Range = 71 Then
+            ElseIf DMM_Range = R_1GR_2W Then
               If R_T > 1100000000 Then R_T = 1.0E+15
             End If
             If R_T < -100 Then R_T = 1.0E+15
@@ -2191,14 +2181,14 @@ Public Class Calibrator
           ' The long layout updates the reading only in auto trigger mode, and a failure in this
           ' block does not prevent the return of 2.
           If trigger_Mode = TriggerMode.Trigger_Auto Then
-            If DMM_Range = 70 Or DMM_Range = 71 Then
+            If DMM_Range = R_100MR_2W Or DMM_Range = R_1GR_2W Then
               Dim R_T As Double = (1 / CDbl(newdataSet(9))) - (1 / DividerValue)
               R_T = 1 / R_T
-              If DMM_Range = 70 Then
+              If DMM_Range = R_100MR_2W Then
                 ' The limits here are 101 MΩ and 1.01 GΩ, not the 110 MΩ and 1.1 GΩ used in the
                 ' short layout.
                 If R_T > 101000000 Then R_T = 1.0E+15
-              ElseIf DMM_Range = 71 Then
+              ElseIf DMM_Range = R_1GR_2W Then
                 If R_T > 1010000000 Then R_T = 1.0E+15
               End If
               If R_T < -100 Then R_T = 1.0E+15
@@ -2225,35 +2215,35 @@ Public Class Calibrator
   ''' </summary>
   Public Function getFunction(ByVal range As Integer) As CalibratorLimits.DMMFunctions
     Select Case range
-      Case 1 To 5
+      Case R_100mV_DC To R_1000V_DC
         Return CalibratorLimits.DMMFunctions.DCV
-      Case 18 To 22
+      Case R_100mV_AC To R_1000V_AC
         Return CalibratorLimits.DMMFunctions.ACV
-      Case 44 To 54, 70 To 71, 73
+      Case R_1R_2W To R_10MR_2W, R_100MR_2W To R_1GR_2W, R_10MR_INT_2W
         If Not Settings.prt_active Then
           Return CalibratorLimits.DMMFunctions.RES2
         Else
           Return CalibratorLimits.DMMFunctions.PRT
         End If
-      Case 33 To 43
+      Case R_1R_4W To R_10MR_4W
         If Not Settings.prt_active Then
           Return CalibratorLimits.DMMFunctions.RES4
         Else
           Return CalibratorLimits.DMMFunctions.PRT
         End If
-      Case 6 To 16
+      Case R_10nA_DC To R_30A_DC
         Return CalibratorLimits.DMMFunctions.DCI
-      Case 23 To 29
+      Case R_100uA_AC To R_30A_AC
         Return CalibratorLimits.DMMFunctions.ACI
-      Case 999
+      Case R_Frequency
         Return CalibratorLimits.DMMFunctions.FREQUENCY
-      Case 60 To 62
+      Case R_100R_PRT To R_10kR_PRT
         Return CalibratorLimits.DMMFunctions.PRT
-      Case 63
+      Case R_Pressure
         Return CalibratorLimits.DMMFunctions.PRESSURE
-      Case 64
+      Case R_Thermocouple
         Return CalibratorLimits.DMMFunctions.TC
-      Case 56 To 59
+      Case R_10uA_Elec To R_10nA_Elec
         Return CalibratorLimits.DMMFunctions.ELECTRO_R
     End Select
   End Function
@@ -2379,7 +2369,7 @@ Public Class Calibrator
     Dim messageThread As New System.Threading.Thread(AddressOf show100MRMessage)
     messageThread.Start()
     Me.Ohm100MRCal = True
-    set_range(73)
+    set_range(R_10MR_INT_2W)
     send_command("F5")
     DMM_Sample_Count = 0
     DMM_Reading_List.Clear()
@@ -2394,7 +2384,7 @@ Public Class Calibrator
     File_io.save10MRValue(value)
     Me.Ohm100MRCal = False
     File_io.loadDividerValue()
-    set_range(70)
+    set_range(R_100MR_2W)
   End Sub
 
   Private Sub show100MRMessage()
@@ -2468,7 +2458,7 @@ Public Class Calibrator
     measured_value_scaled = NumConv.Convert_To_Base(measured_value)
     Dim newCalFactor As Decimal
     Dim added_zbit_val As Decimal = 0
-    If calibration_point = 2 Then
+    If calibration_point = ZERO_FACTOR Then
       If CalibratorLimits.isActiveResistanceRange(calibration_range) = True Then
         newCalFactor = existing_calfactor - ((measured_value_scaled - calibration_nominal) / (NumConv.GetZBitCalc("R", added_zbit_val)))
         WriteCalFactor(Me.Range, calibration_point, newCalFactor)
@@ -2486,12 +2476,12 @@ Public Class Calibrator
         End If
         FormMessage.ShowAutoCloseMessage("Adjusting Zero Calibration Point...", 1.0, True, 600, 80)
         Me.WriteCalFactor(calibration_range, calibration_point, newCalFactor)
-        Dim newFSBalanceFactor As Decimal = getCalfactor(calibration_range, 0)
+        Dim newFSBalanceFactor As Decimal = getCalfactor(calibration_range, POS_FACTOR)
         ' Factor 0 is scaled by added_zbit_val / (added_zbit_val - calDiff). If calDiff equals
         ' added_zbit_val, this Decimal division throws.
         newFSBalanceFactor = newFSBalanceFactor * (added_zbit_val / (added_zbit_val - calDiff))
         FormMessage.ShowAutoCloseMessage("Adjusting Full Scale / Zero Balance...", 1.0, True, 600, 80)
-        Me.WriteCalFactor(calibration_range, 0, newFSBalanceFactor)
+        Me.WriteCalFactor(calibration_range, POS_FACTOR, newFSBalanceFactor)
 
       Else
         If CalibratorLimits.isVoltageRange(calibration_range) Then
@@ -2552,9 +2542,7 @@ Public Class Calibrator
   Public Sub downloadCalFactors()
 
     Dim file_name As String
-    Dim fact_range As Integer
 
-    fact_range = 201
     file_name = "Backup -" & Format(Now, "yyyyMMdd-HHmm")
 
     If Not System.IO.Directory.Exists(Settings.calBackupPath) Then
@@ -2570,13 +2558,11 @@ Public Class Calibrator
   End Sub
 
   Public Function getCalFactorForRange(ByVal range_num As Integer) As String
-    Dim response As String = calibratorPort.send_string_and_readline("Y" & range_num)
-    Return response
+    Return calibratorPort.send_string_and_readline("Y" & range_num)
   End Function
 
   Public Function getOptions() As String
-    Dim response As String = calibratorPort.send_string_and_readline("SYSTEM:OPTIONS ?")
-    Return response
+    Return calibratorPort.send_string_and_readline("SYSTEM:OPTIONS ?")
   End Function
 
   Public Sub calibrator_close_port()
