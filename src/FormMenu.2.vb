@@ -82,10 +82,10 @@ Partial Public Class FormMenu
     Friend Sub RunOnClose(ByVal runme As voidDelegate)
         ' Both RunOnClose and RunOnQuit must be given a delegate before the form closes. The
         ' Closed handler invokes one of them with no Nothing check.
-        runonclose_Renamed = runme
+        closeAction = runme
     End Sub
     Friend Sub RunOnQuit(ByVal runme As voidDelegate)
-        runonquit_Renamed = runme
+        quitAction = runme
     End Sub
 
     Private Sub FormSettings_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed
@@ -96,9 +96,9 @@ Partial Public Class FormMenu
         ' Yes means the user chose to quit. Any other result, including the default No, counts as
         ' a plain close.
         If Me.DialogResult = DialogResult.Yes Then
-            runonquit_Renamed()
+            quitAction()
         Else
-            runonclose_Renamed()
+            closeAction()
         End If
         Me.Dispose(True)
     End Sub

@@ -100,8 +100,8 @@ Partial Public Class FormMenu
     ''' These delegates stay Nothing until assigned; invoking one while Nothing throws, so check
     ''' before calling.
     ''' </summary>
-    Dim runonclose_Renamed As voidDelegate
-    Dim runonquit_Renamed As voidDelegate
+    Dim closeAction As voidDelegate
+    Dim quitAction As voidDelegate
 
     ''' <summary>
     ''' Nothing until a list is created and assigned.
