@@ -105,11 +105,11 @@ Structure SYSTEMTIME
             Try
                 ' Both port failures are rethrown as plain exceptions. The outer catch shows
                 ' "StartupForm Error" with their message and Main returns without running MainForm.
-                port = New CalibratorPort(serial, SerialportName_remote, 38400, 1, vbCr, False)
+                port = New CalibratorPort(serial, InstrumentSerialportName, 38400, 1, vbCr, False)
             Catch ex As UnauthorizedAccessException
-                Throw New Exception("Serial Port " + SerialportName_remote.ToString() + " Not Available")
+                Throw New Exception("Serial Port " + InstrumentSerialportName.ToString() + " Not Available")
             Catch ex As Exception
-                Throw New Exception("Serial Port " + SerialportName_remote.ToString() + " Error")
+                Throw New Exception("Serial Port " + InstrumentSerialportName.ToString() + " Error")
             End Try
             Dim calibrator_one As New Calibrator(port)
             serial.calibrator = calibrator_one
@@ -118,11 +118,11 @@ Structure SYSTEMTIME
             Dim serial_two As New SerialInput()
             Dim port_two As CalibratorPort
             Try
-                port_two = New CalibratorPort(serial_two, CalibratorSerialportName, 9600, 1, vbCr, True)
+                port_two = New CalibratorPort(serial_two, RemoteSerialportName, 9600, 1, vbCr, True)
             Catch ex As UnauthorizedAccessException
-                Throw New Exception("Serial Port " + CalibratorSerialportName.ToString() + " Not Available")
+                Throw New Exception("Serial Port " + RemoteSerialportName.ToString() + " Not Available")
             Catch ex As Exception
-                Throw New Exception("Serial Port " + CalibratorSerialportName.ToString() + " Error")
+                Throw New Exception("Serial Port " + RemoteSerialportName.ToString() + " Error")
             End Try
             Dim calibrator_two As New Calibrator(port_two)
             serial_two.calibrator = calibrator_two

@@ -69,8 +69,8 @@ Friend Class Settings
     Public Shared Presets As New List(Of CalibratorState)
     Public Shared selectedProcedure As Procedure
     Public Shared signalGeneratorIPAddress As Net.IPAddress = System.Net.IPAddress.Parse("192.168.1.171")
-    Public Shared CalibratorSerialportName As String = "COM2"
-    Public Shared SerialportName_remote As String = "COM6"
+    Public Shared RemoteSerialportName As String = "COM2"
+    Public Shared InstrumentSerialportName As String = "COM6"
     Public Shared multimeterSerialportName As String = "COM7"
     Public Shared GPIBSerialportName As String = "COM7"
 
