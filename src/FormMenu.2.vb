@@ -88,7 +88,7 @@ Partial Public Class FormMenu
         quitAction = runme
     End Sub
 
-    Private Sub FormSettings_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed
+    Private Sub FormMenu_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed
         RemoveHandler serialInput.UpdateEvent, AddressOf HandleSerialInputEvent
         TimerExit.Dispose()
         TimerRemote.Dispose()
