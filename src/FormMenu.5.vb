@@ -13,8 +13,8 @@ Partial Public Class FormMenu
     Private Sub SetMenuPage(ByVal newMenuPage As menuPages)
 
         Dim DMM_FuncMenu(,) As String
-        Dim ErrorLogTitle, AC_tmp As String
-        Dim DMM_Function_Label As String
+        Dim ErrorLogTitle, ac_coupled_text As String
+        Dim dc_coupled_text As String
         Dim DMM_Filter_Label As String
         Dim DMM_Resolution_Label As String
         Dim backlight_text As String
@@ -328,17 +328,17 @@ Partial Public Class FormMenu
                     num_format_text = num_format_text & "0,000 000 00]"
             End Select
 
-            AC_tmp = ""
-            DMM_Function_Label = ""
+            ac_coupled_text = ""
+            dc_coupled_text = ""
             ' These pages mark the current choice with ">> " rather than "» ". False marks AC and
-            ' True marks DC, and DMM_Function_Label carries the DC entry here.
+            ' True marks DC, and dc_coupled_text carries the DC entry here.
             Select Case calibrator.acdc_coupling
                 Case False
-                    AC_tmp = ">> " & File_io.translate("AC COUPLED")
-                    DMM_Function_Label = File_io.translate("DC COUPLED")
+                    ac_coupled_text = ">> " & File_io.translate("AC COUPLED")
+                    dc_coupled_text = File_io.translate("DC COUPLED")
                 Case True
-                    AC_tmp = File_io.translate("AC COUPLED")
-                    DMM_Function_Label = ">> " & File_io.translate("DC COUPLED")
+                    ac_coupled_text = File_io.translate("AC COUPLED")
+                    dc_coupled_text = ">> " & File_io.translate("DC COUPLED")
             End Select
 
             DMM_Filter_Label = ""
@@ -404,7 +404,7 @@ Partial Public Class FormMenu
                   {File_io.translate("SELF TEST"), File_io.translate("TEMPERATURE UNITS"), File_io.translate("TRIGGER MODE"), "", "", "", ""}, _
                  {File_io.translate("4 DIGITS"), File_io.translate("5 DIGITS"), File_io.translate("6 DIGITS"), File_io.translate("7 DIGITS"), File_io.translate(ErrorLogTitle), "", ""}, _
                  {"125ms", "250ms", "500ms", "1s", "2s", "4s", "8s"}, {"16s", "32s", "", "", "", "", ""}, _
-                 {AC_tmp, DMM_Function_Label, "", "", "", "", ""}, _
+                 {ac_coupled_text, dc_coupled_text, "", "", "", "", ""}, _
                  {File_io.translate("FAST"), File_io.translate("SLOW"), "", "", "", "", ""}, _
                  {DMM_Filter_Label, DMM_Resolution_Label, "", "", "", "", ""}, _
                  {File_io.translate("DESCRIPTION") & " : " & shunt_settings_list(0), File_io.translate("SERIAL NUMBER") & " : " & shunt_settings_list(1), File_io.translate("CALIBRATION DATE") & " : " & shunt_settings_list(2), File_io.translate("CERTIFICATE NUMBER") & " : " & shunt_settings_list(3), File_io.translate("DC RESISTANCE") & " : " & shunt_settings_list(4) & "Ω", File_io.translate("AC/DC DIFFERENCE CONFIGURATION"), ""}, _
