@@ -15,8 +15,8 @@ Partial Public Class FormMenu
         Dim DMM_FuncMenu(,) As String
         Dim ErrorLogTitle, ac_coupled_text As String
         Dim dc_coupled_text As String
-        Dim DMM_Filter_Label As String
-        Dim DMM_Resolution_Label As String
+        Dim high_current_text As String
+        Dim low_current_text As String
         Dim backlight_text As String
         Dim gpib_text As String
         Dim key_beep_text As String
@@ -341,17 +341,17 @@ Partial Public Class FormMenu
                     dc_coupled_text = ">> " & File_io.translate("DC COUPLED")
             End Select
 
-            DMM_Filter_Label = ""
-            DMM_Resolution_Label = ""
+            high_current_text = ""
+            low_current_text = ""
             ' When isHighCurrentOhms is True for the current DMM_Range, HIGH is marked; when it is
             ' False, LOW is marked. The two labels hold those entries.
             Select Case CalibratorLimits.isHighCurrentOhms(calibrator.DMM_Range)
                 Case False
-                    DMM_Filter_Label = File_io.translate("HIGH")
-                    DMM_Resolution_Label = ">> " & File_io.translate("LOW")
+                    high_current_text = File_io.translate("HIGH")
+                    low_current_text = ">> " & File_io.translate("LOW")
                 Case True
-                    DMM_Filter_Label = ">> " & File_io.translate("HIGH")
-                    DMM_Resolution_Label = File_io.translate("LOW")
+                    high_current_text = ">> " & File_io.translate("HIGH")
+                    low_current_text = File_io.translate("LOW")
             End Select
 
             ' This is the fifth resolution entry. Models whose number contains "71" or "09" get no
@@ -406,7 +406,7 @@ Partial Public Class FormMenu
                  {"125ms", "250ms", "500ms", "1s", "2s", "4s", "8s"}, {"16s", "32s", "", "", "", "", ""}, _
                  {ac_coupled_text, dc_coupled_text, "", "", "", "", ""}, _
                  {File_io.translate("FAST"), File_io.translate("SLOW"), "", "", "", "", ""}, _
-                 {DMM_Filter_Label, DMM_Resolution_Label, "", "", "", "", ""}, _
+                 {high_current_text, low_current_text, "", "", "", "", ""}, _
                  {File_io.translate("DESCRIPTION") & " : " & shunt_settings_list(0), File_io.translate("SERIAL NUMBER") & " : " & shunt_settings_list(1), File_io.translate("CALIBRATION DATE") & " : " & shunt_settings_list(2), File_io.translate("CERTIFICATE NUMBER") & " : " & shunt_settings_list(3), File_io.translate("DC RESISTANCE") & " : " & shunt_settings_list(4) & "Ω", File_io.translate("AC/DC DIFFERENCE CONFIGURATION"), ""}, _
                  {"10Hz : " & prt_ac_dc_list(0) & " ppm", "1kHz : " & prt_ac_dc_list(1) & " ppm", "10kHz : " & prt_ac_dc_list(2) & " ppm", _
                   "30kHz : " & prt_ac_dc_list(3) & " ppm", "50kHz : " & prt_ac_dc_list(4) & " ppm", "100kHz : " & prt_ac_dc_list(5) & " ppm", ""}}
