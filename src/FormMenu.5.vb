@@ -13,7 +13,7 @@ Partial Public Class FormMenu
     Private Sub SetMenuPage(ByVal newMenuPage As menuPages)
 
         Dim DMM_FuncMenu(,) As String
-        Dim ErrorLogTitle, ac_coupled_text As String
+        Dim eight_digits_text, ac_coupled_text As String
         Dim dc_coupled_text As String
         Dim high_current_text As String
         Dim low_current_text As String
@@ -356,8 +356,8 @@ Partial Public Class FormMenu
 
             ' This is the fifth resolution entry. Models whose number contains "71" or "09" get no
             ' 8 DIGITS entry.
-            ErrorLogTitle = "8 DIGITS"
-            If Settings.ModelNumber.Contains("71") Or Settings.ModelNumber.Contains("09") Then ErrorLogTitle = ""
+            eight_digits_text = "8 DIGITS"
+            If Settings.ModelNumber.Contains("71") Or Settings.ModelNumber.Contains("09") Then eight_digits_text = ""
 
             ' Every page's text is rebuilt on each call, with one row per menu page and one column
             ' per label. The row is picked by the numeric value of menuPage, so the row order here
@@ -402,7 +402,7 @@ Partial Public Class FormMenu
                   {File_io.translate("FUNCTION"), File_io.translate("GUARD"), File_io.translate("HELP"), File_io.translate("INPUT"), File_io.translate("INSTRUMENT INFORMATION"), File_io.translate("INTERNAL TEMP"), File_io.translate("LIMITS")}, _
                   {File_io.translate("MATHS"), File_io.translate("OHMS COMPENSATION"), File_io.translate("OHMS TEST CURRENT"), File_io.translate("PRESET"), File_io.translate("RATIO CONFIGURATION"), File_io.translate("RESET"), File_io.translate("RESOLUTION")}, _
                   {File_io.translate("SELF TEST"), File_io.translate("TEMPERATURE UNITS"), File_io.translate("TRIGGER MODE"), "", "", "", ""}, _
-                 {File_io.translate("4 DIGITS"), File_io.translate("5 DIGITS"), File_io.translate("6 DIGITS"), File_io.translate("7 DIGITS"), File_io.translate(ErrorLogTitle), "", ""}, _
+                 {File_io.translate("4 DIGITS"), File_io.translate("5 DIGITS"), File_io.translate("6 DIGITS"), File_io.translate("7 DIGITS"), File_io.translate(eight_digits_text), "", ""}, _
                  {"125ms", "250ms", "500ms", "1s", "2s", "4s", "8s"}, {"16s", "32s", "", "", "", "", ""}, _
                  {ac_coupled_text, dc_coupled_text, "", "", "", "", ""}, _
                  {File_io.translate("FAST"), File_io.translate("SLOW"), "", "", "", "", ""}, _
