@@ -30,7 +30,7 @@ Partial Public Class FormMenu
         Dim prt_ac_dc_list As List(Of String)
         Dim prt_enable_setup_list As List(Of String)
         Dim prt_ac_dc_setup_list As List(Of String)
-        Dim rtd_delay_list As List(Of String)
+        Dim probe_list As List(Of String)
         Dim prt_descript As String
         Dim prt_manfac As String
         Dim prt_serial As String
@@ -171,27 +171,27 @@ Partial Public Class FormMenu
             ' SCANNER. Only "2" and "3" name a wiring, and anything else reads 4-WIRE. Anything
             ' but "IEC" reads ITS-90. Example: a probe at index 2 holding "R", "3" and "ITS" shows
             ' "#3 : <description> [REAR] [3-WIRE] [ITS-90]".
-            rtd_delay_list = New List(Of String)(New String() {"", "", "", "", "", "", ""})
-            For rtd_enable_loop = 0 To 6
-                rtd_delay_list(rtd_enable_loop) = rtd_delay_list(rtd_enable_loop) & "#" & (rtd_enable_loop + 1).ToString & " : " & Temperature.Probe_Config_Data(1, rtd_enable_loop)
-                If Temperature.Probe_Config_Data(4, rtd_enable_loop) = "F" Then
-                    rtd_delay_list(rtd_enable_loop) = rtd_delay_list(rtd_enable_loop) & " [FRONT]"
-                ElseIf Temperature.Probe_Config_Data(4, rtd_enable_loop) = "R" Then
-                    rtd_delay_list(rtd_enable_loop) = rtd_delay_list(rtd_enable_loop) & " [REAR]"
+            probe_list = New List(Of String)(New String() {"", "", "", "", "", "", ""})
+            For probe_index = 0 To 6
+                probe_list(probe_index) = probe_list(probe_index) & "#" & (probe_index + 1).ToString & " : " & Temperature.Probe_Config_Data(1, probe_index)
+                If Temperature.Probe_Config_Data(4, probe_index) = "F" Then
+                    probe_list(probe_index) = probe_list(probe_index) & " [FRONT]"
+                ElseIf Temperature.Probe_Config_Data(4, probe_index) = "R" Then
+                    probe_list(probe_index) = probe_list(probe_index) & " [REAR]"
                 Else
-                    rtd_delay_list(rtd_enable_loop) = rtd_delay_list(rtd_enable_loop) & " [SCANNER]"
+                    probe_list(probe_index) = probe_list(probe_index) & " [SCANNER]"
                 End If
-                If Temperature.Probe_Config_Data(3, rtd_enable_loop) = "2" Then
-                    rtd_delay_list(rtd_enable_loop) = rtd_delay_list(rtd_enable_loop) & " [2-WIRE]"
-                ElseIf Temperature.Probe_Config_Data(3, rtd_enable_loop) = "3" Then
-                    rtd_delay_list(rtd_enable_loop) = rtd_delay_list(rtd_enable_loop) & " [3-WIRE]"
+                If Temperature.Probe_Config_Data(3, probe_index) = "2" Then
+                    probe_list(probe_index) = probe_list(probe_index) & " [2-WIRE]"
+                ElseIf Temperature.Probe_Config_Data(3, probe_index) = "3" Then
+                    probe_list(probe_index) = probe_list(probe_index) & " [3-WIRE]"
                 Else
-                    rtd_delay_list(rtd_enable_loop) = rtd_delay_list(rtd_enable_loop) & " [4-WIRE]"
+                    probe_list(probe_index) = probe_list(probe_index) & " [4-WIRE]"
                 End If
-                If Temperature.Probe_Config_Data(5, rtd_enable_loop) = "IEC" Then
-                    rtd_delay_list(rtd_enable_loop) = rtd_delay_list(rtd_enable_loop) & " [IEC751]"
+                If Temperature.Probe_Config_Data(5, probe_index) = "IEC" Then
+                    probe_list(probe_index) = probe_list(probe_index) & " [IEC751]"
                 Else
-                    rtd_delay_list(rtd_enable_loop) = rtd_delay_list(rtd_enable_loop) & " [ITS-90]"
+                    probe_list(probe_index) = probe_list(probe_index) & " [ITS-90]"
                 End If
             Next
 
@@ -388,7 +388,7 @@ Partial Public Class FormMenu
                 {File_io.translate("OHMS COMPENSATION ON"), File_io.translate("OHMS COMPENSATION OFF"), "", "", "", "", ""}, _
                 {"°C", "°F", "K", "", "", "", ""}, {ratio_setup_1, ratio_setup_5, ratio_setup_3, ratio_setup_7, File_io.translate("RATIO TO VALUE") & " [" & Format(Settings.Ratio_Value_Rear, "N4") & "]", "", ""}, _
                  {File_io.translate("INITIALISE SYSTEM [FACTORY NETWORK]"), File_io.translate("LOCK MULTIMETER"), File_io.translate("UNLOCK MULTIMETER"), File_io.translate("DISPLAY DIAGNOSTIC DATA"), "ENABLE/DISABLE RUSSIAN MODE", TestModeText, File_io.translate("RESTART SYSTEM")}, _
-                  {rtd_delay_list(0), rtd_delay_list(1), rtd_delay_list(2), rtd_delay_list(3), rtd_delay_list(4), rtd_delay_list(5), rtd_delay_list(6)}, _
+                  {probe_list(0), probe_list(1), probe_list(2), probe_list(3), probe_list(4), probe_list(5), probe_list(6)}, _
                   {File_io.translate("PROBE INFORMATION"), File_io.translate("PROBE MEASUREMENT TYPE [2/3/4 WIRE]"), File_io.translate("PROBE TERMINALS [FRONT/REAR]"), File_io.translate("PROBE LINEARISATION SETUP [IEC751/ITS-90]"), "", "", ""}, _
                   {prt_descript, prt_manfac, prt_serial, "", "", "", ""}, _
                   {prt_enable_setup_list(0), prt_enable_setup_list(1), prt_enable_setup_list(2), "", "", "", ""}, _
