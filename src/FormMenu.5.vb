@@ -27,7 +27,7 @@ Partial Public Class FormMenu
         Dim shunt_settings_list As List(Of String)
         Dim math_settings_list As List(Of String)
         Dim prt_termianl_list As List(Of String)
-        Dim prt_ac_dc_list As List(Of String)
+        Dim shunt_acdc_list As List(Of String)
         Dim prt_enable_setup_list As List(Of String)
         Dim prt_ac_dc_setup_list As List(Of String)
         Dim probe_list As List(Of String)
@@ -135,7 +135,7 @@ Partial Public Class FormMenu
                                                                    Settings.Shunt_Data(Settings.Shunt_Index, 4)})
             ' Columns 5 to 10 hold the AC/DC differences in ppm. The last row shows them as 10Hz,
             ' 1kHz, 10kHz, 30kHz, 50kHz and 100kHz, in that order.
-            prt_ac_dc_list = New List(Of String)(New String() {Settings.Shunt_Data(Settings.Shunt_Index, 5), _
+            shunt_acdc_list = New List(Of String)(New String() {Settings.Shunt_Data(Settings.Shunt_Index, 5), _
                                                           Settings.Shunt_Data(Settings.Shunt_Index, 6), _
                                                           Settings.Shunt_Data(Settings.Shunt_Index, 7), _
                                                           Settings.Shunt_Data(Settings.Shunt_Index, 8), _
@@ -408,8 +408,8 @@ Partial Public Class FormMenu
                  {File_io.translate("FAST"), File_io.translate("SLOW"), "", "", "", "", ""}, _
                  {high_current_text, low_current_text, "", "", "", "", ""}, _
                  {File_io.translate("DESCRIPTION") & " : " & shunt_settings_list(0), File_io.translate("SERIAL NUMBER") & " : " & shunt_settings_list(1), File_io.translate("CALIBRATION DATE") & " : " & shunt_settings_list(2), File_io.translate("CERTIFICATE NUMBER") & " : " & shunt_settings_list(3), File_io.translate("DC RESISTANCE") & " : " & shunt_settings_list(4) & "Ω", File_io.translate("AC/DC DIFFERENCE CONFIGURATION"), ""}, _
-                 {"10Hz : " & prt_ac_dc_list(0) & " ppm", "1kHz : " & prt_ac_dc_list(1) & " ppm", "10kHz : " & prt_ac_dc_list(2) & " ppm", _
-                  "30kHz : " & prt_ac_dc_list(3) & " ppm", "50kHz : " & prt_ac_dc_list(4) & " ppm", "100kHz : " & prt_ac_dc_list(5) & " ppm", ""}}
+                 {"10Hz : " & shunt_acdc_list(0) & " ppm", "1kHz : " & shunt_acdc_list(1) & " ppm", "10kHz : " & shunt_acdc_list(2) & " ppm", _
+                  "30kHz : " & shunt_acdc_list(3) & " ppm", "50kHz : " & shunt_acdc_list(4) & " ppm", "100kHz : " & shunt_acdc_list(5) & " ppm", ""}}
 
             Dim a As Integer = 0
             ' menuPage is stored before the heading, buttons and labels are set, because they all
