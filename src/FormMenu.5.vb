@@ -28,7 +28,7 @@ Partial Public Class FormMenu
         Dim math_settings_list As List(Of String)
         Dim prt_termianl_list As List(Of String)
         Dim shunt_acdc_list As List(Of String)
-        Dim prt_enable_setup_list As List(Of String)
+        Dim prt_wiring_list As List(Of String)
         Dim prt_ac_dc_setup_list As List(Of String)
         Dim probe_list As List(Of String)
         Dim prt_descript As String
@@ -220,16 +220,16 @@ Partial Public Class FormMenu
             End Select
 
 
-            prt_enable_setup_list = New List(Of String)(New String() {"", "", ""})
-            prt_enable_setup_list(0) = "2-WIRE"
-            prt_enable_setup_list(1) = "3-WIRE"
-            prt_enable_setup_list(2) = "4-WIRE"
+            prt_wiring_list = New List(Of String)(New String() {"", "", ""})
+            prt_wiring_list(0) = "2-WIRE"
+            prt_wiring_list(1) = "3-WIRE"
+            prt_wiring_list(2) = "4-WIRE"
             ' Any value but "2" and "3" marks 4-WIRE, as the probe list reads it.
             Select Case Temperature.Probe_Config_Data(3, Temperature.active_prt_probe)
-                Case "2" : prt_enable_setup_list(0) = "» " & prt_enable_setup_list(0)
-                Case "3" : prt_enable_setup_list(1) = "» " & prt_enable_setup_list(1)
-                Case "4" : prt_enable_setup_list(2) = "» " & prt_enable_setup_list(2)
-                Case Else : prt_enable_setup_list(2) = "» " & prt_enable_setup_list(2)
+                Case "2" : prt_wiring_list(0) = "» " & prt_wiring_list(0)
+                Case "3" : prt_wiring_list(1) = "» " & prt_wiring_list(1)
+                Case "4" : prt_wiring_list(2) = "» " & prt_wiring_list(2)
+                Case Else : prt_wiring_list(2) = "» " & prt_wiring_list(2)
             End Select
 
             prt_ac_dc_setup_list = New List(Of String)(New String() {"", "", ""})
@@ -391,7 +391,7 @@ Partial Public Class FormMenu
                   {probe_list(0), probe_list(1), probe_list(2), probe_list(3), probe_list(4), probe_list(5), probe_list(6)}, _
                   {File_io.translate("PROBE INFORMATION"), File_io.translate("PROBE MEASUREMENT TYPE [2/3/4 WIRE]"), File_io.translate("PROBE TERMINALS [FRONT/REAR]"), File_io.translate("PROBE LINEARISATION SETUP [IEC751/ITS-90]"), "", "", ""}, _
                   {prt_descript, prt_manfac, prt_serial, "", "", "", ""}, _
-                  {prt_enable_setup_list(0), prt_enable_setup_list(1), prt_enable_setup_list(2), "", "", "", ""}, _
+                  {prt_wiring_list(0), prt_wiring_list(1), prt_wiring_list(2), "", "", "", ""}, _
                   {prt_termianl_list(0), prt_termianl_list(1), prt_termianl_list(2), "", "", "", ""}, _
                   {prt_ac_dc_setup_list(0), prt_ac_dc_setup_list(1), "", "", "", "", ""}, _
                   {iec751_coeff_list(0), iec751_coeff_list(1), iec751_coeff_list(2), iec751_coeff_list(3), File_io.translate("RESET"), "", ""}, _
