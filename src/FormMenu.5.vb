@@ -29,7 +29,7 @@ Partial Public Class FormMenu
         Dim prt_termianl_list As List(Of String)
         Dim shunt_acdc_list As List(Of String)
         Dim prt_wiring_list As List(Of String)
-        Dim prt_ac_dc_setup_list As List(Of String)
+        Dim prt_lin_list As List(Of String)
         Dim probe_list As List(Of String)
         Dim prt_descript As String
         Dim prt_manfac As String
@@ -232,13 +232,13 @@ Partial Public Class FormMenu
                 Case Else : prt_wiring_list(2) = "» " & prt_wiring_list(2)
             End Select
 
-            prt_ac_dc_setup_list = New List(Of String)(New String() {"", "", ""})
-            prt_ac_dc_setup_list(0) = "IEC751"
+            prt_lin_list = New List(Of String)(New String() {"", "", ""})
+            prt_lin_list(0) = "IEC751"
             ' A value other than "IEC" or "ITS" leaves both entries unmarked here, while the probe
             ' list above shows the same value as ITS-90.
-            If Temperature.Probe_Config_Data(5, Temperature.active_prt_probe) = "IEC" Then prt_ac_dc_setup_list(0) = "» " & prt_ac_dc_setup_list(0)
-            prt_ac_dc_setup_list(1) = "ITS-90"
-            If Temperature.Probe_Config_Data(5, Temperature.active_prt_probe) = "ITS" Then prt_ac_dc_setup_list(1) = "» " & prt_ac_dc_setup_list(1)
+            If Temperature.Probe_Config_Data(5, Temperature.active_prt_probe) = "IEC" Then prt_lin_list(0) = "» " & prt_lin_list(0)
+            prt_lin_list(1) = "ITS-90"
+            If Temperature.Probe_Config_Data(5, Temperature.active_prt_probe) = "ITS" Then prt_lin_list(1) = "» " & prt_lin_list(1)
 
             iec751_coeff_list = New List(Of String)(New String() {"", "", "", ""})
             ' IEC751 uses Probe_Lin_Data rows 6 to 9 and ITS-90 uses rows 0 to 5, both for the
@@ -393,7 +393,7 @@ Partial Public Class FormMenu
                   {prt_descript, prt_manfac, prt_serial, "", "", "", ""}, _
                   {prt_wiring_list(0), prt_wiring_list(1), prt_wiring_list(2), "", "", "", ""}, _
                   {prt_termianl_list(0), prt_termianl_list(1), prt_termianl_list(2), "", "", "", ""}, _
-                  {prt_ac_dc_setup_list(0), prt_ac_dc_setup_list(1), "", "", "", "", ""}, _
+                  {prt_lin_list(0), prt_lin_list(1), "", "", "", "", ""}, _
                   {iec751_coeff_list(0), iec751_coeff_list(1), iec751_coeff_list(2), iec751_coeff_list(3), File_io.translate("RESET"), "", ""}, _
                   {its90_coeff_list(0), its90_coeff_list(1), its90_coeff_list(2), its90_coeff_list(3), its90_coeff_list(4), its90_coeff_list(5), File_io.translate("RESET")}, _
                   {shunt_config_list(0), shunt_config_list(1), shunt_config_list(2), shunt_config_list(3), shunt_config_list(4), shunt_config_list(5), shunt_config_list(6)}, _
