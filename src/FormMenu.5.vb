@@ -26,7 +26,7 @@ Partial Public Class FormMenu
         Dim reading_list As List(Of String)
         Dim shunt_settings_list As List(Of String)
         Dim math_settings_list As List(Of String)
-        Dim prt_termianl_list As List(Of String)
+        Dim prt_terminal_list As List(Of String)
         Dim shunt_acdc_list As List(Of String)
         Dim prt_wiring_list As List(Of String)
         Dim prt_lin_list As List(Of String)
@@ -202,21 +202,21 @@ Partial Public Class FormMenu
             prt_manfac = "PROBE MANUFACTURER [" & Temperature.Probe_Config_Data(0, Temperature.active_prt_probe) & "]"
             prt_serial = "PROBE SERIAL NUMBER [" & Temperature.Probe_Config_Data(2, Temperature.active_prt_probe) & "]"
 
-            prt_termianl_list = New List(Of String)(New String() {"", "", ""})
-            prt_termianl_list(0) = "FRONT TERMINALS"
-            prt_termianl_list(1) = "REAR TERMINALS"
-            prt_termianl_list(2) = "SCANNER "
+            prt_terminal_list = New List(Of String)(New String() {"", "", ""})
+            prt_terminal_list(0) = "FRONT TERMINALS"
+            prt_terminal_list(1) = "REAR TERMINALS"
+            prt_terminal_list(2) = "SCANNER "
             ' A channel "1" to "10" marks the third entry and shows the channel, so "5" gives "»
             ' SCANNER [5]". Any other value not listed marks the front terminals.
             Select Case Temperature.Probe_Config_Data(4, Temperature.active_prt_probe)
                 Case "F"
-                    prt_termianl_list(0) = "» " & prt_termianl_list(0)
+                    prt_terminal_list(0) = "» " & prt_terminal_list(0)
                 Case "R"
-                    prt_termianl_list(1) = "» " & prt_termianl_list(1)
+                    prt_terminal_list(1) = "» " & prt_terminal_list(1)
                 Case "1", "2", "3", "4", "5", "6", "7", "8", "9", "10"
-                    prt_termianl_list(2) = "» " & prt_termianl_list(2) & "[" & Temperature.Probe_Config_Data(4, Temperature.active_prt_probe) & "]"
+                    prt_terminal_list(2) = "» " & prt_terminal_list(2) & "[" & Temperature.Probe_Config_Data(4, Temperature.active_prt_probe) & "]"
                 Case Else
-                    prt_termianl_list(0) = "» " & prt_termianl_list(0)
+                    prt_terminal_list(0) = "» " & prt_terminal_list(0)
             End Select
 
 
@@ -392,7 +392,7 @@ Partial Public Class FormMenu
                   {File_io.translate("PROBE INFORMATION"), File_io.translate("PROBE MEASUREMENT TYPE [2/3/4 WIRE]"), File_io.translate("PROBE TERMINALS [FRONT/REAR]"), File_io.translate("PROBE LINEARISATION SETUP [IEC751/ITS-90]"), "", "", ""}, _
                   {prt_descript, prt_manfac, prt_serial, "", "", "", ""}, _
                   {prt_wiring_list(0), prt_wiring_list(1), prt_wiring_list(2), "", "", "", ""}, _
-                  {prt_termianl_list(0), prt_termianl_list(1), prt_termianl_list(2), "", "", "", ""}, _
+                  {prt_terminal_list(0), prt_terminal_list(1), prt_terminal_list(2), "", "", "", ""}, _
                   {prt_lin_list(0), prt_lin_list(1), "", "", "", "", ""}, _
                   {iec751_coeff_list(0), iec751_coeff_list(1), iec751_coeff_list(2), iec751_coeff_list(3), File_io.translate("RESET"), "", ""}, _
                   {its90_coeff_list(0), its90_coeff_list(1), its90_coeff_list(2), its90_coeff_list(3), its90_coeff_list(4), its90_coeff_list(5), File_io.translate("RESET")}, _
