@@ -49,7 +49,7 @@ Partial Public Class FormMenu
         Return terminal_clash
     End Function
     Sub Init_Input_Panel(ByVal Panel_Heading As String, ByVal Panel_Help As String, Optional ByVal ShowKB As Boolean = False, Optional ByVal DefaultSetting As String = "", Optional ByVal IsActivation As Boolean = False)
-        UserIP = ""
+        TimeDateDigits = ""
         If IsActivation Then
             PanelActHeader.Top = 0
             PanelActHeader.Left = 0
@@ -252,13 +252,13 @@ Partial Public Class FormMenu
 
                 If menuPage = menuPages.ConfigMenu_TimeDate Then
                     If Selected_Menu_Index = 1 Then
-                        UserIP = UserIP & CStr(e.value)
-                        Dim ips As String = (UserIP & "0000").Substring(0, 4)
+                        TimeDateDigits = TimeDateDigits & CStr(e.value)
+                        Dim ips As String = (TimeDateDigits & "0000").Substring(0, 4)
                         ips = NumConv.Left(ips, 2) & ":" & Mid(ips, 3, 2)
                         LabelInput.Text = ips
                     Else
-                        UserIP = UserIP & CStr(e.value)
-                        Dim ips As String = (UserIP & "000000").Substring(0, 6)
+                        TimeDateDigits = TimeDateDigits & CStr(e.value)
+                        Dim ips As String = (TimeDateDigits & "000000").Substring(0, 6)
                         ips = NumConv.Left(ips, 2) & "/" & Mid(ips, 3, 2) & "/" & Mid(ips, 5, 2)
                         LabelInput.Text = ips
 
@@ -270,12 +270,12 @@ Partial Public Class FormMenu
                 If Len(LabelInput.Text) > 0 Then
                     LabelInput.Text = Strings.Left(LabelInput.Text, Len(LabelInput.Text) - 1)
                 End If
-                If Len(UserIP) > 0 Then
-                    UserIP = Strings.Left(UserIP, Len(UserIP) - 1)
+                If Len(TimeDateDigits) > 0 Then
+                    TimeDateDigits = Strings.Left(TimeDateDigits, Len(TimeDateDigits) - 1)
                 End If
             ElseIf e.type = SerialInputEventArgs.EventType.Key_Clear Then
                 LabelInput.Text = ""
-                UserIP = ""
+                TimeDateDigits = ""
             ElseIf (e.type = SerialInputEventArgs.EventType.Menu) And CInt(e.value) < 7 Then
                 MenuButton(CInt(Fix(e.value)))
 

@@ -91,7 +91,7 @@ Partial Public Class FormMenu
     ''' <summary>
     ''' Shared: one value for every FormMenu instance, and it outlives any single form.
     ''' </summary>
-    Public Shared UserIP As String
+    Public Shared TimeDateDigits As String
 
     Public settingPage As settingsPages
 
