@@ -253,14 +253,14 @@ Partial Public Class FormMenu
                 If menuPage = menuPages.ConfigMenu_TimeDate Then
                     If Selected_Menu_Index = 1 Then
                         TimeDateDigits = TimeDateDigits & CStr(e.value)
-                        Dim ips As String = (TimeDateDigits & "0000").Substring(0, 4)
-                        ips = NumConv.Left(ips, 2) & ":" & Mid(ips, 3, 2)
-                        LabelInput.Text = ips
+                        Dim entry_text As String = (TimeDateDigits & "0000").Substring(0, 4)
+                        entry_text = NumConv.Left(entry_text, 2) & ":" & Mid(entry_text, 3, 2)
+                        LabelInput.Text = entry_text
                     Else
                         TimeDateDigits = TimeDateDigits & CStr(e.value)
-                        Dim ips As String = (TimeDateDigits & "000000").Substring(0, 6)
-                        ips = NumConv.Left(ips, 2) & "/" & Mid(ips, 3, 2) & "/" & Mid(ips, 5, 2)
-                        LabelInput.Text = ips
+                        Dim entry_text As String = (TimeDateDigits & "000000").Substring(0, 6)
+                        entry_text = NumConv.Left(entry_text, 2) & "/" & Mid(entry_text, 3, 2) & "/" & Mid(entry_text, 5, 2)
+                        LabelInput.Text = entry_text
 
                     End If
                 Else
