@@ -2,7 +2,7 @@ Partial Public Class FormMenu
     ''' <summary>
     ''' Carries a menu key's slot number, so its clicks reach MenuButton with that index.
     ''' </summary>
-    Public Class localFunctionParam
+    Public Class MenuButtonHandler
         Public i As Integer
         Public instance As FormMenu
 
