@@ -386,7 +386,7 @@ Partial Public Class FormMenu
                 If calfile IsNot Nothing Then
                     ' Runs even when getCalFactorForRange throws, so the file handle is released;
                     ' disposing after a successful Close has no further effect.
-                    CType(calfile, IDisposable).Dispose()
+                    calfile.Dispose()
                 End If
             End Try
 
