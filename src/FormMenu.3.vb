@@ -14,7 +14,7 @@ Partial Public Class FormMenu
             Case menuPagesButton.inst_info
                 LabelUpdateHeading.Text = "SYSTEM UPDATE"
                 LabelUpdate.Text = ""
-                LabelUpdate.BackColor = Color.FromArgb(192, 224, 255)
+                LabelUpdate.BackColor = Settings.LightBlueColour
                 PanelUpdate.Visible = False
                 SetMenuPageButton(menuPagesButton.MainMenu)
 

@@ -195,8 +195,8 @@ Public Class FormMessage
         Dim B As GradientFillButton
         For Each B_name As String In ButtonTexts
             B = New GradientFillButton(10)
-            B.StartColor = Color.FromArgb(20, 100, 160)
-            B.EndColor = Color.FromArgb(20, 160, 200)
+            B.StartColor = Settings.buttonColour
+            B.EndColor = Settings.buttonHighlightColour
             B.ForeColor = Color.White
             B.Left = ButtonLeft + 5
             B.Top = 210
