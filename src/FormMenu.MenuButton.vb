@@ -126,7 +126,7 @@ Partial Public Class FormMenu
                         End If
                         ' The digits command is sent only when shunt mode goes from off to on, so
                         ' switching between AC and DC does not resend it. The check has to come
-                        ' before Shunt_Mode is set True at 117, or it would never fire.
+                        ' before Shunt_Mode is set True below, or it would never fire.
                         If Settings.Shunt_Mode = False Then
                             calibrator.send_command("DISPLAY:DIGITS 6", True)
                         End If
@@ -185,7 +185,7 @@ Partial Public Class FormMenu
                         If Val(Settings.Maths_Settings(Selected_Menu_Index - 1, 0)) > 0 Then
                             ' Rolling average (index 3) and block average (index 4) are kept
                             ' exclusive. If the other one's column 1 flag is "1", SelectFunction
-                            ' is called for that item first, then for the chosen item at 183.
+                            ' is called for that item first, then for the chosen item below.
                             Select Case Selected_Menu_Index - 1
                                 Case 5
                                     If Settings.Maths_Settings(5, 1) = "1" Then
@@ -375,7 +375,7 @@ Partial Public Class FormMenu
                                 Case 5
                                     ' The maths value is stored as raw text, and no check is made
                                     ' here. The value is only tested when the item is selected,
-                                    ' through Val at 162.
+                                    ' through Val on the maths menu.
                                     Settings.Maths_Settings(Selected_Menu_Index - 1, 0) = LabelInput.Text
                                     SetMenuPage(menuPage)
                                 Case 6
@@ -739,7 +739,7 @@ Partial Public Class FormMenu
                                 File_io.saveProbeSettings()
                                 FormMessage.ShowAutoCloseMessage("Saving Probe Configuration Data...", 1, True, 600, 80)
                                 SetMenuPage(menuPages.PRT_Main)
-                                ' Adding 1 reverses the index taken at 568, so the same probe
+                                ' Adding 1 reverses the index taken on the PRT main menu, so the same probe
                                 ' stays highlighted.
                                 SetMenuSelection(Temperature.active_prt_probe + 1)
                         End Select
