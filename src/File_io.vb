@@ -9,7 +9,6 @@ Public Class File_io
 
 
     Public Shared Sub addCalHistory(ByVal Range As Integer, ByVal Factor As Integer, ByVal OldValue As Integer, ByVal newValue As Integer, ByVal internalTemp As Double)
-        Dim datestring As String = "yyyy-MM-dd-HH:mm:ss"
         Dim saveLine As String
         Dim saveFileName As String = Settings.calHistoryPath & "\" & Settings.calHistoryFilename & Settings.calHistoryExtension
         ' Appends one line per change in the form
@@ -35,7 +34,6 @@ Public Class File_io
 
     Public Shared Sub recordSerialCommandToUsb(ByVal command As String)
         Dim saveFilename As String = Settings.DataUSBPath & "\serialhistory.dat"
-        Dim datestring As String = "yyyy-MM-dd-HH:mm:ss"
         Dim saveLine As String = Format(Now(), "yyyyMMdd-HHmmss") & " - " & command
 
         'do we have something
@@ -216,7 +214,6 @@ Public Class File_io
     Public Shared Sub saveShuntData()
         Dim y As Integer
         Dim FILE_NAME As String
-        Dim data_temp As String
         Dim objWriter As System.IO.StreamWriter
 
         Try
@@ -240,7 +237,6 @@ Public Class File_io
     End Sub
 
     Public Shared Sub loadMathsSettings()
-        Dim x As Integer = -1
         Dim data_temp As String
         Dim temp(1) As String
         Try
@@ -279,7 +275,6 @@ Public Class File_io
     Public Shared Sub saveMathsSettings()
         Dim x As Integer
         Dim FILE_NAME As String
-        Dim data_temp As String = ""
         Dim objWriter As System.IO.StreamWriter
 
         Try
@@ -308,7 +303,6 @@ Public Class File_io
     Public Shared Sub savePreset(ByVal range As Integer, ByVal autorange As Boolean, ByVal resolution As Integer, ByVal filter As Integer, ByVal trigger As Integer, ByVal terminals As Integer, ByVal freqmeasuremode As Integer, ByVal maths_multiply As Double, ByVal maths_divide As Double, ByVal maths_subtract As Double, ByVal maths_rollavg As Integer, ByVal maths_blockavg As Integer, ByVal disp_element1 As Integer, ByVal disp_element2 As Integer, ByVal disp_element3 As Integer, ByVal disp_element4 As Integer, ByVal ratiostate As Integer, ByVal tctype As String, ByVal prtprobenum As Integer)
 
         Dim FILE_NAME As String
-        Dim data_temp As String = ""
         Dim objWriter As System.IO.StreamWriter
         Try
             If Not IO.Directory.Exists(Settings.SettingsFlashPath) Then
@@ -351,7 +345,6 @@ Public Class File_io
     ''' This member is not Shared, so calling it needs a File_io instance.
     ''' </summary>
     Sub saveGPIBAddress(ByVal address As Integer)
-        Dim data As String = ""
         ' Only addresses 1 to 28 are stored. Anything else is ignored without a message and leaves
         ' the old file in place. With no file, read_file returns "22".
         If address > 0 AndAlso address < 29 Then
@@ -363,7 +356,6 @@ Public Class File_io
     Public Shared Sub loadProbeSettings()
         Dim data_temp As String
         Dim probe_temp() As String
-        Dim probes As Integer = 6
         Try
             If File.Exists(Settings.SettingsFlashPath & "\probe_settings.dat") Then
                 Dim objReader As System.IO.StreamReader = System.IO.File.OpenText(Settings.SettingsFlashPath & "\probe_settings.dat")
@@ -430,7 +422,6 @@ Public Class File_io
     End Sub
 
     Public Shared Sub saveProbeSettings()
-        Dim data_temp As String = ""
         Dim objWriter As System.IO.StreamWriter
 
         Try
