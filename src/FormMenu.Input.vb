@@ -148,8 +148,6 @@ Partial Public Class FormMenu
         inputButtonList = New List(Of Label)
         Dim X_pos As Integer = 10
         Dim Y_pos As Integer = 10
-        Dim PanelIndex As Integer = 0
-        Dim lblName As Integer
         For index = 0 To inputmenuButtons.Length - 1 Step 1
             Dim newButtonImage As New Label
             inputmenuButtons(index) = newButtonImage
@@ -167,7 +165,6 @@ Partial Public Class FormMenu
                 X_pos = 10
             End If
 
-            lblName = index
             newButtonImage.Left = X_pos
             newButtonImage.Top = Y_pos
             newButtonImage.Width = 40

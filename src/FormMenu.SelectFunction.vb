@@ -691,7 +691,7 @@ Partial Public Class FormMenu
                                 comdiag = "Communication Success :" & Microsoft.VisualBasic.vbCr & "Data = " & diagreading
                             End If
 
-                            Dim s, b1, p As String
+                            Dim s, b1 As String
                             b1 = Microsoft.VisualBasic.vbCr & Microsoft.VisualBasic.vbCr & "COM Port List" & Microsoft.VisualBasic.vbCr
                             ' Adds every serial port name the system reports, each in brackets,
                             ' after the reply.
