@@ -494,7 +494,7 @@ Public Class File_io
         Dim fileArray() As String = Nothing
         'get file name
         Dim path As String
-        Dim splash As String
+        Dim baseName As String
 
         Try
             CName.Items.Clear()
@@ -520,8 +520,8 @@ Public Class File_io
                 If fileInfo.Name.Contains(file_extension) Then
                     ' Lists the file name without its last extension and in upper case. For
                     ' example, "french.4000lang" shows as "FRENCH".
-                    splash = fileInfo.Name.Substring(0, fileInfo.Name.LastIndexOf("."c))
-                    CName.Items.Add(UCase(splash))
+                    baseName = fileInfo.Name.Substring(0, fileInfo.Name.LastIndexOf("."c))
+                    CName.Items.Add(UCase(baseName))
                 End If
             Next
             ' When the list is empty, setting index 0 throws, and the catch shows the listing
