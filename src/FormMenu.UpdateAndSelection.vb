@@ -42,15 +42,15 @@ Partial Public Class FormMenu
                     IO.Directory.CreateDirectory(updatePath8100)
                 End If
                 ' copy file from source
-                FILE.Copy(sourcepath + "\8100 Update.exe", updatePath8100 + "\Calibrator.exe", True)
+                File.Copy(sourcepath + "\8100 Update.exe", updatePath8100 + "\Calibrator.exe", True)
                 Me.LabelUpdate.Text = Me.LabelUpdate.Text + File_io.translate("OK") + vbCr
                 Me.LabelUpdate.Refresh()
 
                 'Verify
                 Dim fileNew As FileInfo = New FileInfo(updatePath8100 + "\Calibrator.exe")
                 Dim fileCurrent As FileInfo = New FileInfo(sourcepath + "\8100 Update.exe")
-                streamUpdate = FILE.Open(updatePath8100 + "\Calibrator.exe", FileMode.Open, FileAccess.Read)
-                streamCurrent = FILE.Open(sourcepath + "\8100 Update.exe", FileMode.Open, FileAccess.Read)
+                streamUpdate = File.Open(updatePath8100 + "\Calibrator.exe", FileMode.Open, FileAccess.Read)
+                streamCurrent = File.Open(sourcepath + "\8100 Update.exe", FileMode.Open, FileAccess.Read)
 
                 'Verify
                 Me.LabelUpdate.Text = Me.LabelUpdate.Text + File_io.translate("Verifying Firmware") + "..."
@@ -194,7 +194,7 @@ Partial Public Class FormMenu
         If Not updateComplete Then
             Try
                 If File.Exists(updatePath8100 + "\Calibrator.exe") Then
-                    FILE.Delete(updatePath8100 + "\Calibrator.exe")
+                    File.Delete(updatePath8100 + "\Calibrator.exe")
                 End If
                 Me.PanelUpdate.Visible = False
                 If sourceType = "USB" Then
