@@ -177,9 +177,7 @@ Friend Class Settings
     ''' 2,147,483,647. One hour gives 3,600,000.
     ''' </summary>
     Public Shared Function hour_to_ms(Optional ByVal time_hours As Integer = 1) As Integer
-        Dim tout As Integer
-        tout = 60 * 60 * time_hours * 1000
-        Return tout
+        Return 60 * 60 * time_hours * 1000
     End Function
     ''' <summary>
     ''' Returns "" for 0. Otherwise (code - 100) * 123, so 500 gives 49200; codes below 100 give
