@@ -34,10 +34,10 @@ Partial Public Class FormMenu
         Dim prt_descript As String
         Dim prt_manfac As String
         Dim prt_serial As String
-        Dim ratio_setup_1 As String
-        Dim ratio_setup_3 As String
-        Dim ratio_setup_5 As String
-        Dim ratio_setup_7 As String
+        Dim ratio_front_samples_text As String
+        Dim ratio_rear_samples_text As String
+        Dim ratio_front_settle_text As String
+        Dim ratio_rear_settle_text As String
         Dim terminal_mode_desc As String
         Dim iec751_coeff_list As List(Of String)
         Dim its90_coeff_list As List(Of String)
@@ -161,10 +161,10 @@ Partial Public Class FormMenu
             End If
             ' The ratio row lists these as front samples, front settling, rear samples and rear
             ' settling, followed by the ratio value. That is not the order they are built in here.
-            ratio_setup_1 = File_io.translate("FRONT SAMPLES") & " [" & Settings.Ratio_Front_Samples.ToString & "]"
-            ratio_setup_3 = File_io.translate("REAR SAMPLES") & " [" & Settings.Ratio_Rear_Samples.ToString & "]"
-            ratio_setup_5 = File_io.translate("FRONT SETTLING SAMPLES") & " [" & Settings.Ratio_Settle_Front.ToString & "]"
-            ratio_setup_7 = File_io.translate("REAR SETTLING SAMPLES") & " [" & Settings.Ratio_Settle_Rear.ToString & "]"
+            ratio_front_samples_text = File_io.translate("FRONT SAMPLES") & " [" & Settings.Ratio_Front_Samples.ToString & "]"
+            ratio_rear_samples_text = File_io.translate("REAR SAMPLES") & " [" & Settings.Ratio_Rear_Samples.ToString & "]"
+            ratio_front_settle_text = File_io.translate("FRONT SETTLING SAMPLES") & " [" & Settings.Ratio_Settle_Front.ToString & "]"
+            ratio_rear_settle_text = File_io.translate("REAR SETTLING SAMPLES") & " [" & Settings.Ratio_Settle_Rear.ToString & "]"
 
             ' There is one line per probe, 0 to 6, written as "#n : description" plus terminal,
             ' wiring and linearisation. Only "F" and "R" name a terminal, and anything else reads
@@ -386,7 +386,7 @@ Partial Public Class FormMenu
                 {File_io.translate("AUTO TRIGGER MODE"), File_io.translate("MANUAL TRIGGER MODE"), "", "", "", "", ""}, _
                 {File_io.translate("SIGNAL LOW"), File_io.translate("FLOATING"), "", "", "", "", ""}, _
                 {File_io.translate("OHMS COMPENSATION ON"), File_io.translate("OHMS COMPENSATION OFF"), "", "", "", "", ""}, _
-                {"°C", "°F", "K", "", "", "", ""}, {ratio_setup_1, ratio_setup_5, ratio_setup_3, ratio_setup_7, File_io.translate("RATIO TO VALUE") & " [" & Format(Settings.Ratio_Value_Rear, "N4") & "]", "", ""}, _
+                {"°C", "°F", "K", "", "", "", ""}, {ratio_front_samples_text, ratio_front_settle_text, ratio_rear_samples_text, ratio_rear_settle_text, File_io.translate("RATIO TO VALUE") & " [" & Format(Settings.Ratio_Value_Rear, "N4") & "]", "", ""}, _
                  {File_io.translate("INITIALISE SYSTEM [FACTORY NETWORK]"), File_io.translate("LOCK MULTIMETER"), File_io.translate("UNLOCK MULTIMETER"), File_io.translate("DISPLAY DIAGNOSTIC DATA"), "ENABLE/DISABLE RUSSIAN MODE", TestModeText, File_io.translate("RESTART SYSTEM")}, _
                   {probe_list(0), probe_list(1), probe_list(2), probe_list(3), probe_list(4), probe_list(5), probe_list(6)}, _
                   {File_io.translate("PROBE INFORMATION"), File_io.translate("PROBE MEASUREMENT TYPE [2/3/4 WIRE]"), File_io.translate("PROBE TERMINALS [FRONT/REAR]"), File_io.translate("PROBE LINEARISATION SETUP [IEC751/ITS-90]"), "", "", ""}, _
