@@ -12,7 +12,7 @@ Partial Public Class FormMenu
     ''' </summary>
     Private Sub SetMenuPage(ByVal newMenuPage As menuPages)
 
-        Dim DMM_FuncMenu(,) As String
+        Dim page_entries(,) As String
         Dim eight_digits_text, ac_coupled_text As String
         Dim dc_coupled_text As String
         Dim high_current_text As String
@@ -365,7 +365,7 @@ Partial Public Class FormMenu
             ' every later page onto the wrong text. The bounds (42, 6) mean 43 rows of exactly 7
             ' entries, so short pages are padded with empty strings, and an empty string marks
             ' where a page's entries end.
-            DMM_FuncMenu = New String(42, 6) {{File_io.translate("RTD / PRT"), File_io.translate("THERMOCOUPLE"), File_io.translate("AC/DC SHUNT"), _
+            page_entries = New String(42, 6) {{File_io.translate("RTD / PRT"), File_io.translate("THERMOCOUPLE"), File_io.translate("AC/DC SHUNT"), _
                                                File_io.translate("ELECTROMETER MODE : pA MEASUREMENT"), _
                                                File_io.translate("ELECTROMETER MODE : HIGH RESISTANCE"), "", ""}, _
                  {File_io.translate("DATE AND TIME"), File_io.translate("FIRMWARE UPDATE [VIA USB DEVICE PORT]"), File_io.translate("REGIONAL SETTINGS"), File_io.translate("REMOTE INTERFACE SETTINGS"), _
@@ -534,11 +534,11 @@ Partial Public Class FormMenu
                     For Each c In panelFunctions.Controls
                         If c.Name = "Label" & a.ToString Then
                             If (menuPage = menuPages.ServiceMenu) Then
-                                c.Text = DMM_FuncMenu(menuPage, a - 1)
+                                c.Text = page_entries(menuPage, a - 1)
                             ElseIf (menuPage = menuPages.SettingsMenu) Then
-                                c.Text = DMM_FuncMenu(menuPage, a - 1)
+                                c.Text = page_entries(menuPage, a - 1)
                             Else
-                                c.Text = DMM_FuncMenu(menuPage, a - 1)
+                                c.Text = page_entries(menuPage, a - 1)
                             End If
                             ' The selected label is highlighted even when its text is empty. An
                             ' empty label that is not selected keeps the colours it already had.
