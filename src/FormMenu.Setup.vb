@@ -113,7 +113,7 @@ Partial Public Class FormMenu
         ' There are seven entries, one per menuButtons slot (0 to 6). An empty string hides that
         ' button, but its slot still takes up layout space.
         Dim menuStr() As String = {translate("FUNCTIONS"), translate("MAIN"), translate("SETTINGS"), translate("SYSTEM"), translate("SERVICE"), "", translate("CANCEL")}
-        Dim alast As Integer
+        Dim last_left As Integer
 
         PanelButtons.Controls.Clear()
         For array_index As Integer = 0 To 6
@@ -136,9 +136,9 @@ Partial Public Class FormMenu
             Else
                 ' Buttons are 150 wide with a 20 gap, giving Left = 55, 225, 395, 565, 735, 905,
                 ' 1075. The hidden slot at 905 still reserves its place, so CANCEL sits at 1075.
-                sfb.Left = alast + sfb.Width + 20
+                sfb.Left = last_left + sfb.Width + 20
             End If
-            alast = sfb.Left
+            last_left = sfb.Left
             sfb.Text = menuStr(array_index)
             AddHandler sfb.Click, AddressOf lf.ClickMenuButtons
             AddHandler sfb.DoubleClick, AddressOf lf.DoubleClickMenuButtons
