@@ -272,14 +272,14 @@ Friend Class Settings
     ''' </summary>
     Public Shared Sub panelAnimate_Hide(ByVal fPanel As Control)
         If animateMenus Then
-            Dim crinc As Integer
-            crinc = 55
+            Dim height As Integer
+            height = 55
             Do
-                fPanel.Height = crinc
+                fPanel.Height = height
                 fPanel.Top = 384 - fPanel.Height
                 fPanel.Refresh()
-                crinc = crinc - 10
-            Loop While crinc >= 0
+                height = height - 10
+            Loop While height >= 0
         End If
         fPanel.Height = 0
         fPanel.Top = 384 - fPanel.Height
@@ -291,13 +291,13 @@ Friend Class Settings
     ''' </summary>
     Public Shared Sub panelAnimate_Show(ByVal fPanel As Control)
         If animateMenus Then
-            Dim cinc As Integer
-            cinc = 0
-            While cinc <= 55
-                fPanel.Height = cinc
+            Dim height As Integer
+            height = 0
+            While height <= 55
+                fPanel.Height = height
                 fPanel.Top = 384 - fPanel.Height
                 fPanel.Refresh()
-                cinc += 10
+                height += 10
             End While
         End If
         fPanel.Height = 60
@@ -310,9 +310,9 @@ Friend Class Settings
     ''' </summary>
     Public Shared Sub StatusAnimate_Hide(ByVal fPanel As Control)
         If animateMenus Then
-            Dim crinc As Integer
-            For crinc = 7 To ((fPanel.Height + 7) * -1) Step -10
-                fPanel.Top = crinc
+            Dim top As Integer
+            For top = 7 To ((fPanel.Height + 7) * -1) Step -10
+                fPanel.Top = top
                 fPanel.Refresh()
             Next
 
@@ -322,9 +322,9 @@ Friend Class Settings
 
     Public Shared Sub StatusAnimate_Show(ByVal fPanel As Control)
         If animateMenus Then
-            Dim cinc As Integer
-            For cinc = ((fPanel.Height + 7) * -1) To 7 Step 10
-                fPanel.Top = cinc
+            Dim top As Integer
+            For top = ((fPanel.Height + 7) * -1) To 7 Step 10
+                fPanel.Top = top
                 fPanel.Refresh()
             Next
         End If
