@@ -251,8 +251,8 @@ Public Class File_io
                         temp = Split(data_temp, "¦")
                         ' Rows 3 and 4 never keep a zero or non-numeric column 0; it becomes "10".
                         ' Val reads "abc" as 0, so text there also becomes "10".
-                        If counter = 3 And Val(temp(0)) = 0 Then temp(0) = "10"
-                        If counter = 4 And Val(temp(0)) = 0 Then temp(0) = "10"
+                        If counter = maths_types.rolling_average And Val(temp(0)) = 0 Then temp(0) = "10"
+                        If counter = maths_types.block_average And Val(temp(0)) = 0 Then temp(0) = "10"
                         Settings.Maths_Settings(counter, 0) = temp(0)
                         If Trim(temp(1)) = "" Then temp(1) = "0"
                         Settings.Maths_Settings(counter, 1) = temp(1)
@@ -261,8 +261,8 @@ Public Class File_io
                 Loop Until counter > 6
                 objReader.Close()
             Else
-                Settings.Maths_Settings(3, 0) = "10"
-                Settings.Maths_Settings(4, 0) = "10"
+                Settings.Maths_Settings(maths_types.rolling_average, 0) = "10"
+                Settings.Maths_Settings(maths_types.block_average, 0) = "10"
             End If
 
 

@@ -187,21 +187,21 @@ Partial Public Class FormMenu
                             ' exclusive. If the other one's column 1 flag is "1", SelectFunction
                             ' is called for that item first, then for the chosen item below.
                             Select Case Selected_Menu_Index - 1
-                                Case 5
-                                    If Settings.Maths_Settings(5, 1) = "1" Then
+                                Case maths_types.db
+                                    If Settings.Maths_Settings(maths_types.db, 1) = "1" Then
                                         SelectFunction(6)
                                     End If
-                                Case 6
-                                    If Settings.Maths_Settings(6, 1) = "1" Then
+                                Case maths_types.dbm
+                                    If Settings.Maths_Settings(maths_types.dbm, 1) = "1" Then
                                         SelectFunction(7)
                                     End If
-                                Case 3
-                                    If Settings.Maths_Settings(4, 1) = "1" Then
+                                Case maths_types.rolling_average
+                                    If Settings.Maths_Settings(maths_types.block_average, 1) = "1" Then
                                         SelectFunction(5)
                                         FormMessage.ShowAutoCloseMessage("Averaging changed to rolling average", 1, True, 600, 80)
                                     End If
-                                Case 4
-                                    If Settings.Maths_Settings(3, 1) = "1" Then
+                                Case maths_types.block_average
+                                    If Settings.Maths_Settings(maths_types.rolling_average, 1) = "1" Then
                                         SelectFunction(4)
                                         FormMessage.ShowAutoCloseMessage("Averaging changed to block average", 1, True, 600, 80)
                                     End If
