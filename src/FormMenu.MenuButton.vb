@@ -690,9 +690,9 @@ Partial Public Class FormMenu
                         ' Config column 3 holds "2", "3" or "4", set on the measurement mode page.
                         ' "2" selects range 50 and any other value selects 39.
                         If Temperature.Probe_Config_Data(3, Temperature.active_prt_probe) = "2" Then
-                            calibrator.set_range(50)
+                            calibrator.set_range(R_1kR_2W_LowI)
                         Else
-                            calibrator.set_range(39)
+                            calibrator.set_range(R_1kR_4W_LowI)
                         End If
                         ' Both sleeps block the calling thread, about 600 ms in total, between the
                         ' range and terminal commands and before the menu closes.
