@@ -691,14 +691,14 @@ Partial Public Class FormMenu
                                 comdiag = "Communication Success :" & Microsoft.VisualBasic.vbCr & "Data = " & diagreading
                             End If
 
-                            Dim s, b1 As String
-                            b1 = Microsoft.VisualBasic.vbCr & Microsoft.VisualBasic.vbCr & "COM Port List" & Microsoft.VisualBasic.vbCr
+                            Dim port_name, port_list As String
+                            port_list = Microsoft.VisualBasic.vbCr & Microsoft.VisualBasic.vbCr & "COM Port List" & Microsoft.VisualBasic.vbCr
                             ' Adds every serial port name the system reports, each in brackets,
                             ' after the reply.
-                            For Each s In System.IO.Ports.SerialPort.GetPortNames
-                                b1 = b1 & "[" & s & "] "
+                            For Each port_name In System.IO.Ports.SerialPort.GetPortNames
+                                port_list = port_list & "[" & port_name & "] "
                             Next
-                            comdiag = comdiag & b1
+                            comdiag = comdiag & port_list
 
                             LabelUpdateHeading.Text = "DIAGNOSTIC DATA"
                             LabelUpdate.Text = comdiag
