@@ -199,7 +199,7 @@ Partial Public Class FormMenu
             If index = 26 Then
                 newButtonImage.Font = New Font("Tahoma", 10, FontStyle.Regular)
             Else
-                newButtonImage.Font = New Font("Tahoma", 24, FontStyle.Regular) 'Tahoma 24pt Regular
+                newButtonImage.Font = New Font("Tahoma", 24, FontStyle.Regular)
 
             End If
             newButtonImage.TextAlign = ContentAlignment.MiddleCenter

@@ -125,7 +125,7 @@ Partial Public Class FormMenu
             ' Each button gets its own parameter object, so each click handler keeps its own index
             ' instead of the loop's final value.
             Dim lf As MenuButtonHandler = New MenuButtonHandler 'ie is a copy of i for each control
-            lf.i = array_index   ' array_index
+            lf.i = array_index
             lf.instance = Me
             sfb.Top = 7
 
