@@ -91,7 +91,7 @@ Partial Public Class FormMenu
     ''' <summary>
     ''' Shared: one value for every FormMenu instance, and it outlives any single form.
     ''' </summary>
-    Public Shared UserIP As String
+    Public Shared TimeDateDigits As String
 
     Public settingPage As settingsPages
 
@@ -100,8 +100,8 @@ Partial Public Class FormMenu
     ''' These delegates stay Nothing until assigned; invoking one while Nothing throws, so check
     ''' before calling.
     ''' </summary>
-    Dim runonclose_Renamed As voidDelegate
-    Dim runonquit_Renamed As voidDelegate
+    Dim closeAction As voidDelegate
+    Dim quitAction As voidDelegate
 
     ''' <summary>
     ''' Nothing until a list is created and assigned.

@@ -69,8 +69,8 @@ Friend Class Settings
     Public Shared Presets As New List(Of CalibratorState)
     Public Shared selectedProcedure As Procedure
     Public Shared signalGeneratorIPAddress As Net.IPAddress = System.Net.IPAddress.Parse("192.168.1.171")
-    Public Shared CalibratorSerialportName As String = "COM2"
-    Public Shared SerialportName_remote As String = "COM6"
+    Public Shared RemoteSerialportName As String = "COM2"
+    Public Shared InstrumentSerialportName As String = "COM6"
     Public Shared multimeterSerialportName As String = "COM7"
     Public Shared GPIBSerialportName As String = "COM7"
 
@@ -177,9 +177,7 @@ Friend Class Settings
     ''' 2,147,483,647. One hour gives 3,600,000.
     ''' </summary>
     Public Shared Function hour_to_ms(Optional ByVal time_hours As Integer = 1) As Integer
-        Dim tout As Integer
-        tout = 60 * 60 * time_hours * 1000
-        Return tout
+        Return 60 * 60 * time_hours * 1000
     End Function
     ''' <summary>
     ''' Returns "" for 0. Otherwise (code - 100) * 123, so 500 gives 49200; codes below 100 give
@@ -274,14 +272,14 @@ Friend Class Settings
     ''' </summary>
     Public Shared Sub panelAnimate_Hide(ByVal fPanel As Control)
         If animateMenus Then
-            Dim crinc As Integer
-            crinc = 55
+            Dim height As Integer
+            height = 55
             Do
-                fPanel.Height = crinc
+                fPanel.Height = height
                 fPanel.Top = 384 - fPanel.Height
                 fPanel.Refresh()
-                crinc = crinc - 10
-            Loop While crinc >= 0
+                height = height - 10
+            Loop While height >= 0
         End If
         fPanel.Height = 0
         fPanel.Top = 384 - fPanel.Height
@@ -293,13 +291,13 @@ Friend Class Settings
     ''' </summary>
     Public Shared Sub panelAnimate_Show(ByVal fPanel As Control)
         If animateMenus Then
-            Dim cinc As Integer
-            cinc = 0
-            While cinc <= 55
-                fPanel.Height = cinc
+            Dim height As Integer
+            height = 0
+            While height <= 55
+                fPanel.Height = height
                 fPanel.Top = 384 - fPanel.Height
                 fPanel.Refresh()
-                cinc += 10
+                height += 10
             End While
         End If
         fPanel.Height = 60
@@ -312,9 +310,9 @@ Friend Class Settings
     ''' </summary>
     Public Shared Sub StatusAnimate_Hide(ByVal fPanel As Control)
         If animateMenus Then
-            Dim crinc As Integer
-            For crinc = 7 To ((fPanel.Height + 7) * -1) Step -10
-                fPanel.Top = crinc
+            Dim top As Integer
+            For top = 7 To ((fPanel.Height + 7) * -1) Step -10
+                fPanel.Top = top
                 fPanel.Refresh()
             Next
 
@@ -324,9 +322,9 @@ Friend Class Settings
 
     Public Shared Sub StatusAnimate_Show(ByVal fPanel As Control)
         If animateMenus Then
-            Dim cinc As Integer
-            For cinc = ((fPanel.Height + 7) * -1) To 7 Step 10
-                fPanel.Top = cinc
+            Dim top As Integer
+            For top = ((fPanel.Height + 7) * -1) To 7 Step 10
+                fPanel.Top = top
                 fPanel.Refresh()
             Next
         End If

@@ -14,7 +14,7 @@ Partial Public Class FormMenu
             Case menuPagesButton.inst_info
                 LabelUpdateHeading.Text = "SYSTEM UPDATE"
                 LabelUpdate.Text = ""
-                LabelUpdate.BackColor = Color.FromArgb(192, 224, 255)
+                LabelUpdate.BackColor = Settings.LightBlueColour
                 PanelUpdate.Visible = False
                 SetMenuPageButton(menuPagesButton.MainMenu)
 
@@ -126,7 +126,7 @@ Partial Public Class FormMenu
                         End If
                         ' The digits command is sent only when shunt mode goes from off to on, so
                         ' switching between AC and DC does not resend it. The check has to come
-                        ' before Shunt_Mode is set True at 117, or it would never fire.
+                        ' before Shunt_Mode is set True below, or it would never fire.
                         If Settings.Shunt_Mode = False Then
                             calibrator.send_command("DISPLAY:DIGITS 6", True)
                         End If
@@ -185,23 +185,23 @@ Partial Public Class FormMenu
                         If Val(Settings.Maths_Settings(Selected_Menu_Index - 1, 0)) > 0 Then
                             ' Rolling average (index 3) and block average (index 4) are kept
                             ' exclusive. If the other one's column 1 flag is "1", SelectFunction
-                            ' is called for that item first, then for the chosen item at 183.
+                            ' is called for that item first, then for the chosen item below.
                             Select Case Selected_Menu_Index - 1
-                                Case 5
-                                    If Settings.Maths_Settings(5, 1) = "1" Then
+                                Case maths_types.db
+                                    If Settings.Maths_Settings(maths_types.db, 1) = "1" Then
                                         SelectFunction(6)
                                     End If
-                                Case 6
-                                    If Settings.Maths_Settings(6, 1) = "1" Then
+                                Case maths_types.dbm
+                                    If Settings.Maths_Settings(maths_types.dbm, 1) = "1" Then
                                         SelectFunction(7)
                                     End If
-                                Case 3
-                                    If Settings.Maths_Settings(4, 1) = "1" Then
+                                Case maths_types.rolling_average
+                                    If Settings.Maths_Settings(maths_types.block_average, 1) = "1" Then
                                         SelectFunction(5)
                                         FormMessage.ShowAutoCloseMessage("Averaging changed to rolling average", 1, True, 600, 80)
                                     End If
-                                Case 4
-                                    If Settings.Maths_Settings(3, 1) = "1" Then
+                                Case maths_types.block_average
+                                    If Settings.Maths_Settings(maths_types.rolling_average, 1) = "1" Then
                                         SelectFunction(4)
                                         FormMessage.ShowAutoCloseMessage("Averaging changed to block average", 1, True, 600, 80)
                                     End If
@@ -375,7 +375,7 @@ Partial Public Class FormMenu
                                 Case 5
                                     ' The maths value is stored as raw text, and no check is made
                                     ' here. The value is only tested when the item is selected,
-                                    ' through Val at 162.
+                                    ' through Val on the maths menu.
                                     Settings.Maths_Settings(Selected_Menu_Index - 1, 0) = LabelInput.Text
                                     SetMenuPage(menuPage)
                                 Case 6
@@ -690,9 +690,9 @@ Partial Public Class FormMenu
                         ' Config column 3 holds "2", "3" or "4", set on the measurement mode page.
                         ' "2" selects range 50 and any other value selects 39.
                         If Temperature.Probe_Config_Data(3, Temperature.active_prt_probe) = "2" Then
-                            calibrator.set_range(50)
+                            calibrator.set_range(R_1kR_2W_LowI)
                         Else
-                            calibrator.set_range(39)
+                            calibrator.set_range(R_1kR_4W_LowI)
                         End If
                         ' Both sleeps block the calling thread, about 600 ms in total, between the
                         ' range and terminal commands and before the menu closes.
@@ -739,7 +739,7 @@ Partial Public Class FormMenu
                                 File_io.saveProbeSettings()
                                 FormMessage.ShowAutoCloseMessage("Saving Probe Configuration Data...", 1, True, 600, 80)
                                 SetMenuPage(menuPages.PRT_Main)
-                                ' Adding 1 reverses the index taken at 568, so the same probe
+                                ' Adding 1 reverses the index taken on the PRT main menu, so the same probe
                                 ' stays highlighted.
                                 SetMenuSelection(Temperature.active_prt_probe + 1)
                         End Select

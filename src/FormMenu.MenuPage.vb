@@ -12,11 +12,11 @@ Partial Public Class FormMenu
     ''' </summary>
     Private Sub SetMenuPage(ByVal newMenuPage As menuPages)
 
-        Dim DMM_FuncMenu(,) As String
-        Dim ErrorLogTitle, AC_tmp As String
-        Dim DMM_Function_Label As String
-        Dim DMM_Filter_Label As String
-        Dim DMM_Resolution_Label As String
+        Dim page_entries(,) As String
+        Dim eight_digits_text, ac_coupled_text As String
+        Dim dc_coupled_text As String
+        Dim high_current_text As String
+        Dim low_current_text As String
         Dim backlight_text As String
         Dim gpib_text As String
         Dim key_beep_text As String
@@ -26,18 +26,18 @@ Partial Public Class FormMenu
         Dim reading_list As List(Of String)
         Dim shunt_settings_list As List(Of String)
         Dim math_settings_list As List(Of String)
-        Dim prt_termianl_list As List(Of String)
-        Dim prt_ac_dc_list As List(Of String)
-        Dim prt_enable_setup_list As List(Of String)
-        Dim prt_ac_dc_setup_list As List(Of String)
-        Dim rtd_delay_list As List(Of String)
+        Dim prt_terminal_list As List(Of String)
+        Dim shunt_acdc_list As List(Of String)
+        Dim prt_wiring_list As List(Of String)
+        Dim prt_lin_list As List(Of String)
+        Dim probe_list As List(Of String)
         Dim prt_descript As String
         Dim prt_manfac As String
         Dim prt_serial As String
-        Dim ratio_setup_1 As String
-        Dim ratio_setup_3 As String
-        Dim ratio_setup_5 As String
-        Dim ratio_setup_7 As String
+        Dim ratio_front_samples_text As String
+        Dim ratio_rear_samples_text As String
+        Dim ratio_front_settle_text As String
+        Dim ratio_rear_settle_text As String
         Dim terminal_mode_desc As String
         Dim iec751_coeff_list As List(Of String)
         Dim its90_coeff_list As List(Of String)
@@ -135,7 +135,7 @@ Partial Public Class FormMenu
                                                                    Settings.Shunt_Data(Settings.Shunt_Index, 4)})
             ' Columns 5 to 10 hold the AC/DC differences in ppm. The last row shows them as 10Hz,
             ' 1kHz, 10kHz, 30kHz, 50kHz and 100kHz, in that order.
-            prt_ac_dc_list = New List(Of String)(New String() {Settings.Shunt_Data(Settings.Shunt_Index, 5), _
+            shunt_acdc_list = New List(Of String)(New String() {Settings.Shunt_Data(Settings.Shunt_Index, 5), _
                                                           Settings.Shunt_Data(Settings.Shunt_Index, 6), _
                                                           Settings.Shunt_Data(Settings.Shunt_Index, 7), _
                                                           Settings.Shunt_Data(Settings.Shunt_Index, 8), _
@@ -161,37 +161,37 @@ Partial Public Class FormMenu
             End If
             ' The ratio row lists these as front samples, front settling, rear samples and rear
             ' settling, followed by the ratio value. That is not the order they are built in here.
-            ratio_setup_1 = File_io.translate("FRONT SAMPLES") & " [" & Settings.Ratio_Front_Samples.ToString & "]"
-            ratio_setup_3 = File_io.translate("REAR SAMPLES") & " [" & Settings.Ratio_Rear_Samples.ToString & "]"
-            ratio_setup_5 = File_io.translate("FRONT SETTLING SAMPLES") & " [" & Settings.Ratio_Settle_Front.ToString & "]"
-            ratio_setup_7 = File_io.translate("REAR SETTLING SAMPLES") & " [" & Settings.Ratio_Settle_Rear.ToString & "]"
+            ratio_front_samples_text = File_io.translate("FRONT SAMPLES") & " [" & Settings.Ratio_Front_Samples.ToString & "]"
+            ratio_rear_samples_text = File_io.translate("REAR SAMPLES") & " [" & Settings.Ratio_Rear_Samples.ToString & "]"
+            ratio_front_settle_text = File_io.translate("FRONT SETTLING SAMPLES") & " [" & Settings.Ratio_Settle_Front.ToString & "]"
+            ratio_rear_settle_text = File_io.translate("REAR SETTLING SAMPLES") & " [" & Settings.Ratio_Settle_Rear.ToString & "]"
 
             ' There is one line per probe, 0 to 6, written as "#n : description" plus terminal,
             ' wiring and linearisation. Only "F" and "R" name a terminal, and anything else reads
             ' SCANNER. Only "2" and "3" name a wiring, and anything else reads 4-WIRE. Anything
             ' but "IEC" reads ITS-90. Example: a probe at index 2 holding "R", "3" and "ITS" shows
             ' "#3 : <description> [REAR] [3-WIRE] [ITS-90]".
-            rtd_delay_list = New List(Of String)(New String() {"", "", "", "", "", "", ""})
-            For rtd_enable_loop = 0 To 6
-                rtd_delay_list(rtd_enable_loop) = rtd_delay_list(rtd_enable_loop) & "#" & (rtd_enable_loop + 1).ToString & " : " & Temperature.Probe_Config_Data(1, rtd_enable_loop)
-                If Temperature.Probe_Config_Data(4, rtd_enable_loop) = "F" Then
-                    rtd_delay_list(rtd_enable_loop) = rtd_delay_list(rtd_enable_loop) & " [FRONT]"
-                ElseIf Temperature.Probe_Config_Data(4, rtd_enable_loop) = "R" Then
-                    rtd_delay_list(rtd_enable_loop) = rtd_delay_list(rtd_enable_loop) & " [REAR]"
+            probe_list = New List(Of String)(New String() {"", "", "", "", "", "", ""})
+            For probe_index = 0 To 6
+                probe_list(probe_index) = probe_list(probe_index) & "#" & (probe_index + 1).ToString & " : " & Temperature.Probe_Config_Data(1, probe_index)
+                If Temperature.Probe_Config_Data(4, probe_index) = "F" Then
+                    probe_list(probe_index) = probe_list(probe_index) & " [FRONT]"
+                ElseIf Temperature.Probe_Config_Data(4, probe_index) = "R" Then
+                    probe_list(probe_index) = probe_list(probe_index) & " [REAR]"
                 Else
-                    rtd_delay_list(rtd_enable_loop) = rtd_delay_list(rtd_enable_loop) & " [SCANNER]"
+                    probe_list(probe_index) = probe_list(probe_index) & " [SCANNER]"
                 End If
-                If Temperature.Probe_Config_Data(3, rtd_enable_loop) = "2" Then
-                    rtd_delay_list(rtd_enable_loop) = rtd_delay_list(rtd_enable_loop) & " [2-WIRE]"
-                ElseIf Temperature.Probe_Config_Data(3, rtd_enable_loop) = "3" Then
-                    rtd_delay_list(rtd_enable_loop) = rtd_delay_list(rtd_enable_loop) & " [3-WIRE]"
+                If Temperature.Probe_Config_Data(3, probe_index) = "2" Then
+                    probe_list(probe_index) = probe_list(probe_index) & " [2-WIRE]"
+                ElseIf Temperature.Probe_Config_Data(3, probe_index) = "3" Then
+                    probe_list(probe_index) = probe_list(probe_index) & " [3-WIRE]"
                 Else
-                    rtd_delay_list(rtd_enable_loop) = rtd_delay_list(rtd_enable_loop) & " [4-WIRE]"
+                    probe_list(probe_index) = probe_list(probe_index) & " [4-WIRE]"
                 End If
-                If Temperature.Probe_Config_Data(5, rtd_enable_loop) = "IEC" Then
-                    rtd_delay_list(rtd_enable_loop) = rtd_delay_list(rtd_enable_loop) & " [IEC751]"
+                If Temperature.Probe_Config_Data(5, probe_index) = "IEC" Then
+                    probe_list(probe_index) = probe_list(probe_index) & " [IEC751]"
                 Else
-                    rtd_delay_list(rtd_enable_loop) = rtd_delay_list(rtd_enable_loop) & " [ITS-90]"
+                    probe_list(probe_index) = probe_list(probe_index) & " [ITS-90]"
                 End If
             Next
 
@@ -202,43 +202,43 @@ Partial Public Class FormMenu
             prt_manfac = "PROBE MANUFACTURER [" & Temperature.Probe_Config_Data(0, Temperature.active_prt_probe) & "]"
             prt_serial = "PROBE SERIAL NUMBER [" & Temperature.Probe_Config_Data(2, Temperature.active_prt_probe) & "]"
 
-            prt_termianl_list = New List(Of String)(New String() {"", "", ""})
-            prt_termianl_list(0) = "FRONT TERMINALS"
-            prt_termianl_list(1) = "REAR TERMINALS"
-            prt_termianl_list(2) = "SCANNER "
+            prt_terminal_list = New List(Of String)(New String() {"", "", ""})
+            prt_terminal_list(0) = "FRONT TERMINALS"
+            prt_terminal_list(1) = "REAR TERMINALS"
+            prt_terminal_list(2) = "SCANNER "
             ' A channel "1" to "10" marks the third entry and shows the channel, so "5" gives "»
             ' SCANNER [5]". Any other value not listed marks the front terminals.
             Select Case Temperature.Probe_Config_Data(4, Temperature.active_prt_probe)
                 Case "F"
-                    prt_termianl_list(0) = "» " & prt_termianl_list(0)
+                    prt_terminal_list(0) = "» " & prt_terminal_list(0)
                 Case "R"
-                    prt_termianl_list(1) = "» " & prt_termianl_list(1)
+                    prt_terminal_list(1) = "» " & prt_terminal_list(1)
                 Case "1", "2", "3", "4", "5", "6", "7", "8", "9", "10"
-                    prt_termianl_list(2) = "» " & prt_termianl_list(2) & "[" & Temperature.Probe_Config_Data(4, Temperature.active_prt_probe) & "]"
+                    prt_terminal_list(2) = "» " & prt_terminal_list(2) & "[" & Temperature.Probe_Config_Data(4, Temperature.active_prt_probe) & "]"
                 Case Else
-                    prt_termianl_list(0) = "» " & prt_termianl_list(0)
+                    prt_terminal_list(0) = "» " & prt_terminal_list(0)
             End Select
 
 
-            prt_enable_setup_list = New List(Of String)(New String() {"", "", ""})
-            prt_enable_setup_list(0) = "2-WIRE"
-            prt_enable_setup_list(1) = "3-WIRE"
-            prt_enable_setup_list(2) = "4-WIRE"
+            prt_wiring_list = New List(Of String)(New String() {"", "", ""})
+            prt_wiring_list(0) = "2-WIRE"
+            prt_wiring_list(1) = "3-WIRE"
+            prt_wiring_list(2) = "4-WIRE"
             ' Any value but "2" and "3" marks 4-WIRE, as the probe list reads it.
             Select Case Temperature.Probe_Config_Data(3, Temperature.active_prt_probe)
-                Case "2" : prt_enable_setup_list(0) = "» " & prt_enable_setup_list(0)
-                Case "3" : prt_enable_setup_list(1) = "» " & prt_enable_setup_list(1)
-                Case "4" : prt_enable_setup_list(2) = "» " & prt_enable_setup_list(2)
-                Case Else : prt_enable_setup_list(2) = "» " & prt_enable_setup_list(2)
+                Case "2" : prt_wiring_list(0) = "» " & prt_wiring_list(0)
+                Case "3" : prt_wiring_list(1) = "» " & prt_wiring_list(1)
+                Case "4" : prt_wiring_list(2) = "» " & prt_wiring_list(2)
+                Case Else : prt_wiring_list(2) = "» " & prt_wiring_list(2)
             End Select
 
-            prt_ac_dc_setup_list = New List(Of String)(New String() {"", "", ""})
-            prt_ac_dc_setup_list(0) = "IEC751"
+            prt_lin_list = New List(Of String)(New String() {"", "", ""})
+            prt_lin_list(0) = "IEC751"
             ' A value other than "IEC" or "ITS" leaves both entries unmarked here, while the probe
             ' list above shows the same value as ITS-90.
-            If Temperature.Probe_Config_Data(5, Temperature.active_prt_probe) = "IEC" Then prt_ac_dc_setup_list(0) = "» " & prt_ac_dc_setup_list(0)
-            prt_ac_dc_setup_list(1) = "ITS-90"
-            If Temperature.Probe_Config_Data(5, Temperature.active_prt_probe) = "ITS" Then prt_ac_dc_setup_list(1) = "» " & prt_ac_dc_setup_list(1)
+            If Temperature.Probe_Config_Data(5, Temperature.active_prt_probe) = "IEC" Then prt_lin_list(0) = "» " & prt_lin_list(0)
+            prt_lin_list(1) = "ITS-90"
+            If Temperature.Probe_Config_Data(5, Temperature.active_prt_probe) = "ITS" Then prt_lin_list(1) = "» " & prt_lin_list(1)
 
             iec751_coeff_list = New List(Of String)(New String() {"", "", "", ""})
             ' IEC751 uses Probe_Lin_Data rows 6 to 9 and ITS-90 uses rows 0 to 5, both for the
@@ -328,36 +328,36 @@ Partial Public Class FormMenu
                     num_format_text = num_format_text & "0,000 000 00]"
             End Select
 
-            AC_tmp = ""
-            DMM_Function_Label = ""
+            ac_coupled_text = ""
+            dc_coupled_text = ""
             ' These pages mark the current choice with ">> " rather than "» ". False marks AC and
-            ' True marks DC, and DMM_Function_Label carries the DC entry here.
+            ' True marks DC, and dc_coupled_text carries the DC entry here.
             Select Case calibrator.acdc_coupling
                 Case False
-                    AC_tmp = ">> " & File_io.translate("AC COUPLED")
-                    DMM_Function_Label = File_io.translate("DC COUPLED")
+                    ac_coupled_text = ">> " & File_io.translate("AC COUPLED")
+                    dc_coupled_text = File_io.translate("DC COUPLED")
                 Case True
-                    AC_tmp = File_io.translate("AC COUPLED")
-                    DMM_Function_Label = ">> " & File_io.translate("DC COUPLED")
+                    ac_coupled_text = File_io.translate("AC COUPLED")
+                    dc_coupled_text = ">> " & File_io.translate("DC COUPLED")
             End Select
 
-            DMM_Filter_Label = ""
-            DMM_Resolution_Label = ""
+            high_current_text = ""
+            low_current_text = ""
             ' When isHighCurrentOhms is True for the current DMM_Range, HIGH is marked; when it is
             ' False, LOW is marked. The two labels hold those entries.
             Select Case CalibratorLimits.isHighCurrentOhms(calibrator.DMM_Range)
                 Case False
-                    DMM_Filter_Label = File_io.translate("HIGH")
-                    DMM_Resolution_Label = ">> " & File_io.translate("LOW")
+                    high_current_text = File_io.translate("HIGH")
+                    low_current_text = ">> " & File_io.translate("LOW")
                 Case True
-                    DMM_Filter_Label = ">> " & File_io.translate("HIGH")
-                    DMM_Resolution_Label = File_io.translate("LOW")
+                    high_current_text = ">> " & File_io.translate("HIGH")
+                    low_current_text = File_io.translate("LOW")
             End Select
 
             ' This is the fifth resolution entry. Models whose number contains "71" or "09" get no
             ' 8 DIGITS entry.
-            ErrorLogTitle = "8 DIGITS"
-            If Settings.ModelNumber.Contains("71") Or Settings.ModelNumber.Contains("09") Then ErrorLogTitle = ""
+            eight_digits_text = "8 DIGITS"
+            If Settings.ModelNumber.Contains("71") Or Settings.ModelNumber.Contains("09") Then eight_digits_text = ""
 
             ' Every page's text is rebuilt on each call, with one row per menu page and one column
             ' per label. The row is picked by the numeric value of menuPage, so the row order here
@@ -365,7 +365,7 @@ Partial Public Class FormMenu
             ' every later page onto the wrong text. The bounds (42, 6) mean 43 rows of exactly 7
             ' entries, so short pages are padded with empty strings, and an empty string marks
             ' where a page's entries end.
-            DMM_FuncMenu = New String(42, 6) {{File_io.translate("RTD / PRT"), File_io.translate("THERMOCOUPLE"), File_io.translate("AC/DC SHUNT"), _
+            page_entries = New String(42, 6) {{File_io.translate("RTD / PRT"), File_io.translate("THERMOCOUPLE"), File_io.translate("AC/DC SHUNT"), _
                                                File_io.translate("ELECTROMETER MODE : pA MEASUREMENT"), _
                                                File_io.translate("ELECTROMETER MODE : HIGH RESISTANCE"), "", ""}, _
                  {File_io.translate("DATE AND TIME"), File_io.translate("FIRMWARE UPDATE [VIA USB DEVICE PORT]"), File_io.translate("REGIONAL SETTINGS"), File_io.translate("REMOTE INTERFACE SETTINGS"), _
@@ -386,14 +386,14 @@ Partial Public Class FormMenu
                 {File_io.translate("AUTO TRIGGER MODE"), File_io.translate("MANUAL TRIGGER MODE"), "", "", "", "", ""}, _
                 {File_io.translate("SIGNAL LOW"), File_io.translate("FLOATING"), "", "", "", "", ""}, _
                 {File_io.translate("OHMS COMPENSATION ON"), File_io.translate("OHMS COMPENSATION OFF"), "", "", "", "", ""}, _
-                {"°C", "°F", "K", "", "", "", ""}, {ratio_setup_1, ratio_setup_5, ratio_setup_3, ratio_setup_7, File_io.translate("RATIO TO VALUE") & " [" & Format(Settings.Ratio_Value_Rear, "N4") & "]", "", ""}, _
+                {"°C", "°F", "K", "", "", "", ""}, {ratio_front_samples_text, ratio_front_settle_text, ratio_rear_samples_text, ratio_rear_settle_text, File_io.translate("RATIO TO VALUE") & " [" & Format(Settings.Ratio_Value_Rear, "N4") & "]", "", ""}, _
                  {File_io.translate("INITIALISE SYSTEM [FACTORY NETWORK]"), File_io.translate("LOCK MULTIMETER"), File_io.translate("UNLOCK MULTIMETER"), File_io.translate("DISPLAY DIAGNOSTIC DATA"), "ENABLE/DISABLE RUSSIAN MODE", TestModeText, File_io.translate("RESTART SYSTEM")}, _
-                  {rtd_delay_list(0), rtd_delay_list(1), rtd_delay_list(2), rtd_delay_list(3), rtd_delay_list(4), rtd_delay_list(5), rtd_delay_list(6)}, _
+                  {probe_list(0), probe_list(1), probe_list(2), probe_list(3), probe_list(4), probe_list(5), probe_list(6)}, _
                   {File_io.translate("PROBE INFORMATION"), File_io.translate("PROBE MEASUREMENT TYPE [2/3/4 WIRE]"), File_io.translate("PROBE TERMINALS [FRONT/REAR]"), File_io.translate("PROBE LINEARISATION SETUP [IEC751/ITS-90]"), "", "", ""}, _
                   {prt_descript, prt_manfac, prt_serial, "", "", "", ""}, _
-                  {prt_enable_setup_list(0), prt_enable_setup_list(1), prt_enable_setup_list(2), "", "", "", ""}, _
-                  {prt_termianl_list(0), prt_termianl_list(1), prt_termianl_list(2), "", "", "", ""}, _
-                  {prt_ac_dc_setup_list(0), prt_ac_dc_setup_list(1), "", "", "", "", ""}, _
+                  {prt_wiring_list(0), prt_wiring_list(1), prt_wiring_list(2), "", "", "", ""}, _
+                  {prt_terminal_list(0), prt_terminal_list(1), prt_terminal_list(2), "", "", "", ""}, _
+                  {prt_lin_list(0), prt_lin_list(1), "", "", "", "", ""}, _
                   {iec751_coeff_list(0), iec751_coeff_list(1), iec751_coeff_list(2), iec751_coeff_list(3), File_io.translate("RESET"), "", ""}, _
                   {its90_coeff_list(0), its90_coeff_list(1), its90_coeff_list(2), its90_coeff_list(3), its90_coeff_list(4), its90_coeff_list(5), File_io.translate("RESET")}, _
                   {shunt_config_list(0), shunt_config_list(1), shunt_config_list(2), shunt_config_list(3), shunt_config_list(4), shunt_config_list(5), shunt_config_list(6)}, _
@@ -402,14 +402,14 @@ Partial Public Class FormMenu
                   {File_io.translate("FUNCTION"), File_io.translate("GUARD"), File_io.translate("HELP"), File_io.translate("INPUT"), File_io.translate("INSTRUMENT INFORMATION"), File_io.translate("INTERNAL TEMP"), File_io.translate("LIMITS")}, _
                   {File_io.translate("MATHS"), File_io.translate("OHMS COMPENSATION"), File_io.translate("OHMS TEST CURRENT"), File_io.translate("PRESET"), File_io.translate("RATIO CONFIGURATION"), File_io.translate("RESET"), File_io.translate("RESOLUTION")}, _
                   {File_io.translate("SELF TEST"), File_io.translate("TEMPERATURE UNITS"), File_io.translate("TRIGGER MODE"), "", "", "", ""}, _
-                 {File_io.translate("4 DIGITS"), File_io.translate("5 DIGITS"), File_io.translate("6 DIGITS"), File_io.translate("7 DIGITS"), File_io.translate(ErrorLogTitle), "", ""}, _
+                 {File_io.translate("4 DIGITS"), File_io.translate("5 DIGITS"), File_io.translate("6 DIGITS"), File_io.translate("7 DIGITS"), File_io.translate(eight_digits_text), "", ""}, _
                  {"125ms", "250ms", "500ms", "1s", "2s", "4s", "8s"}, {"16s", "32s", "", "", "", "", ""}, _
-                 {AC_tmp, DMM_Function_Label, "", "", "", "", ""}, _
+                 {ac_coupled_text, dc_coupled_text, "", "", "", "", ""}, _
                  {File_io.translate("FAST"), File_io.translate("SLOW"), "", "", "", "", ""}, _
-                 {DMM_Filter_Label, DMM_Resolution_Label, "", "", "", "", ""}, _
+                 {high_current_text, low_current_text, "", "", "", "", ""}, _
                  {File_io.translate("DESCRIPTION") & " : " & shunt_settings_list(0), File_io.translate("SERIAL NUMBER") & " : " & shunt_settings_list(1), File_io.translate("CALIBRATION DATE") & " : " & shunt_settings_list(2), File_io.translate("CERTIFICATE NUMBER") & " : " & shunt_settings_list(3), File_io.translate("DC RESISTANCE") & " : " & shunt_settings_list(4) & "Ω", File_io.translate("AC/DC DIFFERENCE CONFIGURATION"), ""}, _
-                 {"10Hz : " & prt_ac_dc_list(0) & " ppm", "1kHz : " & prt_ac_dc_list(1) & " ppm", "10kHz : " & prt_ac_dc_list(2) & " ppm", _
-                  "30kHz : " & prt_ac_dc_list(3) & " ppm", "50kHz : " & prt_ac_dc_list(4) & " ppm", "100kHz : " & prt_ac_dc_list(5) & " ppm", ""}}
+                 {"10Hz : " & shunt_acdc_list(0) & " ppm", "1kHz : " & shunt_acdc_list(1) & " ppm", "10kHz : " & shunt_acdc_list(2) & " ppm", _
+                  "30kHz : " & shunt_acdc_list(3) & " ppm", "50kHz : " & shunt_acdc_list(4) & " ppm", "100kHz : " & shunt_acdc_list(5) & " ppm", ""}}
 
             Dim a As Integer = 0
             ' menuPage is stored before the heading, buttons and labels are set, because they all
@@ -534,11 +534,11 @@ Partial Public Class FormMenu
                     For Each c In panelFunctions.Controls
                         If c.Name = "Label" & a.ToString Then
                             If (menuPage = menuPages.ServiceMenu) Then
-                                c.Text = DMM_FuncMenu(menuPage, a - 1)
+                                c.Text = page_entries(menuPage, a - 1)
                             ElseIf (menuPage = menuPages.SettingsMenu) Then
-                                c.Text = DMM_FuncMenu(menuPage, a - 1)
+                                c.Text = page_entries(menuPage, a - 1)
                             Else
-                                c.Text = DMM_FuncMenu(menuPage, a - 1)
+                                c.Text = page_entries(menuPage, a - 1)
                             End If
                             ' The selected label is highlighted even when its text is empty. An
                             ' empty label that is not selected keeps the colours it already had.

@@ -82,13 +82,13 @@ Partial Public Class FormMenu
     Friend Sub RunOnClose(ByVal runme As voidDelegate)
         ' Both RunOnClose and RunOnQuit must be given a delegate before the form closes. The
         ' Closed handler invokes one of them with no Nothing check.
-        runonclose_Renamed = runme
+        closeAction = runme
     End Sub
     Friend Sub RunOnQuit(ByVal runme As voidDelegate)
-        runonquit_Renamed = runme
+        quitAction = runme
     End Sub
 
-    Private Sub FormSettings_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed
+    Private Sub FormMenu_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed
         RemoveHandler serialInput.UpdateEvent, AddressOf HandleSerialInputEvent
         TimerExit.Dispose()
         TimerRemote.Dispose()
@@ -96,9 +96,9 @@ Partial Public Class FormMenu
         ' Yes means the user chose to quit. Any other result, including the default No, counts as
         ' a plain close.
         If Me.DialogResult = DialogResult.Yes Then
-            runonquit_Renamed()
+            quitAction()
         Else
-            runonclose_Renamed()
+            closeAction()
         End If
         Me.Dispose(True)
     End Sub
@@ -113,7 +113,7 @@ Partial Public Class FormMenu
         ' There are seven entries, one per menuButtons slot (0 to 6). An empty string hides that
         ' button, but its slot still takes up layout space.
         Dim menuStr() As String = {translate("FUNCTIONS"), translate("MAIN"), translate("SETTINGS"), translate("SYSTEM"), translate("SERVICE"), "", translate("CANCEL")}
-        Dim alast As Integer
+        Dim last_left As Integer
 
         PanelButtons.Controls.Clear()
         For array_index As Integer = 0 To 6
@@ -124,8 +124,8 @@ Partial Public Class FormMenu
             sfb.ForeColor = Color.White
             ' Each button gets its own parameter object, so each click handler keeps its own index
             ' instead of the loop's final value.
-            Dim lf As localFunctionParam = New localFunctionParam 'ie is a copy of i for each control
-            lf.i = array_index   ' array_index
+            Dim lf As MenuButtonHandler = New MenuButtonHandler 'ie is a copy of i for each control
+            lf.i = array_index
             lf.instance = Me
             sfb.Top = 7
 
@@ -136,9 +136,9 @@ Partial Public Class FormMenu
             Else
                 ' Buttons are 150 wide with a 20 gap, giving Left = 55, 225, 395, 565, 735, 905,
                 ' 1075. The hidden slot at 905 still reserves its place, so CANCEL sits at 1075.
-                sfb.Left = alast + sfb.Width + 20
+                sfb.Left = last_left + sfb.Width + 20
             End If
-            alast = sfb.Left
+            last_left = sfb.Left
             sfb.Text = menuStr(array_index)
             AddHandler sfb.Click, AddressOf lf.ClickMenuButtons
             AddHandler sfb.DoubleClick, AddressOf lf.DoubleClickMenuButtons

@@ -49,7 +49,7 @@ Partial Public Class FormMenu
         Return terminal_clash
     End Function
     Sub Init_Input_Panel(ByVal Panel_Heading As String, ByVal Panel_Help As String, Optional ByVal ShowKB As Boolean = False, Optional ByVal DefaultSetting As String = "", Optional ByVal IsActivation As Boolean = False)
-        UserIP = ""
+        TimeDateDigits = ""
         If IsActivation Then
             PanelActHeader.Top = 0
             PanelActHeader.Left = 0
@@ -148,8 +148,6 @@ Partial Public Class FormMenu
         inputButtonList = New List(Of Label)
         Dim X_pos As Integer = 10
         Dim Y_pos As Integer = 10
-        Dim PanelIndex As Integer = 0
-        Dim lblName As Integer
         For index = 0 To inputmenuButtons.Length - 1 Step 1
             Dim newButtonImage As New Label
             inputmenuButtons(index) = newButtonImage
@@ -167,7 +165,6 @@ Partial Public Class FormMenu
                 X_pos = 10
             End If
 
-            lblName = index
             newButtonImage.Left = X_pos
             newButtonImage.Top = Y_pos
             newButtonImage.Width = 40
@@ -202,7 +199,7 @@ Partial Public Class FormMenu
             If index = 26 Then
                 newButtonImage.Font = New Font("Tahoma", 10, FontStyle.Regular)
             Else
-                newButtonImage.Font = New Font("Tahoma", 24, FontStyle.Regular) 'Tahoma 24pt Regular
+                newButtonImage.Font = New Font("Tahoma", 24, FontStyle.Regular)
 
             End If
             newButtonImage.TextAlign = ContentAlignment.MiddleCenter
@@ -252,15 +249,15 @@ Partial Public Class FormMenu
 
                 If menuPage = menuPages.ConfigMenu_TimeDate Then
                     If Selected_Menu_Index = 1 Then
-                        UserIP = UserIP & CStr(e.value)
-                        Dim ips As String = (UserIP & "0000").Substring(0, 4)
-                        ips = NumConv.Left(ips, 2) & ":" & Mid(ips, 3, 2)
-                        LabelInput.Text = ips
+                        TimeDateDigits = TimeDateDigits & CStr(e.value)
+                        Dim entry_text As String = (TimeDateDigits & "0000").Substring(0, 4)
+                        entry_text = NumConv.Left(entry_text, 2) & ":" & Mid(entry_text, 3, 2)
+                        LabelInput.Text = entry_text
                     Else
-                        UserIP = UserIP & CStr(e.value)
-                        Dim ips As String = (UserIP & "000000").Substring(0, 6)
-                        ips = NumConv.Left(ips, 2) & "/" & Mid(ips, 3, 2) & "/" & Mid(ips, 5, 2)
-                        LabelInput.Text = ips
+                        TimeDateDigits = TimeDateDigits & CStr(e.value)
+                        Dim entry_text As String = (TimeDateDigits & "000000").Substring(0, 6)
+                        entry_text = NumConv.Left(entry_text, 2) & "/" & Mid(entry_text, 3, 2) & "/" & Mid(entry_text, 5, 2)
+                        LabelInput.Text = entry_text
 
                     End If
                 Else
@@ -270,12 +267,12 @@ Partial Public Class FormMenu
                 If Len(LabelInput.Text) > 0 Then
                     LabelInput.Text = Strings.Left(LabelInput.Text, Len(LabelInput.Text) - 1)
                 End If
-                If Len(UserIP) > 0 Then
-                    UserIP = Strings.Left(UserIP, Len(UserIP) - 1)
+                If Len(TimeDateDigits) > 0 Then
+                    TimeDateDigits = Strings.Left(TimeDateDigits, Len(TimeDateDigits) - 1)
                 End If
             ElseIf e.type = SerialInputEventArgs.EventType.Key_Clear Then
                 LabelInput.Text = ""
-                UserIP = ""
+                TimeDateDigits = ""
             ElseIf (e.type = SerialInputEventArgs.EventType.Menu) And CInt(e.value) < 7 Then
                 MenuButton(CInt(Fix(e.value)))
 
