@@ -131,6 +131,7 @@ Partial Public Class FormMenu
                             calibrator.send_command("DISPLAY:DIGITS 6", True)
                         End If
                         Settings.Shunt_Mode = True
+                        Settings.prt_active = False
                         Settings.selected_function = MainForm.RemoteFunctions.Shunt_Mode_AC
                         exit_to_main_screen()
                         Return True
@@ -144,6 +145,7 @@ Partial Public Class FormMenu
                             Settings.Shunt_Index = Selected_Menu_Index + 6
                         End If
                         Settings.Shunt_Mode = True
+                        Settings.prt_active = False
                         Settings.selected_function = MainForm.RemoteFunctions.Shunt_Mode_DC
                         exit_to_main_screen()
                         Return True
@@ -631,10 +633,10 @@ Partial Public Class FormMenu
                                                 FormMessage.ShowAutoCloseMessage("System Date not set.", 3, False, 600, 80)
                                             End Try
                                     End Select
-                                    ' The soft keys return to the main menu whether the time or
+                                    ' The soft keys return to the page's own, whether the time or
                                     ' date was set or not.
                                     PanelInput.Visible = False
-                                    SetMenuPageButton(menuPagesButton.MainMenu)
+                                    SetMenuPageButton(menuPagesButton.SelectMenu)
                                 Case 6
                                     PanelInput.Visible = False
                                     SetMenuPageButton(menuPagesButton.SelectMenu)

@@ -279,8 +279,9 @@ Partial Public Class MainForm
                     ' has just been switched on.
                     average_max_count = CInt(Maths_Settings(3, 0))
                     ' The oldest entries past the count are dropped. Example: with a count of 10,
-                    ' the list holds the last 10 readings, however long it was before.
-                    If average_max_count > 0 Then
+                    ' the list holds the last 10 readings, however long it was before. During the
+                    ' 100 MΩ divider calibration the list is left to grow past 10, which it waits for.
+                    If average_max_count > 0 And Not calibrator.Ohm100MRCal Then
                         'average max count active...forget returned samples if average length > max count
                         If calibrator.DMM_Reading_List.Count > average_max_count Then calibrator.DMM_Reading_List.RemoveRange(0, calibrator.DMM_Reading_List.Count - average_max_count)
                     End If

@@ -48,323 +48,323 @@ Partial Public Class MainForm
         'Can be called from any thread.
         Dim r_command As String = ""
         Try
+            ' Controls may only be touched on the UI thread. Invoke re-enters this method
+            ' there with the same argument and blocks the caller until it has run.
+            If InvokeRequired Then
+                Dim MyDelegate As New SerialCommandCallback(AddressOf HandleSerialInputEvent)
+                Invoke(MyDelegate, New Object() {e})
+                Exit Sub
+            End If
             If listenToSerialInput Then
-                ' Controls may only be touched on the UI thread. Invoke re-enters this method
-                ' there with the same argument and blocks the caller until it has run.
-                If InvokeRequired Then
-                    Dim MyDelegate As New SerialCommandCallback(AddressOf HandleSerialInputEvent)
-                    Invoke(MyDelegate, New Object() {e})
-                Else 'update display
-                    If keypress_detected Then
+                If keypress_detected Then
+                    reset_backlight_timeout()
+                End If
+                ' While the screen saver is on and Backlight_Timeout is above zero, any event
+                ' other than a reading or the "*0" keep alive only wakes the screen. Exit Sub
+                ' then drops that event, so the key that woke the display is not acted on, and
+                ' the sample, remote and range steps below are skipped for it.
+                If e Is Nothing Then
+                ElseIf e.type <> SerialInputEventArgs.EventType.Read_Data And _
+                    ScreenSave_Active = True And Backlight_Timeout > 0 Then
+                    If CType(e.value, String) <> "*0" Then ' Ignore "*0" keep alive code if screen saver active.
+                        SetScreenSave(False)
+                        ' Lets the woken screen repaint before returning.
+                        Application.DoEvents()
                         reset_backlight_timeout()
+                        Exit Sub
                     End If
-                    ' While the screen saver is on and Backlight_Timeout is above zero, any event
-                    ' other than a reading or the "*0" keep alive only wakes the screen. Exit Sub
-                    ' then drops that event, so the key that woke the display is not acted on, and
-                    ' the sample, remote and range steps below are skipped for it.
-                    If e Is Nothing Then
-                    ElseIf e.type <> SerialInputEventArgs.EventType.Read_Data And _
-                        ScreenSave_Active = True And Backlight_Timeout > 0 Then
-                        If CType(e.value, String) <> "*0" Then ' Ignore "*0" keep alive code if screen saver active.
-                            SetScreenSave(False)
-                            ' Lets the woken screen repaint before returning.
-                            Application.DoEvents()
-                            reset_backlight_timeout()
-                            Exit Sub
+                End If
+                MonitorMemory()
+
+                If debug_mode Then
+                    Try
+                        LabelTestData.Text = "[RDG " & calibrator.DMM_Reading.ToString & "] " & _
+                        "[FRQ " & calibrator.DMM_Frequency.ToString & "] " & _
+                        "[RNG " & calibrator.DMM_Range.ToString & "] " & _
+                        "[FILT " & calibrator.DMM_Filter.ToString & "] " & _
+                        "[NULL " & calibrator.DMM_Null.ToString & "] " & _
+                        "[AUTO " & calibrator.DMM_Autorange.ToString & "] " & _
+                        "[TERM " & calibrator.DMM_Terminals.ToString & "] " & _
+                        "[E/VOLT " & calibrator.DMM_Electrometer_V.ToString & "] " & _
+                        "[M/LOCK " & MenuLock.ToString & "] " & vbCr & _
+                        "[TC TYPE " & calibrator.thermocouple_type & "] " & _
+                        "[CJC " & Format(calibrator.DMM_CJ_Temp, "#0.0°C") & "] " & _
+                        "[MENU " & menuPage.ToString & "] " & _
+                        "[KB I/P " & NumberEntryMode.ToString & "] " & _
+                        "[PROBE " & active_prt_probe.ToString & "] " & _
+                        "[TIME_UNTIL_SAMPLE " & time_until_sample.ToString & "] " & _
+                        "[TIMER_SAMPLE=" & TimerSample.Enabled.ToString & _
+                        "]"
+                        If Panel_Test_Data.Visible = False Then
+                            Panel_Test_Data.Visible = True
                         End If
-                    End If
-                    MonitorMemory()
-
-                    If debug_mode Then
-                        Try
-                            LabelTestData.Text = "[RDG " & calibrator.DMM_Reading.ToString & "] " & _
-                            "[FRQ " & calibrator.DMM_Frequency.ToString & "] " & _
-                            "[RNG " & calibrator.DMM_Range.ToString & "] " & _
-                            "[FILT " & calibrator.DMM_Filter.ToString & "] " & _
-                            "[NULL " & calibrator.DMM_Null.ToString & "] " & _
-                            "[AUTO " & calibrator.DMM_Autorange.ToString & "] " & _
-                            "[TERM " & calibrator.DMM_Terminals.ToString & "] " & _
-                            "[E/VOLT " & calibrator.DMM_Electrometer_V.ToString & "] " & _
-                            "[M/LOCK " & MenuLock.ToString & "] " & vbCr & _
-                            "[TC TYPE " & calibrator.thermocouple_type & "] " & _
-                            "[CJC " & Format(calibrator.DMM_CJ_Temp, "#0.0°C") & "] " & _
-                            "[MENU " & menuPage.ToString & "] " & _
-                            "[KB I/P " & NumberEntryMode.ToString & "] " & _
-                            "[PROBE " & active_prt_probe.ToString & "] " & _
-                            "[TIME_UNTIL_SAMPLE " & time_until_sample.ToString & "] " & _
-                            "[TIMER_SAMPLE=" & TimerSample.Enabled.ToString & _
-                            "]"
-                            If Panel_Test_Data.Visible = False Then
-                                Panel_Test_Data.Visible = True
-                            End If
-                        Catch ex As Exception
-                            'Do nothing
-                        End Try
-                        ' The GoTo skips hiding the test panel, so it stays visible in debug mode.
-                        ' Errors building the text are swallowed so the event is still handled.
-                        GoTo continue_after_error_code
-                    End If
+                    Catch ex As Exception
+                        'Do nothing
+                    End Try
+                    ' The GoTo skips hiding the test panel, so it stays visible in debug mode.
+                    ' Errors building the text are swallowed so the event is still handled.
+                    GoTo continue_after_error_code
+                End If
 
 
-                    If Panel_Test_Data.Visible = True Then
-                        Panel_Test_Data.Visible = False
-                    End If
+                If Panel_Test_Data.Visible = True Then
+                    Panel_Test_Data.Visible = False
+                End If
 continue_after_error_code:
-                    If e Is Nothing Then 'Default event.
-                        UpdateRangeDisplay()
-                        If Not calibrator.getFunction(PreviousRange) = calibrator.getFunction(calibrator.DMM_Range) Then
-                            MenuLock = False
-                        End If
-                        If PreviousRange <> calibrator.DMM_Range Then
-                            calibrator.DMM_Reading_List.Clear()
-                            calibrator.DMM_Reading_List.TrimExcess()
-                        End If
-                        UpdateMenuDisplay()
-                        ' PreviousRange must be assigned after the comparisons above, otherwise a
-                        ' range or function change would never be seen.
-                        PreviousRange = calibrator.DMM_Range
-                    ElseIf e.type = SerialInputEventArgs.EventType.Update Then
-                        UpdateRangeDisplay()
-                        If Not calibrator.getFunction(PreviousRange) = calibrator.getFunction(calibrator.DMM_Range) Then
-                            MenuLock = False
-                        End If
-                        UpdateMenuDisplay()
-                        PreviousRange = calibrator.DMM_Range
-                    ElseIf e.type = SerialInputEventArgs.EventType.Remote_Data Then
-                        Try
-                            r_command = CType(e.value, String)
-                            ' The remote link ends its lines in CRLF, the relayed one too.
-                            calibrator_remote.set_term_char(vbCrLf)
-                            calibrator_remote.send_command(r_command, False)
-                            calibrator_remote.set_term_char(vbCrLf)
+                If e Is Nothing Then 'Default event.
+                    UpdateRangeDisplay()
+                    If Not calibrator.getFunction(PreviousRange) = calibrator.getFunction(calibrator.DMM_Range) Then
+                        MenuLock = False
+                    End If
+                    If PreviousRange <> calibrator.DMM_Range Then
+                        calibrator.DMM_Reading_List.Clear()
+                        calibrator.DMM_Reading_List.TrimExcess()
+                    End If
+                    UpdateMenuDisplay()
+                    ' PreviousRange must be assigned after the comparisons above, otherwise a
+                    ' range or function change would never be seen.
+                    PreviousRange = calibrator.DMM_Range
+                ElseIf e.type = SerialInputEventArgs.EventType.Update Then
+                    UpdateRangeDisplay()
+                    If Not calibrator.getFunction(PreviousRange) = calibrator.getFunction(calibrator.DMM_Range) Then
+                        MenuLock = False
+                    End If
+                    UpdateMenuDisplay()
+                    PreviousRange = calibrator.DMM_Range
+                ElseIf e.type = SerialInputEventArgs.EventType.Remote_Data Then
+                    Try
+                        r_command = CType(e.value, String)
+                        ' The remote link ends its lines in CRLF, the relayed one too.
+                        calibrator_remote.set_term_char(vbCrLf)
+                        calibrator_remote.send_command(r_command, False)
+                        calibrator_remote.set_term_char(vbCrLf)
 
-                        Catch ex As Exception
-                            If debug_mode Then
-                                FormMessage.ShowAutoCloseMessage("Error : HandleSerialInputEvent REMOTE_DATA" & vbCr & _
-                                  "Error=" & Err.Number.ToString & " : " & Err.ToString, 1, True, 600, 80)
+                    Catch ex As Exception
+                        If debug_mode Then
+                            FormMessage.ShowAutoCloseMessage("Error : HandleSerialInputEvent REMOTE_DATA" & vbCr & _
+                              "Error=" & Err.Number.ToString & " : " & Err.ToString, 1, True, 600, 80)
+                        End If
+                    End Try
+                ElseIf e.type = SerialInputEventArgs.EventType.Read_Data Then 'Handle dmm reading.
+                    UpdateReadingDisplay()
+                    PreviousRange = calibrator.DMM_Range
+
+                ElseIf e.type = SerialInputEventArgs.EventType.Error_Code Then
+                    FormMessage.ShowAutoCloseMessage(CType(e.value, String), 1, True, 600, 80)
+
+                ElseIf e.type = SerialInputEventArgs.EventType.Keypad Then
+                    LabelInput.Text = LabelInput.Text & CType(e.value, String)
+
+                ElseIf e.type = SerialInputEventArgs.EventType.Key_Backspace Then
+                    If Len(LabelInput.Text) > 0 Then
+                        LabelInput.Text = Microsoft.VisualBasic.Left(LabelInput.Text, Len(LabelInput.Text) - 1)
+                    End If
+
+                ElseIf e.type = SerialInputEventArgs.EventType.Key_Clear Then
+                    LabelInput.Text = ""
+
+                ElseIf e.type = SerialInputEventArgs.EventType.Key_Enter Or e.type = SerialInputEventArgs.EventType.Value Then
+                    ' In number entry SerialInput gives ENTER as an empty Value event.
+                    If shift_active = False Then 'Key_Enter disabled in specific numeric input menu display options (eg Frequency).
+                        If NumberEntryMode = True Then
+                            MenuButton(5)
+                        End If
+                    Else
+                        ' The reset message runs on its own thread so it shows while the meter
+                        ' resets, and Join waits for it before the handler continues.
+                        Dim reset_message_thread As New System.Threading.Thread(AddressOf showresetmessage)
+                        reset_message_thread.Start()
+                        Elements_Reset_Data(False)
+                        calibrator.reset()
+                        reset_message_thread.Join()
+                    End If
+
+                ElseIf e.type = SerialInputEventArgs.EventType.Key_Shift Then
+                    ' PanelShift mirrors the shift state, which stays set until Shift is
+                    ' pressed again.
+                    shift_active = Not shift_active
+                    PanelShift.Visible = shift_active
+                ElseIf e.type = SerialInputEventArgs.EventType.Key_Null Then
+                    set_clear_null()
+                ElseIf e.type = SerialInputEventArgs.EventType.Key_Function Then
+                    If shift_active = False Then
+                        MenuLock = False
+                        calibrator.Frequency_Mode = False
+                        Shunt_Mode = False
+                        ' With PRT active, keys 39 and 50 open the PRT menu unless the range
+                        ' is already a PRT range; in either case getStatus is skipped. Other
+                        ' keys fall through to the normal handling below.
+                        If prt_active = True And CType(e.value, Integer) = 39 Then
+                            If CalibratorLimits.isPRTRange(calibrator.DMM_Range) Then
+                                GoTo continue_after_prt_mode_quit_test
                             End If
-                        End Try
-                    ElseIf e.type = SerialInputEventArgs.EventType.Read_Data Then 'Handle dmm reading.
-                        UpdateReadingDisplay()
-                        PreviousRange = calibrator.DMM_Range
-
-                    ElseIf e.type = SerialInputEventArgs.EventType.Error_Code Then
-                        FormMessage.ShowAutoCloseMessage(CType(e.value, String), 1, True, 600, 80)
-
-                    ElseIf e.type = SerialInputEventArgs.EventType.Keypad Then
-                        LabelInput.Text = LabelInput.Text & CType(e.value, String)
-
-                    ElseIf e.type = SerialInputEventArgs.EventType.Key_Backspace Then
-                        If Len(LabelInput.Text) > 0 Then
-                            LabelInput.Text = Microsoft.VisualBasic.Left(LabelInput.Text, Len(LabelInput.Text) - 1)
-                        End If
-
-                    ElseIf e.type = SerialInputEventArgs.EventType.Key_Clear Then
-                        LabelInput.Text = ""
-
-                    ElseIf e.type = SerialInputEventArgs.EventType.Key_Enter Or e.type = SerialInputEventArgs.EventType.Value Then
-                        ' In number entry SerialInput gives ENTER as an empty Value event.
-                        If shift_active = False Then 'Key_Enter disabled in specific numeric input menu display options (eg Frequency).
-                            If NumberEntryMode = True Then
-                                MenuButton(5)
+                            start_settings_mode(FormMenu.menuPages.PRT_Main)
+                        ElseIf prt_active = True And CType(e.value, Integer) = 50 Then
+                            If CalibratorLimits.isPRTRange(calibrator.DMM_Range) Then
+                                GoTo continue_after_prt_mode_quit_test
                             End If
-                        Else
-                            ' The reset message runs on its own thread so it shows while the meter
-                            ' resets, and Join waits for it before the handler continues.
-                            Dim reset_message_thread As New System.Threading.Thread(AddressOf showresetmessage)
-                            reset_message_thread.Start()
-                            Elements_Reset_Data(False)
-                            calibrator.reset()
-                            reset_message_thread.Join()
-                        End If
-
-                    ElseIf e.type = SerialInputEventArgs.EventType.Key_Shift Then
-                        ' PanelShift mirrors the shift state, which stays set until Shift is
-                        ' pressed again.
-                        shift_active = Not shift_active
-                        PanelShift.Visible = shift_active
-                    ElseIf e.type = SerialInputEventArgs.EventType.Key_Null Then
-                        set_clear_null()
-                    ElseIf e.type = SerialInputEventArgs.EventType.Key_Function Then
-                        If shift_active = False Then
-                            MenuLock = False
-                            calibrator.Frequency_Mode = False
-                            Shunt_Mode = False
-                            ' With PRT active, keys 39 and 50 open the PRT menu unless the range
-                            ' is already a PRT range; in either case getStatus is skipped. Other
-                            ' keys fall through to the normal handling below.
-                            If prt_active = True And CType(e.value, Integer) = 39 Then
-                                If CalibratorLimits.isPRTRange(calibrator.DMM_Range) Then
-                                    GoTo continue_after_prt_mode_quit_test
-                                End If
-                                start_settings_mode(FormMenu.menuPages.PRT_Main)
-                            ElseIf prt_active = True And CType(e.value, Integer) = 50 Then
-                                If CalibratorLimits.isPRTRange(calibrator.DMM_Range) Then
-                                    GoTo continue_after_prt_mode_quit_test
-                                End If
-                                start_settings_mode(FormMenu.menuPages.PRT_Main)
-                            Else  'prt not active.
-                                ' Most keys only change range when the meter is not already in
-                                ' that function, so a repeated press keeps the current range and
-                                ' autorange state. Keys 47 and 36 select fixed ranges rather than
-                                ' the key value, and key 27 always reselects.
-                                Select Case CType(Fix(e.value), Integer)
-                                    Case 5
-                                        If Not calibrator.getFunction(calibrator.DMM_Range) = CalibratorLimits.DMMFunctions.DCV Then
-                                            calibrator.set_range(Fix(e.value))
-                                            calibrator.set_auto_range(True)
-                                        End If
-                                    Case 22
-                                        If Not calibrator.getFunction(calibrator.DMM_Range) = CalibratorLimits.DMMFunctions.ACV Then
-                                            calibrator.set_range(Fix(e.value))
-                                            calibrator.set_auto_range(True)
-                                        End If
-                                    Case 47
-                                        If Not calibrator.getFunction(calibrator.DMM_Range) = CalibratorLimits.DMMFunctions.RES2 Then
-                                            calibrator.set_range(R_10MR_2W)
-                                            calibrator.set_auto_range(True)
-                                        End If
-                                    Case 36
-                                        If Not calibrator.getFunction(calibrator.DMM_Range) = CalibratorLimits.DMMFunctions.RES4 Then
-                                            calibrator.set_range(R_100kR_4W)
-                                            calibrator.set_auto_range(True)
-                                        End If
-                                    Case 14
-                                        If Not calibrator.getFunction(calibrator.DMM_Range) = CalibratorLimits.DMMFunctions.DCI Then
-                                            calibrator.set_range(Fix(e.value))
-                                            calibrator.set_auto_range(True)
-                                        End If
-                                    Case 27 'Freq function doesn't set an absolute range, use "frq" to select freq mode.
+                            start_settings_mode(FormMenu.menuPages.PRT_Main)
+                        Else  'prt not active.
+                            ' Most keys only change range when the meter is not already in
+                            ' that function, so a repeated press keeps the current range and
+                            ' autorange state. Keys 47 and 36 select fixed ranges rather than
+                            ' the key value, and key 27 always reselects.
+                            Select Case CType(Fix(e.value), Integer)
+                                Case 5
+                                    If Not calibrator.getFunction(calibrator.DMM_Range) = CalibratorLimits.DMMFunctions.DCV Then
                                         calibrator.set_range(Fix(e.value))
                                         calibrator.set_auto_range(True)
-                                    Case 999 'CD131 Clear Frequency Mode
-                                        calibrator.set_frequency_function("")
-                                    Case 64
-                                        ' Contains matches "09" or "71" anywhere in the model
-                                        ' number.
-                                        If ModelNumber.Contains("09") Or ModelNumber.Contains("71") Then
-                                            FormMessage.ShowAutoCloseMessage(translate("Option not fitted"), 2, False, 600, 80)
-                                        Else
-                                            calibrator.set_range(R_Thermocouple)
-                                        End If
-                                    Case 39
-                                        If ModelNumber.Contains("09") Or ModelNumber.Contains("71") Then
-                                            FormMessage.ShowAutoCloseMessage(translate("Option not fitted"), 2, False, 600, 80)
-                                        End If
-                                End Select
-                                ' The status is read after every key handled here, whether or not
-                                ' the range changed.
-                                calibrator.getStatus()   'Update Range information
-                            End If
-continue_after_prt_mode_quit_test:
-                        End If
-                    ElseIf e.type = SerialInputEventArgs.EventType.Key_Function_Select Then
-                        If shift_active = False Then
-                            If ModelNumber.Contains("09") Or ModelNumber.Contains("71") Then
-                                FormMessage.ShowAutoCloseMessage(translate("Options not fitted"), 2, False, 600, 80)
-                            Else
-                                start_settings_mode(FormMenu.menuPages.FunctionMenu)
-                            End If
-                        Else 'shift_active = true
-                            FormMessage.ShowAutoCloseMessage("HELP FUNCTION UNDER DEVELPOMENT", 1, True, 600, 80)
-                        End If
-                    ElseIf e.type = SerialInputEventArgs.EventType.Key_Menu Then
-                        start_settings_mode(FormMenu.menuPages.SettingsMenu)
-                    ElseIf e.type = SerialInputEventArgs.EventType.Key_Digits Then
-                        MenuLock = True
-                        SetMenuPage(menuPages.config_digits)
-                    ElseIf e.type = SerialInputEventArgs.EventType.Key_Filter Then
-                        MenuLock = True
-                        SetMenuPage(menuPages.config_filter_P1)
-                    ElseIf e.type = SerialInputEventArgs.EventType.Key_Trig Then
-                        MenuLock = True
-                        SetMenuPage(menuPages.config_trigger)
-                    ElseIf e.type = SerialInputEventArgs.EventType.Key_Config Then
-                        If shift_active = False Then
-                            MenuLock = True
-                            ' MenuLock is set even for functions with no config page, which keep
-                            ' the current page. With PRT active, the PRT config form is opened as
-                            ' well.
-                            Select Case calibrator.getFunction(calibrator.DMM_Range)
-                                Case CalibratorLimits.DMMFunctions.RES2
-                                    SetMenuPage(menuPages.config_res_2)
-                                Case CalibratorLimits.DMMFunctions.RES4
-                                    SetMenuPage(menuPages.config_res_4)
-                                Case CalibratorLimits.DMMFunctions.DCV, CalibratorLimits.DMMFunctions.DCI
-                                    SetMenuPage(menuPages.config_general)
-                                Case CalibratorLimits.DMMFunctions.ACV, CalibratorLimits.DMMFunctions.ACI
-                                    SetMenuPage(menuPages.config_ac)
-                                Case Else
-                                    'NO DEFAULT
+                                    End If
+                                Case 22
+                                    If Not calibrator.getFunction(calibrator.DMM_Range) = CalibratorLimits.DMMFunctions.ACV Then
+                                        calibrator.set_range(Fix(e.value))
+                                        calibrator.set_auto_range(True)
+                                    End If
+                                Case 47
+                                    If Not calibrator.getFunction(calibrator.DMM_Range) = CalibratorLimits.DMMFunctions.RES2 Then
+                                        calibrator.set_range(R_10MR_2W)
+                                        calibrator.set_auto_range(True)
+                                    End If
+                                Case 36
+                                    If Not calibrator.getFunction(calibrator.DMM_Range) = CalibratorLimits.DMMFunctions.RES4 Then
+                                        calibrator.set_range(R_100kR_4W)
+                                        calibrator.set_auto_range(True)
+                                    End If
+                                Case 14
+                                    If Not calibrator.getFunction(calibrator.DMM_Range) = CalibratorLimits.DMMFunctions.DCI Then
+                                        calibrator.set_range(Fix(e.value))
+                                        calibrator.set_auto_range(True)
+                                    End If
+                                Case 27 'Freq function doesn't set an absolute range, use "frq" to select freq mode.
+                                    calibrator.set_range(Fix(e.value))
+                                    calibrator.set_auto_range(True)
+                                Case 999 'CD131 Clear Frequency Mode
+                                    calibrator.set_frequency_function("")
+                                Case 64
+                                    ' Contains matches "09" or "71" anywhere in the model
+                                    ' number.
+                                    If ModelNumber.Contains("09") Or ModelNumber.Contains("71") Then
+                                        FormMessage.ShowAutoCloseMessage(translate("Option not fitted"), 2, False, 600, 80)
+                                    Else
+                                        calibrator.set_range(R_Thermocouple)
+                                    End If
+                                Case 39
+                                    If ModelNumber.Contains("09") Or ModelNumber.Contains("71") Then
+                                        FormMessage.ShowAutoCloseMessage(translate("Option not fitted"), 2, False, 600, 80)
+                                    End If
                             End Select
-
-                            If prt_active = True Then
-                                start_settings_mode(FormMenu.menuPages.PRT_Config)
-                            End If
+                            ' The status is read after every key handled here, whether or not
+                            ' the range changed.
+                            calibrator.getStatus()   'Update Range information
                         End If
-                    ElseIf e.type = SerialInputEventArgs.EventType.Key_Term Then
-                        If shift_active = False Then
-                            If ModelNumber.Contains("09") Or ModelNumber.Contains("71") Then
-                                FormMessage.ShowAutoCloseMessage(translate("Option Not Fitted"), 2, False, 600, 80)
-                            ElseIf calibrator.getFunction(calibrator.DMM_Range) = CalibratorLimits.DMMFunctions.ELECTRO_R _
-                                Or CalibratorLimits.isElectro_I_Range(calibrator.DMM_Range) Then
-                                FormMessage.ShowAutoCloseMessage("Input menu disabled in Electrometer Mode", 2, False, 600, 80)
-                            Else
-                                MenuLock = True
-                                SetMenuPage(menuPages.config_terminals)
-                            End If
-                        End If
-                    ElseIf e.type = SerialInputEventArgs.EventType.Menu And CType(e.value, Integer) < 7 Then
-                        MenuButton(CType(Fix(e.value), Integer))
+continue_after_prt_mode_quit_test:
                     End If
-                End If
-                ' With a filter above 4, the sample period doubles per step: filter 5 gives 4s and
-                ' filter 8 gives 32s. The timer and countdown only start when the timer is not
-                ' already running, so a running countdown is not restarted by later events. A
-                ' filter above 8 leaves the previous label text.
-                If calibrator.trigger_Mode = Calibrator.TriggerMode.Trigger_Auto Or _
-                    calibrator.get_next_reading = True Then
-                    If calibrator.DMM_Filter > 4 And _
-                        TimerSample.Enabled = False And _
-                        Maths_Settings(4, 1) <> "1" Then
-                        'Suppresses Sample Timer if Maths_Settings(4, 1) = "1" = [null sample]
-                        If LabelInfoSample.ForeColor <> TransBlueColour Then LabelInfoSample.ForeColor = TransBlueColour
-                        Dim sample_text As String = ""
-                        If calibrator.trigger_Mode = Calibrator.TriggerMode.Trigger_Auto Then
-                            sample_text = "SMPL:"
+                ElseIf e.type = SerialInputEventArgs.EventType.Key_Function_Select Then
+                    If shift_active = False Then
+                        If ModelNumber.Contains("09") Or ModelNumber.Contains("71") Then
+                            FormMessage.ShowAutoCloseMessage(translate("Options not fitted"), 2, False, 600, 80)
                         Else
-                            sample_text = "TRG:"
+                            start_settings_mode(FormMenu.menuPages.FunctionMenu)
                         End If
-                        Select Case calibrator.DMM_Filter
-                            Case 5
-                                LabelInfoSample.Text = sample_text & "4s"
-                            Case 6
-                                LabelInfoSample.Text = sample_text & "8s"
-                            Case 7
-                                LabelInfoSample.Text = sample_text & "16s"
-                            Case 8
-                                LabelInfoSample.Text = sample_text & "32s"
+                    Else 'shift_active = true
+                        FormMessage.ShowAutoCloseMessage("HELP FUNCTION UNDER DEVELPOMENT", 1, True, 600, 80)
+                    End If
+                ElseIf e.type = SerialInputEventArgs.EventType.Key_Menu Then
+                    start_settings_mode(FormMenu.menuPages.SettingsMenu)
+                ElseIf e.type = SerialInputEventArgs.EventType.Key_Digits Then
+                    MenuLock = True
+                    SetMenuPage(menuPages.config_digits)
+                ElseIf e.type = SerialInputEventArgs.EventType.Key_Filter Then
+                    MenuLock = True
+                    SetMenuPage(menuPages.config_filter_P1)
+                ElseIf e.type = SerialInputEventArgs.EventType.Key_Trig Then
+                    MenuLock = True
+                    SetMenuPage(menuPages.config_trigger)
+                ElseIf e.type = SerialInputEventArgs.EventType.Key_Config Then
+                    If shift_active = False Then
+                        MenuLock = True
+                        ' MenuLock is set even for functions with no config page, which keep
+                        ' the current page. With PRT active, the PRT config form is opened as
+                        ' well.
+                        Select Case calibrator.getFunction(calibrator.DMM_Range)
+                            Case CalibratorLimits.DMMFunctions.RES2
+                                SetMenuPage(menuPages.config_res_2)
+                            Case CalibratorLimits.DMMFunctions.RES4
+                                SetMenuPage(menuPages.config_res_4)
+                            Case CalibratorLimits.DMMFunctions.DCV, CalibratorLimits.DMMFunctions.DCI
+                                SetMenuPage(menuPages.config_general)
+                            Case CalibratorLimits.DMMFunctions.ACV, CalibratorLimits.DMMFunctions.ACI
+                                SetMenuPage(menuPages.config_ac)
+                            Case Else
+                                'NO DEFAULT
                         End Select
-                        time_until_sample = 0
-                        TimerSample.Enabled = True
-                    End If
-                Else
-                    If LabelInfoSample.Text <> "HOLD" Then
-                        LabelInfoSample.Text = "HOLD"
-                    End If
-                End If
 
-                ' One reply is sent per request and the flag is cleared. For example, the format
-                ' gives "1.2345E3" for 1234.5 and "1.2E-4" for 0.00012. The exponent sign appears
-                ' only when negative. A reading triggered in manual mode is answered once it is taken.
-                If trigger_remote_reading And Not calibrator.get_next_reading Then
-                    If calibrator.Frequency_Mode Then
-                        calibrator_remote.send_command(Format(calibrator.DMM_Frequency, "0.0##############E-0#"), False)
-                        trigger_remote_reading = False
-                    Else
-                        calibrator_remote.send_command(Format(calibrator.calculated_reading, "0.0##############E-0#"), False)
-                        trigger_remote_reading = False
+                        If prt_active = True Then
+                            start_settings_mode(FormMenu.menuPages.PRT_Config)
+                        End If
                     End If
+                ElseIf e.type = SerialInputEventArgs.EventType.Key_Term Then
+                    If shift_active = False Then
+                        If ModelNumber.Contains("09") Or ModelNumber.Contains("71") Then
+                            FormMessage.ShowAutoCloseMessage(translate("Option Not Fitted"), 2, False, 600, 80)
+                        ElseIf calibrator.getFunction(calibrator.DMM_Range) = CalibratorLimits.DMMFunctions.ELECTRO_R _
+                            Or CalibratorLimits.isElectro_I_Range(calibrator.DMM_Range) Then
+                            FormMessage.ShowAutoCloseMessage("Input menu disabled in Electrometer Mode", 2, False, 600, 80)
+                        Else
+                            MenuLock = True
+                            SetMenuPage(menuPages.config_terminals)
+                        End If
+                    End If
+                ElseIf e.type = SerialInputEventArgs.EventType.Menu And CType(e.value, Integer) < 7 Then
+                    MenuButton(CType(Fix(e.value), Integer))
+                End If
+            End If
+            ' With a filter above 4, the sample period doubles per step: filter 5 gives 4s and
+            ' filter 8 gives 32s. The timer and countdown only start when the timer is not
+            ' already running, so a running countdown is not restarted by later events. A
+            ' filter above 8 leaves the previous label text.
+            If calibrator.trigger_Mode = Calibrator.TriggerMode.Trigger_Auto Or _
+                calibrator.get_next_reading = True Then
+                If calibrator.DMM_Filter > 4 And _
+                    TimerSample.Enabled = False And _
+                    Maths_Settings(4, 1) <> "1" Then
+                    'Suppresses Sample Timer if Maths_Settings(4, 1) = "1" = [null sample]
+                    If LabelInfoSample.ForeColor <> TransBlueColour Then LabelInfoSample.ForeColor = TransBlueColour
+                    Dim sample_text As String = ""
+                    If calibrator.trigger_Mode = Calibrator.TriggerMode.Trigger_Auto Then
+                        sample_text = "SMPL:"
+                    Else
+                        sample_text = "TRG:"
+                    End If
+                    Select Case calibrator.DMM_Filter
+                        Case 5
+                            LabelInfoSample.Text = sample_text & "4s"
+                        Case 6
+                            LabelInfoSample.Text = sample_text & "8s"
+                        Case 7
+                            LabelInfoSample.Text = sample_text & "16s"
+                        Case 8
+                            LabelInfoSample.Text = sample_text & "32s"
+                    End Select
+                    time_until_sample = 0
+                    TimerSample.Enabled = True
+                End If
+            Else
+                If LabelInfoSample.Text <> "HOLD" Then
+                    LabelInfoSample.Text = "HOLD"
+                End If
+            End If
+
+            ' One reply is sent per request and the flag is cleared. For example, the format
+            ' gives "1.2345E3" for 1234.5 and "1.2E-4" for 0.00012. The exponent sign appears
+            ' only when negative. A reading triggered in manual mode is answered once it is taken.
+            If trigger_remote_reading And Not calibrator.get_next_reading Then
+                If calibrator.Frequency_Mode Then
+                    calibrator_remote.send_command(Format(calibrator.DMM_Frequency, "0.0##############E-0#"), False)
+                    trigger_remote_reading = False
+                Else
+                    calibrator_remote.send_command(Format(calibrator.calculated_reading, "0.0##############E-0#"), False)
+                    trigger_remote_reading = False
                 End If
             End If 'listenToSerialInput
 

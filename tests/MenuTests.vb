@@ -39,7 +39,15 @@ Public Class MenuTests
         Harness.Instrument("key 5")
         Harness.WaitFor(Function() Program.GetTime().StartsWith("07:4"), 10, "the clock read back")
         Settled()
+        File.WriteAllText("/USBDisk/SERVICE.TML", "")   ' the date may be set in the evaluation period
+        Choose(2)                                 ' then, in the same visit, the system date 17/12/26
+        Keys(15, 25, 15, 16, 16, 22)
+        Harness.WaitFor(Function() Input() = "17/12/26", 10, "the date typed")
+        Harness.Instrument("key 5")
+        Harness.WaitFor(Function() Program.GetDatestring_dd_mm_yy() = "17/12/26", 10, "the date read back")
+        Settled()
         CloseMenu()
+        File.Delete("/USBDisk/SERVICE.TML")
         File.Delete(Path.Combine(Harness.RunDir, "coredll.clock"))
         ' What Program.Main reads at the next start.
         Assert.AreEqual("4", File_io.read_file("setting_backlight"))
@@ -87,11 +95,7 @@ Public Class MenuTests
         File.WriteAllText("/USBDisk/SERVICE.TML", "")
         File.WriteAllText("/NANDFlash/Settings/10MRDividerValue.dat", "10000000")
         Try
-            OpenMenu()
-            SoftKey(2)
-            Harness.WaitFor(Function() Page() = "CalibrationMenu", 10, "the calibration page")
-            Choose(1)
-            Harness.WaitFor(Function() CalMode(), 10, "calibration mode on")
+            SwitchCalMode(True)
             For Each f As String In Directory.GetFiles("/USBDisk", "Backup*")
                 File.Delete(f)
             Next
@@ -109,6 +113,43 @@ Public Class MenuTests
         Finally
             File.Delete("/USBDisk/SERVICE.TML")
             File.Delete("/NANDFlash/Settings/10MRDividerValue.dat")
+        End Try
+    End Sub
+
+    <Test>
+    Public Sub DividerCalibrationOfThe100MegohmRangeEndsAndSavesWithNoMathsFile()
+        File.WriteAllText("/USBDisk/SERVICE.TML", "")
+        Try
+            SwitchCalMode(True)
+            Harness.Instrument("key 13")
+            Harness.WaitFor(Function() Menu() Is Nothing, 15, "the menu to close")
+            Harness.Instrument("key 27")
+            Harness.WaitFor(Function() MainPage().StartsWith("RES2_P"), 10, "the ohms page")
+            If MainPage() = "RES2_P1" Then Harness.ClickSoftKey(6)
+            Harness.ClickSoftKey(4)                   ' 100 MΩ
+            Harness.ClickSoftKey(0)
+            Harness.WaitFor(Function() MainPage() = "calibration_menu", 10, "the CAL MODE page")
+            Harness.ClickSoftKey(1)                   ' +FS
+            ' Readings of the internal range sooner than the F5 stream gives them.
+            Dim meter As Calibrator.Calibrator = DirectCast(Harness.Field(Harness.Main, "calibrator"), Calibrator.Calibrator)
+            Harness.WaitFor(Function()
+                                If Not meter.Ohm100MRCal Then Return True
+                                Harness.Instrument("line RD0;73;0;22.8;23.5;10012345")
+                                Return False
+                            End Function, 30, "the calibration to end")
+            Assert.AreEqual("10012345", File.ReadAllText("/NANDFlash/Settings/10MRDividerValue.dat").Trim())
+            Harness.WaitFor(Function() Harness.InstrumentGot().SkipWhile(Function(c) c <> "R73").Contains("R70"), 10, "back on range 70")
+            SwitchCalMode(False)
+            Harness.Instrument("key 13")
+            Harness.WaitFor(Function() Menu() Is Nothing, 15, "the menu to close")
+            Harness.Instrument("key 17")
+            Harness.WaitFor(Function() MainPage() = "config_filter_P1", 10, "the filter page")
+            Harness.ClickSoftKey(1)
+            Harness.BackToDcv10V()
+        Finally
+            File.Delete("/USBDisk/SERVICE.TML")
+            File.Delete("/NANDFlash/Settings/10MRDividerValue.dat")
+            File_io.loadDividerValue()
         End Try
     End Sub
 
@@ -195,6 +236,15 @@ Public Class MenuTests
     Private Shared Function CalMode() As Boolean
         Return DirectCast(Harness.Field(Harness.Main, "calibrator"), Calibrator.Calibrator).Calibration_Mode
     End Function
+
+    ''' <summary>MENU, CAL and its first entry, which switches calibration mode on or off.</summary>
+    Private Shared Sub SwitchCalMode(ByVal [on] As Boolean)
+        OpenMenu()
+        SoftKey(2)
+        Harness.WaitFor(Function() Page() = "CalibrationMenu", 10, "the calibration page")
+        Choose(1)
+        Harness.WaitFor(Function() CalMode() = [on], 10, "calibration mode " & If([on], "on", "off"))
+    End Sub
 
     Private Shared Function UpdateText() As String
         Return Harness.OnUi(Function() DirectCast(Field("LabelUpdate"), Control).Text)

@@ -38,6 +38,21 @@ Public Class ShuntTests
     End Sub
 
     <Test>
+    Public Sub ShuntModeStartedFromThePrtPageShowsTheCurrent()
+        Key(29, Function() MenuPage() = "PRT_Main", "the PRT menu")
+        Key(3, Function() Menu() Is Nothing AndAlso Settings.prt_active, "the probe in use")
+        OpenShunts()
+        Harness.Instrument("freq 505")
+        Key(6, Function() Menu() Is Nothing AndAlso Settings.Shunt_Mode, "AC shunt mode")
+        Harness.Instrument("value 0.5")
+        Harness.WaitFor(Function() Harness.Text("LabelReading").EndsWith("mA"), 10, "the current in mA")
+        OpenShunts()
+        Key(3, Function() Menu() Is Nothing AndAlso Not Settings.Shunt_Mode, "shunt mode off")
+        Harness.Instrument("freq 0")
+        Harness.BackToDcv10V()
+    End Sub
+
+    <Test>
     Public Sub BandsMeetSoEveryFrequencyUpTo100kHzTakesItsOwnCorrections()
         Dim row(10) As String
         For c As Integer = 0 To 10 : row(c) = Settings.Shunt_Data(13, c) : Next
