@@ -131,9 +131,8 @@ Public Class MenuTests
             Harness.WaitFor(Function() MainPage() = "calibration_menu", 10, "the CAL MODE page")
             Harness.ClickSoftKey(1)                   ' +FS
             ' Readings of the internal range sooner than the F5 stream gives them.
-            Dim meter As Calibrator.Calibrator = DirectCast(Harness.Field(Harness.Main, "calibrator"), Calibrator.Calibrator)
             Harness.WaitFor(Function()
-                                If Not meter.Ohm100MRCal Then Return True
+                                If Not RemoteTests.Meter().Ohm100MRCal Then Return True
                                 Harness.Instrument("line RD0;73;0;22.8;23.5;10012345")
                                 Return False
                             End Function, 30, "the calibration to end")
